@@ -1,0 +1,60 @@
+Partial Class FrmAjuda
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+    Friend WithEvents GroupBox2 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents lb_Prev As System.Windows.Forms.Label
+    Friend WithEvents lb_DataEnc As System.Windows.Forms.Label
+    Friend WithEvents Tb_Fornecedor As System.Windows.Forms.TextBox
+    Friend WithEvents Dtp_DataEnc As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Dtp_DataPrev As System.Windows.Forms.DateTimePicker
+    Friend WithEvents GroupBox3 As System.Windows.Forms.GroupBox
+    Friend WithEvents Bt_UltArt As System.Windows.Forms.Button
+    Friend WithEvents bt_PrArtigo As System.Windows.Forms.Button
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Tb_UltArtigo As System.Windows.Forms.TextBox
+    Friend WithEvents Tb_PrArtigo As System.Windows.Forms.TextBox
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents Tb_Fam As System.Windows.Forms.TextBox
+    Friend WithEvents Tb_SubFam As System.Windows.Forms.TextBox
+    Friend WithEvents Tb_Grupo As System.Windows.Forms.TextBox
+    Friend WithEvents Bt_SubFam As System.Windows.Forms.Button
+    Friend WithEvents Bt_Fam As System.Windows.Forms.Button
+    Friend WithEvents Bt_Grupo As System.Windows.Forms.Button
+    Protected Friend WithEvents GroupBox4 As System.Windows.Forms.GroupBox
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents Bt_Arm As System.Windows.Forms.Button
+    Friend WithEvents Tb_Arm As System.Windows.Forms.TextBox
+    Friend WithEvents cb_Contr As System.Windows.Forms.ComboBox
+    Friend WithEvents GB_6 As System.Windows.Forms.GroupBox
+    Friend WithEvents dtp_UltData As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtp_PrData As System.Windows.Forms.DateTimePicker
+    Friend WithEvents Label14 As System.Windows.Forms.Label
+    Friend WithEvents Label13 As System.Windows.Forms.Label
+    Friend WithEvents btCancGerar As System.Windows.Forms.Button
+    Friend WithEvents BtConf As System.Windows.Forms.Button
+    Friend WithEvents Bt_sair As System.Windows.Forms.Button
+    Friend WithEvents Bt_Forn As System.Windows.Forms.Button
+    Friend WithEvents Grid As Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl
+    Friend WithEvents GroupBox5 As System.Windows.Forms.GroupBox
+    Friend WithEvents Tb_Ajust As System.Windows.Forms.TextBox
+    Friend WithEvents Label12 As System.Windows.Forms.Label
+    Friend WithEvents Cb_Opcao As System.Windows.Forms.ComboBox
+    Friend WithEvents bt_Atual As System.Windows.Forms.Button
+    Friend WithEvents lb_Opcao As System.Windows.Forms.Label
+    Friend WithEvents Cb_ENF As System.Windows.Forms.CheckBox
+    Friend WithEvents labelENF As System.Windows.Forms.Label
+    Friend WithEvents Cb_Stk As System.Windows.Forms.CheckBox
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents PB As System.Windows.Forms.ProgressBar
+    Friend WithEvents Bt_Param As System.Windows.Forms.Button
+    Friend WithEvents Label15 As System.Windows.Forms.Label
+    Friend WithEvents bt_Marcar As System.Windows.Forms.Button
+End Class
