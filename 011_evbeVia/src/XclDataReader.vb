@@ -234,7 +234,7 @@ Public Class XclDataReader
 
             ' The line at pos only sets the column count, and its fields become the names when
             ' HasTitles is True. Data rows start on the line after it.
-            Dim itemLine() As String = csvLines(pos).Split(";")
+            Dim itemLine() As String = csvLines(pos).Replace(Convert.ToString(Chr(13)), "").Split(";")
 
             If HasTitles Then
                 For Each item As String In itemLine

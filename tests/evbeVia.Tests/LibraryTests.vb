@@ -1,0 +1,62 @@
+Imports Xunit
+
+Public Class LibraryTests
+
+    <Fact>
+    Public Sub ReadCSV_LeTitulosELinhas()
+        Dim sFicheiro As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".csv")
+        IO.File.WriteAllText(sFicheiro, "Artigo;Qtd" & vbCrLf & "A1;2" & vbCrLf & "B2;5" & vbCrLf)
+        Try
+            Dim oLeitor As New evbeVia.XclDataReader With {.FileName = sFicheiro}
+            Dim dt As DataTable = oLeitor.ReadDataFile("")
+            Assert.Equal({"Artigo", "Qtd"}, dt.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
+            Assert.Equal(2, dt.Rows.Count)
+            Assert.Equal("5", dt.Rows(1)("Qtd"))
+            Assert.Equal({IO.Path.GetFileNameWithoutExtension(sFicheiro)}, oLeitor.ReadDataTables().ToArray())
+        Finally
+            IO.File.Delete(sFicheiro)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ReadCSV_LinhaInicialSemTitulos()
+        Dim sFicheiro As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".csv")
+        IO.File.WriteAllText(sFicheiro, "lixo" & vbLf & "A1;2" & vbLf & "B2;5")
+        Try
+            Dim oLeitor As New evbeVia.XclDataReader With {.FileName = sFicheiro, .HasTitles = False, .LinhaInicial = 2}
+            Dim dt As DataTable = oLeitor.ReadCSV(sFicheiro)
+            Assert.Equal(2, dt.Columns.Count)
+            Assert.Equal(1, dt.Rows.Count)
+            Assert.Equal("B2", dt.Rows(0)(0))
+        Finally
+            IO.File.Delete(sFicheiro)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub FicheiroDeTipoInvalidoRecusado()
+        Dim oLeitor As New evbeVia.XclDataReader
+        Dim ex = Assert.Throws(Of Exception)(Sub() oLeitor.FileName = "/tmp/x.txt")
+        Assert.Equal("Tipo de ficheiro inválido", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub Registry_ExisteLeEApaga()
+        Dim sChave As String = "SOFTWARE\evbeViaTeste" & Guid.NewGuid().ToString("N")
+        Dim oReg As New evbeVia.Registry
+        Assert.False(oReg.LocalMachineKeyExists(sChave))
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(sChave).Close()
+        Microsoft.Win32.Registry.LocalMachine.SetValue("evbeViaValor", "abc")
+        Try
+            Assert.True(oReg.LocalMachineKeyExists(sChave))
+            Assert.Equal("abc", oReg.LocalMachineKeyGetValue("evbeViaValor", "x"))
+            Assert.Equal("x", oReg.LocalMachineKeyGetValue("evbeViaNaoExiste", "x"))
+            Assert.True(oReg.LocalMachineKeyDelete(sChave))
+            Assert.False(oReg.LocalMachineKeyExists(sChave))
+            Assert.False(oReg.LocalMachineKeyDelete(sChave))
+        Finally
+            Microsoft.Win32.Registry.LocalMachine.DeleteValue("evbeViaValor", False)
+        End Try
+    End Sub
+
+End Class
