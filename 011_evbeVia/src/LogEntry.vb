@@ -10,7 +10,7 @@ Public Class LogEntry
     Public Property Message As String
     Public Property Identificador As Long
     Public Property Origem As String
-    Public Property Utilizador As Long
+    Public Property Utilizador As String
 
 End Class
 

@@ -29,6 +29,8 @@ Public Class Logger
         EntryError = 1 'Erro
         EntryInformation = 4 'Informacao
         EntryWarning = 2 'Warning
+        Information = EntryInformation
+        Analise = EntryInformation
     End Enum
 
     ''' <summary>

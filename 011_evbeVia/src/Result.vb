@@ -7,13 +7,27 @@ Public Class Result
         success
         [error]
         warning
+        ' Other names the callers use for the same outcomes; value 0 stays success.
+        Sucesso = success
+        Sucess = success
+        OK = success
+        ResultOK = success
+        gxOK = success
+        Information = success
+        Erro = [error]
+        Err = [error]
+        Falha = [error]
+        Failed = [error]
+        Excepcao = [error]
+        Exception = [error]
+        gxError = [error]
     End Enum
 
     Public Property Tipo As EnumResultType
     Public Property Mensagem As String
     Public Property Erro As Integer
 
-    Public Sub New(Type As EnumResultType, Message As String)
+    Public Sub New(Type As EnumResultType, Optional Message As String = "")
 
         Me.Tipo = Type
         Me.Mensagem = Message
