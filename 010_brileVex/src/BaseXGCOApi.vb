@@ -41,6 +41,20 @@ Public Class BaseXGCOApi
         GE_CEM
         GE_CEM2022
         GE_CEM2022_40
+        ' Names the programs pass; each is one of the versions above. All programs read the
+        ' "Api 100C" settings, so each is a 100C version: 2022 names take the 2022 library (vg130c:
+        ' SAGE1GCOAPI30), 2023 takes the 40 library, the others the first one.
+        Motor00 = GE_CEM
+        Sage_100C = GE_CEM
+        VSAGE100c = GE_CEM
+        GCP = GE_CEM
+        GCP_2020_R2 = GE_CEM
+        VersaoC = GE_CEM
+        PRIMAVERA2022S = GE_CEM2022
+        SGE2022 = GE_CEM2022
+        vg130c = GE_CEM2022
+        XGestaoComercialSql2022S = GE_CEM2022
+        S2023 = GE_CEM2022_40
     End Enum
 
 
@@ -52,6 +66,18 @@ Public Class BaseXGCOApi
         NaoAplicavel
         Finalizado
         Preparacao
+        ' Names the programs pass. Those that go with external numbering mean Finalizado, the
+        ' others Preparacao, as InsertFromIsiDoc decides for certified documents.
+        EXTERNA = Finalizado
+        Integracao = Finalizado
+        Integrado = Finalizado
+        NORMAL = Preparacao
+        PREVISTA = Preparacao
+        Manual = Preparacao
+        Conta_Corrente = Preparacao
+        OutroModulo = Preparacao
+        UserInput = Preparacao
+        _GCM_ORIGEM_COMPRAS = Preparacao
     End Enum
 
 	''' <summary>
@@ -72,6 +98,16 @@ Public Class BaseXGCOApi
         tpManual
         tpFichaComposicao
         tpCustoMedioFlutuante
+    End Enum
+
+    ' The names 012 uses for NextTiposLinha and NextTiposPrecos.
+    Public Enum NextTipoDeLinha
+        Produto = NextTiposLinha.Movimento
+        Comentario = NextTiposLinha.Informativo
+    End Enum
+
+    Public Enum TiposPreco
+        VendaNIva = NextTiposPrecos.tpDefault
     End Enum
 
 #End Region

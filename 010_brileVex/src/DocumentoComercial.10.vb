@@ -11,7 +11,7 @@ Partial Public Class DocumentoComercial
     ''' <param name="oDocApi">Object: Documento do Gco</param>
     ''' <param name="isiDoc">IsiDocComercial: Documento do Isi</param>
     ''' <returns>Result</returns>
-    Private Function LotesFromApiToIsi(ByRef oDocApi As Object _
+    Private Function LotesFromApiToVelvovo(ByRef oDocApi As Object _
                                        , ByRef isiDoc As IsiDocComercial _
                                        ) As Result
         Dim oRet As New Result(Result.EnumResultType.Success, String.Empty)
@@ -69,7 +69,7 @@ Partial Public Class DocumentoComercial
     ''' <param name="oDocApi">Object: Documento do Gco</param>
     ''' <param name="isiDoc">IsiDocComercial: Documento do Isi</param>
     ''' <returns>Result</returns>
-    Private Function NumerosSerieFromApiToIsi(ByRef oDocApi As Object _
+    Private Function NumerosSerieFromApiToVelvovo(ByRef oDocApi As Object _
                                               , ByRef isiDoc As IsiDocComercial _
                                               ) As Result
         Dim oRet As New Result(Result.EnumResultType.Success, String.Empty)

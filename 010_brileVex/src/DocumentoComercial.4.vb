@@ -20,7 +20,7 @@ Partial Public Class DocumentoComercial
                                  ByRef iNxtNumLin As Integer) As Result
 
         'Objectos
-        Dim result As New Result(Result.EnumResultType.Failed, "")
+        Dim result As New Result(Result.EnumResultType.Sucesso, "")
         ' dQntToMov = Qnt to att
         Dim oDocLin As Object
 

@@ -132,6 +132,63 @@ Partial Public Class DocumentoComercial
     End Function
 
     ''' <summary>
+    ''' The reverse of CabecalhoFromVelvovoToApi: copies the API document's header back onto the
+    ''' connector header.
+    ''' </summary>
+    Private Function CabecalhoFromApiToVelvovo(oDoc As Object, isidoc As VelvovoDocComercial) As Result
+        Dim [oR] As Result = New Result(Result.EnumResultType.Sucesso, "")
+
+        Try
+
+            With isidoc.Header
+                .TipoDocumento = oDoc.Cab.TipoDocumento
+                .Sector = oDoc.Cab.Sector
+                .Serie = oDoc.Cab.Serie
+                .Data = oDoc.Cab.Data
+                .NossoNoDocumento = oDoc.Cab.NossoNoDocumento
+                .Ano = oDoc.Cab.Ano
+                .CodigoPostalDescarga = oDoc.Cab.CodigoPostalDescarga
+                .MoradaDescarga = oDoc.Cab.MoradaDescarga
+                .LocalDescarga = oDoc.Cab.LocalDescarga
+                .PaisDescarga = oDoc.Cab.PaisDescarga
+                .Observacoes = oDoc.Cab.Observacoes
+                .OndeCobrar = oDoc.Cab.OndeCobrar
+                .OndeEntregarDoc = oDoc.Cab.OndeEntregarDoc
+                .OndeEnviarDoc = oDoc.Cab.OndeEnviarDoc
+                .TipoTerceiro = oDoc.Cab.TipoTerceiro
+                .Moeda = oDoc.Cab.Moeda
+                .Cambio = oDoc.Cab.Cambio
+                .RegimeIva = oDoc.Cab.RegimeIva
+                .Terceiro = oDoc.Cab.Terceiro
+                .VossoNoDocumento = oDoc.Cab.VossoNoDocumento
+                .DescontoCabecalho = oDoc.Cab.DescontoCabecalho
+                .Vendedor = oDoc.Cab.Vendedor
+                .NumeroContribuinte = oDoc.Cab.NumeroContribuinte
+                .DataCarga = oDoc.Cab.DataCarga
+                .HoraCarga = oDoc.Cab.HoraCarga
+                .IVAIncluido = oDoc.Cab.IvaIncluido
+                .Matricula = oDoc.Cab.Matricula
+                .MatriculaReboque = oDoc.Cab.MatriculaReboque
+                .MeioDeTransporte = oDoc.Cab.MeioDeTransporte
+                .ModoExpedicao = oDoc.Cab.ModoExpedicao
+                .TipoPreco = oDoc.Cab.TipoPreco
+                .Processo = oDoc.Cab.Processo
+                .Origem = oDoc.Origem
+            End With
+
+        Catch ex As Exception
+            [oR].Tipo = Result.EnumResultType.Erro
+            [oR].Mensagem = "DocumentoComercial::CabecalhoFromApiToVelvovo Erro: " & ex.Message
+            If Not IsNothing(ex.InnerException) Then
+                [oR].Mensagem = [oR].Mensagem & vbNewLine & ex.InnerException.Message
+            End If
+        End Try
+
+        Return [oR]
+
+    End Function
+
+    ''' <summary>
     ''' Adds each eligible line with its batches and serial numbers.
     ''' </summary>
     Private Function LinhasFromVelvovoToApi(oDoc As Object, isidoc As VelvovoDocComercial) As Result
@@ -156,7 +213,7 @@ Partial Public Class DocumentoComercial
                     End If
 
                     If [oR].Tipo = Result.EnumResultType.Sucesso Then
-                        [oR] = NumerosSerieLinhaFromVelvovoToApi(oDoc, isidoc, il, iNumLinDocCom)
+                        [oR] = NumerosSerieLinhaFromIsiToApi(oDoc, isidoc, il, iNumLinDocCom)
                     End If
                 End If
 

@@ -8,6 +8,7 @@ Public Class IsiLoteLinha
     Property NumeroLinhaDocComercial As Integer
     Property QuantidadeMovimentada As Double
     Property VossoLote As String
+    Property Linha As Integer
 
     ''' <summary>
     ''' Text fields start as empty strings rather than Nothing, so callers can read or concatenate

@@ -7,6 +7,7 @@ Public Class IsiNumSerieLinha
     Property Artigo
     Property NumSerie
     Property NumeroLinhaDocComercial As Integer
+    Property LineUniqueid
 
     Public Sub New()
 

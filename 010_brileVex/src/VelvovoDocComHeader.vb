@@ -2,7 +2,7 @@
 ''' This is a mutable data holder with no logic. Most fields default to zero, False or an empty
 ''' string, so unset values are usually not Nothing.
 ''' </summary>
-Public Class VelvovoDocComHeader
+Public Class IsiDocComHeader
     Public Property ExternalId As String = String.Empty
     Public Property Alterado As Boolean = False
     Public Property Abatimentos As Double = 0

@@ -1,4 +1,4 @@
-Public Class VelvovoDocComLine
+Public Class IsiDocComLine
 
 
 
@@ -123,6 +123,13 @@ Public Class VelvovoDocComLine
   Public Property InvMensagem As String = String.Empty
 
   Public Property IdLinhaPicagem As Integer = 0
+
+  ''' <summary>
+  ''' Linha ties the line to its rows in IsiDocComercial.Lotes, UniqueID to its rows in NumerosSerie.
+  ''' </summary>
+  Public Property Linha As Integer = 0
+  Public Property UniqueID As String = Guid.NewGuid().ToString()
+  Public Property UseValoresDocOriginal As Boolean = False
 
   ''' <summary>
   ''' Returns a new line with every property value copied, so a converted or duplicated document can

@@ -118,7 +118,7 @@ CREATE TABLE DocGcLin (TpDocum NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT, Ano
   TpLinha SMALLINT, Artigo NVARCHAR(30), Descr NVARCHAR(100), Armazem NVARCHAR(10), Unidade NVARCHAR(5),
   Factor FLOAT, Quant FLOAT, QtdOrig FLOAT, PrUnit FLOAT, TxDesc FLOAT, Desconto NVARCHAR(20), Iva FLOAT,
   Valor FLOAT, CCusto NVARCHAR(10), Data DATETIME, MovStc SMALLINT, LinAnu SMALLINT, OrDoc NVARCHAR(5),
-  OrAno SMALLINT, OrSerie NVARCHAR(10), OrNum INT, OrLin SMALLINT, VlMovOri FLOAT, VlMovStk FLOAT,
+  OrAno SMALLINT, OrSerie NVARCHAR(10), OrNum INT, OrLin SMALLINT, VlMovOri FLOAT, VlMovStk FLOAT, Vendedor NVARCHAR(10),
   CONSTRAINT PK_DocGcLin PRIMARY KEY (TpDocum, Serie, NNumDoc, Ano, NumLinha));
 CREATE TABLE CLDOCGC (TipoDoc NVARCHAR(5), Serie NVARCHAR(10), NDoc INT, Ano SMALLINT, CL01 NVARCHAR(50),
   CL02 NVARCHAR(50), CL03 NVARCHAR(50), CL04 NVARCHAR(50), CL05 NVARCHAR(50), CL06 NVARCHAR(50),
@@ -390,26 +390,26 @@ INSERT INTO DocGcCab VALUES ('GTF', 'A', 1, 2026, '2026-12-10', 1, 'F002', 'S01'
 INSERT INTO DocGcCab VALUES ('DGF', 'A', 1, 2026, '2026-12-12', 1, 'F002', 'S01', 'EUR', '', '', '', 0, 1, 4, 2, 1, 0, 1, 0, 0);
 
 -- DocGcLin
-INSERT INTO DocGcLin VALUES ('FT', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 10, 10, 0.5, 0, '', 23, 5, '', '2026-10-05', -1, 0, '', 0, '', 0, 0, 5, 5);
-INSERT INTO DocGcLin VALUES ('FT', 'A', 1, 2026, 2, 1, 'A002', 'Porca M6', 'A1', 'UN', 1, 20, 20, 0.2, 0, '', 23, 4, '', '2026-10-05', -1, 0, '', 0, '', 0, 0, 4, 4);
-INSERT INTO DocGcLin VALUES ('FT', 'A', 2, 2026, 1, 1, 'A003', 'Tinta Branca 5L', 'A1', 'L', 1, 2, 2, 15, 0, '', 23, 30, '', '2026-11-12', -1, 0, '', 0, '', 0, 0, 30, 30);
-INSERT INTO DocGcLin VALUES ('FT', 'A', 2, 2026, 2, 1, 'A004', 'Berbequim 750W', 'A1', 'UN', 1, 1, 1, 89.9, 0, '', 23, 89.9, '', '2026-11-12', -1, 0, '', 0, '', 0, 0, 89.9, 89.9);
-INSERT INTO DocGcLin VALUES ('FT', 'A', 3, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 5, 5, 0.5, 0, '', 23, 2.5, '', '2026-11-30', 0, -1, '', 0, '', 0, 0, 2.5, 2.5);
-INSERT INTO DocGcLin VALUES ('FT', 'A', 1, 2025, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 30, 30, 0.5, 0, '', 23, 15, '', '2025-06-10', -1, 0, '', 0, '', 0, 0, 15, 15);
-INSERT INTO DocGcLin VALUES ('NC', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 2, 2, 0.5, 0, '', 23, 1, '', '2026-11-20', -1, 0, '', 0, '', 0, 0, 1, 1);
-INSERT INTO DocGcLin VALUES ('ENC', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 15, 15, 0.5, 0, '', 23, 7.5, '', '2026-12-01', 0, 0, '', 0, '', 0, 0, 7.5, 7.5);
-INSERT INTO DocGcLin VALUES ('DIN', 'A', 1, 2026, 1, 1, 'A007', 'Caneca Branca', 'A1', 'UN', 1, 5, 5, 1.5, 0, '', 23, 7.5, '', '2026-11-25', 0, 0, '', 0, '', 0, 0, 7.5, 7.5);
-INSERT INTO DocGcLin VALUES ('VFA', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 100, 100, 0.3, 0, '', 23, 30, '', '2026-09-15', -1, 0, '', 0, '', 0, 0, 30, 30);
-INSERT INTO DocGcLin VALUES ('VFA', 'A', 1, 2026, 2, 1, 'A002', 'Porca M6', 'A1', 'UN', 1, 200, 200, 0.1, 0, '', 23, 20, '', '2026-09-15', -1, 0, '', 0, '', 0, 0, 20, 20);
-INSERT INTO DocGcLin VALUES ('VFA', 'A', 1, 2026, 3, 1, 'A003', 'Tinta Branca 5L', 'A1', 'L', 1, 20, 20, 9.5, 0, '', 23, 190, '', '2026-09-15', -1, 0, '', 0, '', 0, 0, 190, 190);
-INSERT INTO DocGcLin VALUES ('VFA', 'A', 2, 2026, 1, 1, 'A003', 'Tinta Branca 5L', 'A2', 'L', 1, 10, 10, 9.5, 0, '', 23, 95, '', '2026-10-20', -1, 0, '', 0, '', 0, 0, 95, 95);
-INSERT INTO DocGcLin VALUES ('VFA', 'A', 2, 2026, 2, 1, 'A004', 'Berbequim 750W', 'A1', 'UN', 1, 2, 2, 60, 0, '', 23, 120, '', '2026-10-20', -1, 0, '', 0, '', 0, 0, 120, 120);
-INSERT INTO DocGcLin VALUES ('ORF', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 50, 50, 0.3, 0, '', 23, 15, '', '2026-12-02', 0, 0, '', 0, '', 0, 0, 15, 15);
-INSERT INTO DocGcLin VALUES ('ENF', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 50, 50, 0.3, 0, '', 23, 15, '', '2026-12-20', 0, 0, 'ORF', 2026, 'A', 1, 1, 15, 15);
-INSERT INTO DocGcLin VALUES ('GTF', 'A', 1, 2026, 1, 1, 'A005', 'Kit Montagem M6', 'A1', 'UN', 1, 2, 2, 2, 0, '', 23, 4, '', '2026-12-10', 0, 0, '', 0, '', 0, 0, 4, 4);
-INSERT INTO DocGcLin VALUES ('GTF', 'A', 1, 2026, 2, 4, '', 'Montagem e sublimação conforme pedido', '', '', 1, 0, 0, 0, 0, '', 0, 0, '', '2026-12-10', 0, 0, '', 0, '', 0, 0, 0, 0);
-INSERT INTO DocGcLin VALUES ('GTF', 'A', 1, 2026, 3, 1, 'A006', 'Caneca Sublimado', 'A1', 'UN', 1, 3, 3, 2.5, 0, '', 23, 7.5, '', '2026-12-10', 0, 0, '', 0, '', 0, 0, 7.5, 7.5);
-INSERT INTO DocGcLin VALUES ('DGF', 'A', 1, 2026, 1, 1, 'A005', 'Kit Montagem M6', 'F002', 'UN', 1, 1, 1, 2, 0, '', 23, 2, '', '2026-12-12', 0, 0, '', 0, '', 0, 0, 2, 2);
+INSERT INTO DocGcLin VALUES ('FT', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 10, 10, 0.5, 0, '', 23, 5, '', '2026-10-05', -1, 0, '', 0, '', 0, 0, 5, 5, '');
+INSERT INTO DocGcLin VALUES ('FT', 'A', 1, 2026, 2, 1, 'A002', 'Porca M6', 'A1', 'UN', 1, 20, 20, 0.2, 0, '', 23, 4, '', '2026-10-05', -1, 0, '', 0, '', 0, 0, 4, 4, '');
+INSERT INTO DocGcLin VALUES ('FT', 'A', 2, 2026, 1, 1, 'A003', 'Tinta Branca 5L', 'A1', 'L', 1, 2, 2, 15, 0, '', 23, 30, '', '2026-11-12', -1, 0, '', 0, '', 0, 0, 30, 30, '');
+INSERT INTO DocGcLin VALUES ('FT', 'A', 2, 2026, 2, 1, 'A004', 'Berbequim 750W', 'A1', 'UN', 1, 1, 1, 89.9, 0, '', 23, 89.9, '', '2026-11-12', -1, 0, '', 0, '', 0, 0, 89.9, 89.9, '');
+INSERT INTO DocGcLin VALUES ('FT', 'A', 3, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 5, 5, 0.5, 0, '', 23, 2.5, '', '2026-11-30', 0, -1, '', 0, '', 0, 0, 2.5, 2.5, '');
+INSERT INTO DocGcLin VALUES ('FT', 'A', 1, 2025, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 30, 30, 0.5, 0, '', 23, 15, '', '2025-06-10', -1, 0, '', 0, '', 0, 0, 15, 15, '');
+INSERT INTO DocGcLin VALUES ('NC', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 2, 2, 0.5, 0, '', 23, 1, '', '2026-11-20', -1, 0, '', 0, '', 0, 0, 1, 1, '');
+INSERT INTO DocGcLin VALUES ('ENC', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 15, 15, 0.5, 0, '', 23, 7.5, '', '2026-12-01', 0, 0, '', 0, '', 0, 0, 7.5, 7.5, '');
+INSERT INTO DocGcLin VALUES ('DIN', 'A', 1, 2026, 1, 1, 'A007', 'Caneca Branca', 'A1', 'UN', 1, 5, 5, 1.5, 0, '', 23, 7.5, '', '2026-11-25', 0, 0, '', 0, '', 0, 0, 7.5, 7.5, '');
+INSERT INTO DocGcLin VALUES ('VFA', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 100, 100, 0.3, 0, '', 23, 30, '', '2026-09-15', -1, 0, '', 0, '', 0, 0, 30, 30, '');
+INSERT INTO DocGcLin VALUES ('VFA', 'A', 1, 2026, 2, 1, 'A002', 'Porca M6', 'A1', 'UN', 1, 200, 200, 0.1, 0, '', 23, 20, '', '2026-09-15', -1, 0, '', 0, '', 0, 0, 20, 20, '');
+INSERT INTO DocGcLin VALUES ('VFA', 'A', 1, 2026, 3, 1, 'A003', 'Tinta Branca 5L', 'A1', 'L', 1, 20, 20, 9.5, 0, '', 23, 190, '', '2026-09-15', -1, 0, '', 0, '', 0, 0, 190, 190, '');
+INSERT INTO DocGcLin VALUES ('VFA', 'A', 2, 2026, 1, 1, 'A003', 'Tinta Branca 5L', 'A2', 'L', 1, 10, 10, 9.5, 0, '', 23, 95, '', '2026-10-20', -1, 0, '', 0, '', 0, 0, 95, 95, '');
+INSERT INTO DocGcLin VALUES ('VFA', 'A', 2, 2026, 2, 1, 'A004', 'Berbequim 750W', 'A1', 'UN', 1, 2, 2, 60, 0, '', 23, 120, '', '2026-10-20', -1, 0, '', 0, '', 0, 0, 120, 120, '');
+INSERT INTO DocGcLin VALUES ('ORF', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 50, 50, 0.3, 0, '', 23, 15, '', '2026-12-02', 0, 0, '', 0, '', 0, 0, 15, 15, '');
+INSERT INTO DocGcLin VALUES ('ENF', 'A', 1, 2026, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 50, 50, 0.3, 0, '', 23, 15, '', '2026-12-20', 0, 0, 'ORF', 2026, 'A', 1, 1, 15, 15, '');
+INSERT INTO DocGcLin VALUES ('GTF', 'A', 1, 2026, 1, 1, 'A005', 'Kit Montagem M6', 'A1', 'UN', 1, 2, 2, 2, 0, '', 23, 4, '', '2026-12-10', 0, 0, '', 0, '', 0, 0, 4, 4, '');
+INSERT INTO DocGcLin VALUES ('GTF', 'A', 1, 2026, 2, 4, '', 'Montagem e sublimação conforme pedido', '', '', 1, 0, 0, 0, 0, '', 0, 0, '', '2026-12-10', 0, 0, '', 0, '', 0, 0, 0, 0, '');
+INSERT INTO DocGcLin VALUES ('GTF', 'A', 1, 2026, 3, 1, 'A006', 'Caneca Sublimado', 'A1', 'UN', 1, 3, 3, 2.5, 0, '', 23, 7.5, '', '2026-12-10', 0, 0, '', 0, '', 0, 0, 7.5, 7.5, '');
+INSERT INTO DocGcLin VALUES ('DGF', 'A', 1, 2026, 1, 1, 'A005', 'Kit Montagem M6', 'F002', 'UN', 1, 1, 1, 2, 0, '', 23, 2, '', '2026-12-12', 0, 0, '', 0, '', 0, 0, 2, 2, '');
 
 -- CLDOCGC
 INSERT INTO CLDOCGC VALUES ('FT', 'A', 1, 2026, 'Obra 12', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '', '');

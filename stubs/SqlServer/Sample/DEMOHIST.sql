@@ -13,7 +13,7 @@ CREATE TABLE DocGcLin (TpDocum NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT, Ano
   TpLinha SMALLINT, Artigo NVARCHAR(30), Descr NVARCHAR(100), Armazem NVARCHAR(10), Unidade NVARCHAR(5),
   Factor FLOAT, Quant FLOAT, QtdOrig FLOAT, PrUnit FLOAT, TxDesc FLOAT, Desconto NVARCHAR(20), Iva FLOAT,
   Valor FLOAT, CCusto NVARCHAR(10), Data DATETIME, MovStc SMALLINT, LinAnu SMALLINT, OrDoc NVARCHAR(5),
-  OrAno SMALLINT, OrSerie NVARCHAR(10), OrNum INT, OrLin SMALLINT, VlMovOri FLOAT, VlMovStk FLOAT,
+  OrAno SMALLINT, OrSerie NVARCHAR(10), OrNum INT, OrLin SMALLINT, VlMovOri FLOAT, VlMovStk FLOAT, Vendedor NVARCHAR(10),
   CONSTRAINT PK_DocGcLin PRIMARY KEY (TpDocum, Serie, NNumDoc, Ano, NumLinha));
 
 -- DocGcCab
@@ -22,7 +22,7 @@ INSERT INTO DocGcCab VALUES ('FT', 'A', 9, 2024, '2024-11-15', 2, 'C002', 'S01',
 INSERT INTO DocGcCab VALUES ('VFA', 'A', 3, 2025, '2025-12-22', 1, 'F001', 'S01', 'EUR', '', 'FF 2025/310', '', 0, 1, 4, 1, 1, 1, 2, 0, 0);
 
 -- DocGcLin
-INSERT INTO DocGcLin VALUES ('FT', 'A', 5, 2025, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 40, 40, 0.48, 0, '', 23, 19.2, '', '2025-12-20', -1, 0, '', 0, '', 0, 0, 19.2, 19.2);
-INSERT INTO DocGcLin VALUES ('FT', 'A', 5, 2025, 2, 1, 'ANT-0001', 'Parafuso M6x20 (código antigo)', 'A1', 'UN', 1, 12, 12, 0.45, 0, '', 23, 5.4, '', '2025-12-20', -1, 0, '', 0, '', 0, 0, 5.4, 5.4);
-INSERT INTO DocGcLin VALUES ('FT', 'A', 9, 2024, 1, 1, 'A002', 'Porca M6', 'A1', 'UN', 1, 25, 25, 0.19, 0, '', 23, 4.75, '', '2024-11-15', -1, 0, '', 0, '', 0, 0, 4.75, 4.75);
-INSERT INTO DocGcLin VALUES ('VFA', 'A', 3, 2025, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 150, 150, 0.28, 0, '', 23, 42, '', '2025-12-22', -1, 0, '', 0, '', 0, 0, 42, 42);
+INSERT INTO DocGcLin VALUES ('FT', 'A', 5, 2025, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 40, 40, 0.48, 0, '', 23, 19.2, '', '2025-12-20', -1, 0, '', 0, '', 0, 0, 19.2, 19.2, '');
+INSERT INTO DocGcLin VALUES ('FT', 'A', 5, 2025, 2, 1, 'ANT-0001', 'Parafuso M6x20 (código antigo)', 'A1', 'UN', 1, 12, 12, 0.45, 0, '', 23, 5.4, '', '2025-12-20', -1, 0, '', 0, '', 0, 0, 5.4, 5.4, '');
+INSERT INTO DocGcLin VALUES ('FT', 'A', 9, 2024, 1, 1, 'A002', 'Porca M6', 'A1', 'UN', 1, 25, 25, 0.19, 0, '', 23, 4.75, '', '2024-11-15', -1, 0, '', 0, '', 0, 0, 4.75, 4.75, '');
+INSERT INTO DocGcLin VALUES ('VFA', 'A', 3, 2025, 1, 1, 'A001', 'Parafuso M6x20', 'A1', 'UN', 1, 150, 150, 0.28, 0, '', 23, 42, '', '2025-12-22', -1, 0, '', 0, '', 0, 0, 42, 42, '');
