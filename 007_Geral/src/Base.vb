@@ -165,6 +165,7 @@ Public Class Base
     Public Function Ligacaodados_Criar(ByVal sFicheiroIni As String) As Boolean
         Dim ficheiroSQL As New frmSql
         ficheiroSQL.ShowDialog()
+        If ficheiroSQL.Saida = -1 Then Return False
 
 
         'Guardar dados no ficheiro
@@ -201,7 +202,8 @@ Public Class Base
                                                ByRef SqlServer As String, _
                                                ByRef SqlUser As String, _
                                                ByRef sqlPassword As String, _
-                                               ByRef sqlDatabase As String) As Boolean
+                                               ByRef sqlDatabase As String, _
+                                               Optional ByVal sPercursoIni As String = "") As Boolean
 
         Dim sServidor As String = String.Empty
         Dim sUtilizador As String = String.Empty
@@ -209,6 +211,7 @@ Public Class Base
         Dim sBaseDados As String = String.Empty
         Dim sPasswordEncriptada As String = String.Empty
         Dim iniSql As New ini
+        iniSql.FicheiroIni = sPercursoIni
 
         'Ler Ficheiro SQL
         sServidor = iniSql.Ler("SQL", "Servidor")

@@ -168,6 +168,7 @@ Public Class Mail
             If sPara.Trim > "" Then oMail.To.Add(sPara.ToString)
             If sCC.Trim > "" Then oMail.CC.Add(sCC.ToString)
             If sBcc.Trim > "" Then oMail.Bcc.Add(sBcc.ToString)
+            If sEmail_Bcc.Trim > "" Then oMail.Bcc.Add(sEmail_Bcc.ToString)
             'assunto
             oMail.Subject = sAssunto.ToString
             'corpo do email
@@ -246,6 +247,7 @@ Public Class Mail
             If sPara.Trim > "" Then oMail.To.Add(sPara.ToString)
             If sCC.Trim > "" Then oMail.CC.Add(sCC.ToString)
             If sBcc.Trim > "" Then oMail.Bcc.Add(sBcc.ToString)
+            If sEmail_Bcc.Trim > "" Then oMail.Bcc.Add(sEmail_Bcc.ToString)
             'assunto
             oMail.Subject = sAssunto.ToString
             'corpo do email

@@ -370,7 +370,7 @@ Public Class FrmImportar
                         If sDocStatus = "A" Then
                             ' Stops reading lines for an annulled document. If this element comes
                             ' before the Line elements, no lines are collected and the document
-                            ' falls into the iContador = 0 branch, where it is logged.
+                            ' falls into the iContador = 0 branch, where it is skipped without a log entry.
                             Exit For
                         End If
 
@@ -438,9 +438,9 @@ Public Class FrmImportar
 
                     sMsg = "Existem problemas de stock nos Artigos relativo ao Doc. " & sDoc & vbNewLine
 
-                    ' Any shortfall on any line skips the whole document; nothing is created for
-                    ' it.
-                    TestaStock(sArtigos, sArm, dQtd, bErro, sMsg)
+                    ' For an invoice (a consumption), any shortfall on any line skips the whole
+                    ' document; nothing is created for it. A credit note is an entry: no stock test.
+                    If nTipo = 1 Then TestaStock(sArtigos, sArm, dQtd, bErro, sMsg)
                     If bErro Then
                         oLogErros.Write(sMsg)
                         bErros = True
@@ -458,9 +458,9 @@ Public Class FrmImportar
                             Label4.Text = sDoc
                         End If
                     End If
-                Else
-                    ' Reached both when no line was kept and when the loop stopped early, so
-                    ' sMensagemErro can be empty here.
+                ElseIf sDocStatus <> "A" Then
+                    ' Reached when no line was kept (sMensagemErro can be empty here); an annulled
+                    ' document is left out.
                     sMsg = "Existem problemas nos Artigos relativo ao Doc. " & sDoc & vbNewLine & sMensagemErro
                     oLogErros.Write(sMsg)
                     bErros = True
