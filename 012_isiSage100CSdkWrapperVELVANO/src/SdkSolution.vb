@@ -131,8 +131,7 @@ Public Class SdkSolution
     ' --+-----------------------------------------------------------------------------------------------------
     Public Function AppOnGuiaTransporteFornecedor(pIn As SdkInGuiaTransporteFornecedor) As SdkOutGuiaTransporteFornecedor
 
-        ' Pure delegation: errors come back inside the result object, not as a COM exception,
-        ' whenever the connector assigned a result.
+        ' Pure delegation: errors come back inside the result object, not as a COM exception.
         AppOnGuiaTransporteFornecedor = mCWConn.AppOnGuiaTransporteFornecedor(pIn)
 
     End Function

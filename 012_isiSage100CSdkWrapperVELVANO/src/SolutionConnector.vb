@@ -72,7 +72,7 @@ Friend Class SolutionConnector
     ''' <returns></returns>
     Friend Function AppOnGuiaTransporteFornecedor(pIn As SdkInGuiaTransporteFornecedor) As SdkOutGuiaTransporteFornecedor
 
-        Dim Result As SdkOutGuiaTransporteFornecedor = Nothing
+        Dim Result As New SdkOutGuiaTransporteFornecedor
 
         ' The check for the link table runs on every call and before the Put or Delete, so
         ' isi_DOCSCRIADOS is in place before either operation runs.
@@ -132,7 +132,7 @@ Friend Class SolutionConnector
     ''' </summary>
     Friend Function AppOnDevolucaoGuiaTransporteFornecedor(pIn As SdkInDevGuiaTransporteFornecedor) As SdkOutDevGuiaTransporteFornecedor
 
-        Dim Result As SdkOutDevGuiaTransporteFornecedor = Nothing
+        Dim Result As New SdkOutDevGuiaTransporteFornecedor
 
         Try
 

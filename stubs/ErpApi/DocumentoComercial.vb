@@ -465,6 +465,7 @@ Public Class DocumentoComercial
             Executar(cn, tr, "DELETE FROM " & sTabela & " WHERE TPDOCUM=@p0 AND SERIE=@p1 AND NNUMDOC=@p2 AND ANO=@p3", Cab.TipoDocumento, Cab.Serie, Cab.NossoNoDocumento, Cab.Ano)
         Next
         Executar(cn, tr, "DELETE FROM DOCGCCAB WHERE TPDOC=@p0 AND SERIE=@p1 AND NNUMDOC=@p2 AND ANO=@p3", Cab.TipoDocumento, Cab.Serie, Cab.NossoNoDocumento, Cab.Ano)
+        If Colunas(cn, tr, "MOVCTB").Count > 0 Then Executar(cn, tr, "DELETE FROM MOVCTB WHERE TPDOC=@p0 AND SERIE=@p1 AND NUMDOC=@p2 AND ANO=@p3", Cab.TipoDocumento, Cab.Serie, Cab.NossoNoDocumento, Cab.Ano)
     End Sub
 
     ''' <summary>
