@@ -62,7 +62,7 @@ Public Class Programa
         Dim oBase As New Geral.Base
         oBase.Directoria_Criar(sCasa & "\Lorveno")
         If Not IO.Directory.Exists(sCasa & "\LORVENO") Then
-            Process.Start("ln", "-s Lorveno """ & IO.Path.Combine(sCasa, "LORVENO") & """").WaitForExit()
+            Process.Start("ln", "-sfn Lorveno """ & IO.Path.Combine(sCasa, "LORVENO") & """").WaitForExit()
         End If
         IO.File.Delete(FicheiroIni)
 
