@@ -172,7 +172,10 @@ Partial Public Class FrmImportar
         Base2 = Nothing
     End Sub
 
-    Private Function ApiInicializar() As evbeVia.Result
+    ''' <summary>
+    ''' sEmpresa, when given, replaces the INI company: edition D's choice of database (cb_BD).
+    ''' </summary>
+    Private Function ApiInicializar(Optional ByVal sEmpresa As String = "") As evbeVia.Result
         Dim R As evbeVia.Result = Nothing
 
         'UTILIZA API SEMPRE
@@ -199,6 +202,7 @@ Partial Public Class FrmImportar
             sPass = .Password
         End With
         objSage = Nothing
+        If sEmpresa > "" Then sComp = sEmpresa
 
         'VER SE A APLICAÇÃO ESTA A SER UTILIZADA - INISIALIZAR A API
         If IsNothing(mApiXGCO) Then
@@ -221,6 +225,34 @@ Partial Public Class FrmImportar
         Return R
     End Function
 
+    Public Sub Licenciamento()
+        Dim Dias As Long
+
+        Dim mylicenca As New Geral.Licenca
+        mylicenca.Aplicacao = iNumeroAplicacao
+        mylicenca.VersaoApp = My.Application.Info.Version.ToString
+
+        If Not mylicenca.VerificaLicenca Then
+            MsgBox(mylicenca.Mensagem, MsgBoxStyle.Critical, "Importar Doc 100c")
+            myQueroSair = True
+            Me.Close()
+            End
+        End If
+
+        mylicenca.Info()
+
+        'licença
+        Dias = DateDiff("d", Now, mylicenca.DataValidade)
+        If Dias <= 15 Then
+            MsgBox("Faltam " & Dias & " dias para terminar a licença!", MsgBoxStyle.Information, "Importar Doc 100c")
+        End If
+
+        sLicenciamento = mylicenca.Cliente
+        ' The edition (A to E) comes with the licence.
+        sVersaoAPP = mylicenca.Versao
+
+    End Sub
+
 #Region "Botões"
 
     Private Sub FrmImportar_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
@@ -241,6 +273,82 @@ Partial Public Class FrmImportar
         ' Resets the form for a new file without closing it.
         Limpar()
 
+    End Sub
+
+    Private Sub Bt_Param_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bt_Param.Click
+        Dim F As New FrmParametros
+        F.inVersao = sVersaoAPP
+        F.ShowDialog()
+
+        ' Only a save re-reads the parameters of the edition and clears the loaded file.
+        If F.inGrava Then
+            Select Case sVersaoAPP
+                Case "A"
+                    LerParametros_VA()
+                Case "B"
+                    LerParametros_VB()
+                Case "C"
+                    LerParametros_VC()
+                Case "D"
+                    LerParametros_VD()
+                Case "E"
+                    LerParametros_VE()
+            End Select
+            Limpar()
+        End If
+        F = Nothing
+    End Sub
+
+    Private Sub Bt_Excel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bt_Excel.Click
+        Dim sNomeFicheiro As String = OpenFile_Excel()
+
+        ' A cancelled dialog returns Nothing, so nothing is exported.
+        If sNomeFicheiro <> "" Then
+            ' A name without .xls or .xlsx gets .xlsx.
+            If UCase(IO.Path.GetExtension(sNomeFicheiro)) <> ".XLS" And UCase(IO.Path.GetExtension(sNomeFicheiro)) <> ".XLSX" Then
+                sNomeFicheiro = sNomeFicheiro & ".xlsx"
+            End If
+            Try
+                ' The visible columns and the records that pass the filter, as shown.
+                Dim ExcelConverter As New Syncfusion.GroupingGridExcelConverter.GridGroupingExcelConverterControl
+                ExcelConverter.ExportStyle = True
+                ExcelConverter.ExportToExcel(Grid, sNomeFicheiro, New Syncfusion.GroupingGridExcelConverter.ExcelExportingOptions)
+                MsgBox("Ficheiro exportado: " & sNomeFicheiro, MsgBoxStyle.Information, "Importar Doc 100c")
+            Catch ex As Exception
+                MsgBox(ex.Message, MsgBoxStyle.Critical, "Importar Doc 100c")
+            End Try
+        End If
+    End Sub
+
+    Private Sub cb_Doc_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_Doc.SelectedIndexChanged
+        ' Combo index n is sDocs(n + 1), slot 0 being empty.
+        If cb_Doc.SelectedIndex >= 0 Then
+            sTpDoc = sDocs(cb_Doc.SelectedIndex + 1)
+            sSerie = sSeries(cb_Doc.SelectedIndex + 1)
+        End If
+    End Sub
+
+    Private Sub cb_BD_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cb_BD.SelectedIndexChanged
+        'ESCOLHA DA BASE DE DADOS (VERSAO D): A LIGAÇÃO SQL E A API PASSAM PARA A BASE ESCOLHIDA
+        If cb_BD.SelectedIndex < 0 Then Exit Sub
+
+        Dim csb As New SqlClient.SqlConnectionStringBuilder(mySession.ConnectionString)
+        csb.InitialCatalog = cb_BD.Text
+        mySession.ConnectionString = csb.ConnectionString
+        mySession.NomeBaseDados = cb_BD.Text
+
+        If Not IsNothing(mApiXGCO) Then ApiFinalizar()
+        mApiXGCO = Nothing
+        Dim rApi As evbeVia.Result = ApiInicializar(cb_BD.Text)
+        If rApi.Tipo <> evbeVia.Result.EnumResultType.Sucesso Then
+            MsgBox(rApi.Mensagem.ToString, MsgBoxStyle.Critical, "Importar Doc 100c")
+        End If
+
+        Dim tblEmp As DataTable = oDados.LerEmpresa()
+        If tblEmp.Rows.Count > 0 Then Label3.Text = CStr(tblEmp.Rows(0).Item("Nome"))
+
+        ' A file checked against the previous database has to be loaded again.
+        Limpar()
     End Sub
 
 #End Region 'Fim dos botões
@@ -617,9 +725,46 @@ Partial Public Class FrmImportar
         excelEngine.Dispose()
     End Sub
 
+    ''' <summary>
+    ''' Reads a ";" separated file (fields may be quoted) into a table of text columns. With
+    ''' bCabecalho the first line names the columns; a blank or repeated name becomes ColunaN.
+    ''' </summary>
+    Public Function CSVParaDataTable(ByVal sFicheiro As String, ByVal bCabecalho As Boolean) As DataTable
+        Dim dt As New DataTable
+        Dim aCampos() As String
+
+        Using oLeitor As New Microsoft.VisualBasic.FileIO.TextFieldParser(sFicheiro, System.Text.Encoding.UTF8)
+            oLeitor.TextFieldType = FileIO.FieldType.Delimited
+            oLeitor.SetDelimiters(";")
+            oLeitor.HasFieldsEnclosedInQuotes = True
+
+            While Not oLeitor.EndOfData
+                aCampos = oLeitor.ReadFields()
+
+                ' Columns are added as the widest line needs them.
+                For i As Integer = dt.Columns.Count To UBound(aCampos)
+                    Dim sNome As String = "Coluna" & i
+                    If bCabecalho And dt.Rows.Count = 0 Then
+                        If Trim(aCampos(i)) > "" And Not dt.Columns.Contains(Trim(aCampos(i))) Then sNome = Trim(aCampos(i))
+                    End If
+                    dt.Columns.Add(sNome, System.Type.GetType("System.String"))
+                Next
+
+                If bCabecalho Then
+                    bCabecalho = False
+                Else
+                    dt.Rows.Add(aCampos)
+                End If
+            End While
+        End Using
+
+        Return dt
+    End Function
+
     Public Sub CarregaGrelha()
         'Atualizo a grelha com os dados do ficheiro importado
         Grid.Visible = True
+        Bt_Excel.Visible = True
         Dim sVersao As String = sVersaoAPP
 
         ' CODIGO EXCEL/SQL TEXTO PARA IMPORTAR DOCUMENTOS

@@ -274,6 +274,24 @@ Partial Public Class FrmImportar
 
     End Sub
 
+    ''' <summary>
+    ''' True when the NIF is one of the suppliers to leave out (INI key Fornec, comma separated,
+    ''' read into sNIF by LerParametros_VD).
+    ''' </summary>
+    Function VerificaExclusao(ByVal oNIF As Object) As Boolean
+        Dim sNifLinha As String = Trim(TransformaEmString(oNIF))
+
+        VerificaExclusao = False
+        If sNIF Is Nothing Then Exit Function
+
+        For i As Short = 0 To UBound(sNIF)
+            If Trim(sNIF(i)) > "" And Trim(sNIF(i)) = sNifLinha Then
+                VerificaExclusao = True
+                Exit For
+            End If
+        Next
+    End Function
+
 #End Region
 
 #Region "cria tabela excel"
@@ -562,10 +580,10 @@ Partial Public Class FrmImportar
             If lNumdoc > 0 Then
 
                 'Medidas
-                GravaMedidas(sTpDoc, "0", lNumdoc, aArtigo, aComp, aLarg, aProf, aNrDim)
+                GravaMedidas(sTpDoc, sSerie, lNumdoc, aArtigo, aComp, aLarg, aProf, aNrDim)
 
                 'Extensão RAL
-                GravaExtensaoRAL(sTpDoc, "0", lNumdoc, aRals, aNrDim)
+                GravaExtensaoRAL(sTpDoc, sSerie, lNumdoc, aRals, aNrDim)
 
                 MsgBox("Operação concluída!" & vbNewLine & "Foi gerado o documento " & sTpDoc & "/" & sSerie & "/" & lNumdoc, vbInformation + vbOKOnly, "Importar Doc 100c")
 
@@ -579,8 +597,525 @@ Partial Public Class FrmImportar
 
     End Sub
 
+    ''' <summary>
+    ''' Writes the measures of each line of the document (VlMedida), keyed by the line numbers
+    ''' CriaDOC returned. The document's year is that of its date (dtp_PrData).
+    ''' </summary>
+    Sub GravaMedidas(ByVal sTpDocumento As String, ByVal sSerieDoc As String, ByVal lNumdoc As Long, ByVal aArtigo() As String,
+                     ByVal aComp() As Decimal, ByVal aLarg() As Decimal, ByVal aProf() As Decimal, ByVal aNrDim() As Short)
 
+        Dim iAno As Short = CShort(Year(dtp_PrData.Value))
+        Dim dt As DataTable
+        Dim dr As DataRow
 
+        Try
+            For i As Short = 1 To UBound(aArtigo)
+                If aArtigo(i) > "" Then
+                    dt = oDados.LerValorMedida(iAno, sTpDocumento, sSerieDoc, lNumdoc, aNrDim(i))
+                    If dt.Rows.Count > 0 Then
+                        dr = dt.Rows(0)
+                    Else
+                        dr = dt.NewRow
+                        dr("Ano") = iAno
+                        dr("TpDoc") = sTpDocumento
+                        dr("Serie") = sSerieDoc
+                        dr("NumDoc") = lNumdoc
+                        dr("Linha") = aNrDim(i)
+                        dt.Rows.Add(dr)
+                    End If
+                    dr("Comp") = aComp(i)
+                    dr("Larg") = aLarg(i)
+                    dr("Prof") = aProf(i)
+
+                    oDados.GravaValorMedida(dt, iAno, sTpDocumento, sSerieDoc, lNumdoc, aNrDim(i))
+                End If
+            Next
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Importar Doc 100c")
+        End Try
+
+    End Sub
+
+    ''' <summary>
+    ''' Writes the RAL of each line that has one to the sales line extension (U_ISI_VNDLIN).
+    ''' </summary>
+    Sub GravaExtensaoRAL(ByVal sTpDocumento As String, ByVal sSerieDoc As String, ByVal lNumdoc As Long, ByVal aRals() As String, ByVal aNrDim() As Short)
+
+        Dim iAno As Short = CShort(Year(dtp_PrData.Value))
+        Dim dt As DataTable
+        Dim dr As DataRow
+
+        Try
+            For i As Short = 1 To UBound(aRals)
+                If aRals(i) > "" Then
+                    dt = oDados.LerExtensaoRAL(iAno, sTpDocumento, sSerieDoc, lNumdoc, aNrDim(i))
+                    If dt.Rows.Count > 0 Then
+                        dr = dt.Rows(0)
+                    Else
+                        dr = dt.NewRow
+                        dr("Ano") = iAno
+                        dr("TpDocum") = sTpDocumento
+                        dr("Serie") = sSerieDoc
+                        dr("NNumDoc") = lNumdoc
+                        dr("NumLinha") = aNrDim(i)
+                        dt.Rows.Add(dr)
+                    End If
+                    dr("RAL") = aRals(i)
+
+                    oDados.GravaExtensaoRAL(dt, iAno, sTpDocumento, sSerieDoc, lNumdoc, aNrDim(i))
+                End If
+            Next
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "Importar Doc 100c")
+        End Try
+
+    End Sub
+
+#End Region
+
+#Region "Grava VB"
+
+    ''' <summary>
+    ''' One supplier document per grid row (type chosen in cb_Doc), with the descriptor as its line;
+    ''' then the budget heading, cost centre and costing on every line of its accounting entry.
+    ''' Rows with anomalies are not written. The result of each row is shown in the final grid.
+    ''' </summary>
+    Sub Grava_VB()
+
+        Dim oLinha As Record
+        Dim lNumdoc As Long
+        Dim sData As String
+        Dim sMensagem As String
+        Dim dtCTB As DataTable
+        Dim drFinal As DataRow
+
+        Dim aArtigo(1) As String
+        Dim aDescr(1) As String
+        Dim aQtd(1) As Decimal
+        Dim aPreco(1) As Decimal
+        Dim aArm(1) As String
+        Dim aMarc(1) As Short
+        Dim aDim(1) As Decimal
+        Dim aLote(1) As String
+        Dim aNrDim(0) As Short
+
+        CriaExcelFinal_VB()
+
+        For i As Short = 0 To CShort(Grid.Table.Records.Count - 1)
+
+            oLinha = Grid.Table.Records(i)
+
+            If oLinha.GetValue("Existe") <> "0" Then
+                sMensagem = oLinha.GetValue("Erro").ToString
+            Else
+                aArtigo(1) = oLinha.GetValue("Descritor").ToString
+                aDescr(1) = oLinha.GetValue("NomeDescr").ToString
+                aQtd(1) = 1
+                aPreco(1) = CType(oLinha.GetValue("PrUnit"), Decimal)
+                aArm(1) = sArmazem
+                aMarc(1) = 1
+                aDim(1) = 0
+                aLote(1) = "0"
+
+                sData = CDate(oLinha.GetValue("Data")).ToString("dd-MM-yyyy")
+
+                lNumdoc = 0
+                CriaDOC("E", 1, oLinha.GetValue("Forn").ToString, sSetor, sTpDoc, sSerie, lNumdoc, aArtigo, aDescr, aQtd, aPreco, aArm, aMarc, aDim, aLote, "", oLinha.GetValue("VNumero").ToString, aNrDim, "", 1, sData, oLinha.GetValue("RgIva").ToString)
+
+                If lNumdoc > 0 Then
+                    'Contabilidade: Rubrica, Centro de Custo e Custeio
+                    dtCTB = oDados.LerMovCTB(CShort(Year(CDate(sData))), sTpDoc, sSerie, lNumdoc)
+                    For Each drCTB As DataRow In dtCTB.Rows
+                        oDados.AtualizaCTB_RU_CC_CU(CShort(Year(CDate(sData))), sTpDoc, sSerie, lNumdoc, CShort(drCTB("NumLinha")), oLinha.GetValue("RubOrc").ToString, oLinha.GetValue("CCusto").ToString, oLinha.GetValue("Custeio").ToString)
+                    Next
+                    sMensagem = "Foi gerado o documento " & sTpDoc & "/" & sSerie & "/" & lNumdoc
+                Else
+                    sMensagem = "Documento não gerado!"
+                End If
+            End If
+
+            drFinal = myExcelFinal.NewRow
+            drFinal("DocOriginal") = oLinha.GetValue("Forn").ToString & " " & oLinha.GetValue("VNumero").ToString
+            drFinal("Mensagem") = sMensagem
+            myExcelFinal.Rows.Add(drFinal)
+
+        Next
+
+        ActGrelhaFinal_VB()
+        BtConf.Enabled = False
+
+    End Sub
+
+#End Region
+
+#Region "Grava VC"
+
+    ''' <summary>
+    ''' One document per third party (the rows come sorted by Entidade and Terceiro): a client's
+    ''' with the first document type (exit), a supplier's with the second (entry). Articles marked
+    ''' missing (Existe 2) are first created from the default article; rows without an article
+    ''' become comment lines.
+    ''' </summary>
+    Sub Grava_VC()
+
+        Dim oLinha As Record
+        Dim iNrLn As Short = 0
+        Dim lNumdoc As Long
+        Dim sChave As String = ""
+        Dim sEntidade As String = ""
+        Dim sTerceiro As String = ""
+        Dim sProcesso As String = ""
+
+        Dim aArtigo(0) As String
+        Dim aDescr(0) As String
+        Dim aQtd(0) As Decimal
+        Dim aPreco(0) As Decimal
+        Dim aArm(0) As String
+        Dim aMarc(0) As Short
+        Dim aDim(0) As Decimal
+        Dim aLote(0) As String
+        Dim aNrDim(0) As Short
+
+        For i As Short = 0 To CShort(Grid.Table.Records.Count)
+
+            If i < Grid.Table.Records.Count Then
+                oLinha = Grid.Table.Records(i)
+            Else
+                oLinha = Nothing
+            End If
+
+            ' A new third party (or the end) writes the lines gathered so far.
+            If iNrLn > 0 And (oLinha Is Nothing OrElse oLinha.GetValue("Entidade") & "|" & oLinha.GetValue("Terceiro") <> sChave) Then
+                lNumdoc = 0
+                If sEntidade = "C" Then
+                    CriaDOC("S", 2, sTerceiro, sSetor, sDocs(1), sSeries(1), lNumdoc, aArtigo, aDescr, aQtd, aPreco, aArm, aMarc, aDim, aLote, sProcesso, "", aNrDim, "", 1)
+                Else
+                    CriaDOC("E", 1, sTerceiro, sSetor, sDocs(2), sSeries(2), lNumdoc, aArtigo, aDescr, aQtd, aPreco, aArm, aMarc, aDim, aLote, sProcesso, "", aNrDim, "", 1)
+                End If
+                iNrLn = 0
+                sProcesso = ""
+            End If
+
+            If oLinha Is Nothing Then Exit For
+
+            sEntidade = oLinha.GetValue("Entidade").ToString
+            sTerceiro = oLinha.GetValue("Terceiro").ToString
+            sChave = sEntidade & "|" & sTerceiro
+            If sProcesso = "" Then sProcesso = oLinha.GetValue("Processo").ToString
+
+            'Artigo novo
+            If oLinha.GetValue("Existe") = "2" Then
+                If oDados.LerArtigo(oLinha.GetValue("Artigo").ToString).Rows.Count = 0 Then
+                    CriaArtigo(oLinha.GetValue("Artigo").ToString, oLinha.GetValue("NomeArtigo").ToString, oLinha.GetValue("Unidade").ToString)
+                End If
+            End If
+
+            iNrLn = CShort(iNrLn + 1)
+            ReDim Preserve aArtigo(iNrLn)
+            ReDim Preserve aDescr(iNrLn)
+            ReDim Preserve aQtd(iNrLn)
+            ReDim Preserve aPreco(iNrLn)
+            ReDim Preserve aArm(iNrLn)
+            ReDim Preserve aMarc(iNrLn)
+            ReDim Preserve aDim(iNrLn)
+            ReDim Preserve aLote(iNrLn)
+
+            aArtigo(iNrLn) = oLinha.GetValue("Artigo").ToString
+            aDescr(iNrLn) = oLinha.GetValue("NomeArtigo").ToString
+            aQtd(iNrLn) = CType(oLinha.GetValue("Quant"), Decimal)
+            aPreco(iNrLn) = CType(oLinha.GetValue("PrUnit"), Decimal)
+            aArm(iNrLn) = sArmazem
+            ' 1 = artigo, 2 = comentário
+            aMarc(iNrLn) = IIf(aArtigo(iNrLn) = "", 2, 1)
+            aDim(iNrLn) = 0
+            aLote(iNrLn) = "0"
+
+        Next
+
+    End Sub
+
+    ''' <summary>
+    ''' Creates an article as a copy of the default article (sArtDef) with its own code, name,
+    ''' unit and the next number.
+    ''' </summary>
+    Function CriaArtigo(ByVal sCodigo As String, ByVal sNome As String, ByVal sUnidade As String) As Boolean
+
+        Dim dtDef As DataTable = oDados.LerArtigo(sArtDef)
+        Dim dtNovo As DataTable = oDados.LerArtigo(sCodigo)
+        Dim dtNumero As DataTable = oDados.PrxNumeroArtigo()
+        Dim drNovo As DataRow = dtNovo.NewRow
+
+        drNovo.ItemArray = dtDef.Rows(0).ItemArray
+        drNovo("Codigo") = sCodigo
+        drNovo("Nome") = Mid(sNome, 1, 80)
+        drNovo("Numero") = IIf(IsDBNull(dtNumero.Rows(0)("Numero")), 0, dtNumero.Rows(0)("Numero")) + 1
+        If sUnidade > "" Then drNovo("UnBase") = sUnidade
+        dtNovo.Rows.Add(drNovo)
+
+        Return oDados.GravarArtigo(dtNovo, sCodigo)
+
+    End Function
+
+#End Region
+
+#Region "Grava VD"
+
+    ''' <summary>
+    ''' One supplier document per register row: FACTURA with the first document type, any other
+    ''' with the second, the descriptor (sArtDef) as its line at the row's VAT rate. The documents
+    ''' come already settled: JaLiq set and no pending amount. Rows already imported (Existe 2) are
+    ''' skipped.
+    ''' </summary>
+    Sub Grava_VD()
+
+        Dim oLinha As Record
+        Dim lNumdoc As Long
+        Dim sData As String
+        Dim sTpDocumento, sSerieDoc As String
+        Dim sGerados As String = ""
+
+        Dim aArtigo(1) As String
+        Dim aDescr(1) As String
+        Dim aQtd(1) As Decimal
+        Dim aPreco(1) As Decimal
+        Dim aArm(1) As String
+        Dim aMarc(1) As Short
+        Dim aDim(1) As Decimal
+        Dim aLote(1) As String
+        Dim aNrDim(0) As Short
+        Dim aTaxaIva(1) As Decimal
+
+        Dim dtDescr As DataTable = oDados.LerArtigo(sArtDef)
+
+        For i As Short = 0 To CShort(Grid.Table.Records.Count - 1)
+
+            oLinha = Grid.Table.Records(i)
+
+            If oLinha.GetValue("Existe") = "0" Then
+
+                If UCase(oLinha.GetValue("Doc").ToString) = "FACTURA" Then
+                    sTpDocumento = sDocs(1)
+                    sSerieDoc = sSeries(1)
+                Else
+                    sTpDocumento = sDocs(2)
+                    sSerieDoc = sSeries(2)
+                End If
+
+                aArtigo(1) = sArtDef
+                aDescr(1) = dtDescr.Rows(0)("Nome").ToString
+                aQtd(1) = 1
+                aPreco(1) = CType(oLinha.GetValue("Incidencia"), Decimal)
+                aTaxaIva(1) = CType(oLinha.GetValue("TxIva"), Decimal)
+                aArm(1) = sArmazem
+                aMarc(1) = 1
+                aDim(1) = 0
+                aLote(1) = "0"
+
+                sData = CDate(oLinha.GetValue("Data")).ToString("dd-MM-yyyy")
+
+                lNumdoc = 0
+                CriaDOC("E", 1, oLinha.GetValue("Fornec").ToString, sSetor, sTpDocumento, sSerieDoc, lNumdoc, aArtigo, aDescr, aQtd, aPreco, aArm, aMarc, aDim, aLote, "", oLinha.GetValue("VNumero").ToString, aNrDim, "", 1, sData, "", aTaxaIva)
+
+                If lNumdoc > 0 Then
+                    oDados.AtualizaJaliq(CShort(Year(CDate(sData))), sTpDocumento, sSerieDoc, lNumdoc)
+                    oDados.AnulaPendente(CShort(Year(CDate(sData))), sTpDocumento, sSerieDoc, lNumdoc)
+                    sGerados = sGerados & sTpDocumento & "/" & sSerieDoc & "/" & lNumdoc & vbNewLine
+                End If
+
+            End If
+
+        Next
+
+        MsgBox("Foram gerados os seguintes documentos:" & vbNewLine & sGerados, vbInformation + vbOKOnly, "Importar Doc 100c")
+        BtConf.Enabled = False
+
+    End Sub
+
+#End Region
+
+#Region "Grava VE"
+
+    ''' <summary>
+    ''' One transfer document: each article leaves the origin warehouse (a line with the quantity
+    ''' negative) and enters the destination (a line with it positive), at its unit cost.
+    ''' </summary>
+    Sub Grava_VE()
+
+        Dim oLinha As Record
+        Dim iNrLn As Short = 0
+        Dim lNumdoc As Long
+
+        Dim aArtigo(0) As String
+        Dim aDescr(0) As String
+        Dim aQtd(0) As Decimal
+        Dim aPreco(0) As Decimal
+        Dim aArm(0) As String
+        Dim aMarc(0) As Short
+        Dim aDim(0) As Decimal
+        Dim aLote(0) As String
+        Dim aNrDim(0) As Short
+
+        For i As Short = 0 To CShort(Grid.Table.Records.Count - 1)
+
+            oLinha = Grid.Table.Records(i)
+
+            For Each sArm As String In {sArm_Or_E, sArm_Ds_E}
+                iNrLn = CShort(iNrLn + 1)
+                ReDim Preserve aArtigo(iNrLn)
+                ReDim Preserve aDescr(iNrLn)
+                ReDim Preserve aQtd(iNrLn)
+                ReDim Preserve aPreco(iNrLn)
+                ReDim Preserve aArm(iNrLn)
+                ReDim Preserve aMarc(iNrLn)
+                ReDim Preserve aDim(iNrLn)
+                ReDim Preserve aLote(iNrLn)
+
+                aArtigo(iNrLn) = oLinha.GetValue("Artigo").ToString
+                aDescr(iNrLn) = oLinha.GetValue("Descr").ToString
+                aQtd(iNrLn) = IIf(sArm = sArm_Or_E, -1, 1) * CType(oLinha.GetValue("Qtd"), Decimal)
+                aPreco(iNrLn) = CType(oLinha.GetValue("PrUnit"), Decimal)
+                aArm(iNrLn) = sArm
+                aMarc(iNrLn) = 1
+                aDim(iNrLn) = 0
+                aLote(iNrLn) = "0"
+            Next
+
+        Next
+
+        CriaDOC("T", 3, sSetor_E, sSetor_E, sDoc_E, sSerie_E, lNumdoc, aArtigo, aDescr, aQtd, aPreco, aArm, aMarc, aDim, aLote, "", "", aNrDim, "", 1)
+
+    End Sub
+
+#End Region
+
+#Region "Cria Documento"
+
+    ''' <summary>
+    ''' The parameters that the edition's writing uses must be set.
+    ''' </summary>
+    Function TestaParametros() As Boolean
+
+        Select Case sVersaoAPP
+            Case "A"
+                TestaParametros = sTpDoc > "" And sSerie > "" And sTpDocEP > "" And sSerieEP > "" And sSetor > "" And sArmazem > ""
+            Case "B"
+                TestaParametros = sTpDoc > "" And sSerie > "" And sSetor > "" And sArmazem > ""
+            Case "C", "D"
+                ' The first document type for clients (C) or invoices (D), the second for the rest.
+                TestaParametros = UBound(sDocs) >= 2 And sSetor > "" And sArmazem > "" And sArtDef > ""
+            Case "E"
+                TestaParametros = sArm_Or_E > "" And sArm_Ds_E > "" And sSetor_E > "" And sDoc_E > "" And sSerie_E > ""
+            Case Else
+                TestaParametros = False
+        End Select
+
+        If Not TestaParametros Then
+            MsgBox("Parâmetros mal configurados!", MsgBoxStyle.Information, "Importar Doc 100c")
+        End If
+
+    End Function
+
+    ''' <summary>
+    ''' Inserts one document through the API, reading the line arrays from index 1. On success
+    ''' lNumeroFinal gets its number and iNrLinha(i) the document line that array line i went
+    ''' into; on failure the message is shown and both are left as they were. The date is
+    ''' dtp_PrData's unless sData ("dd-MM-yyyy") is given; dTaxaIva, when given, replaces the
+    ''' articles' VAT rates.
+    ''' </summary>
+    Public Sub CriaDOC(ByVal sQual As String, ByVal iTpterc As Short, ByVal sTerceiro As String, ByVal sSetorDoc As String,
+                       ByVal sTpDocumento As String, ByVal sSerieDoc As String, ByRef lNumeroFinal As Long,
+                       ByVal sArtigos() As String, ByVal sDescr() As String, ByVal dQtd() As Decimal, ByVal dPrUnit() As Decimal,
+                       ByVal sArm() As String, ByVal iTipoLinha() As Short, ByVal dDesconto() As Decimal, ByVal sDesconto() As String,
+                       ByVal sProcesso As String, ByVal sVnum As String, ByRef iNrLinha() As Short, ByVal sObs As String,
+                       ByVal iTipoPreco As Short, Optional ByVal sData As String = "", Optional ByVal sRegimeIva As String = "",
+                       Optional ByVal dTaxaIva() As Decimal = Nothing)
+
+        Dim EndResult As evbeVia.Result
+
+        Dim MyDoc As New brileVex.IsiDocComercial
+
+        '----------------------------------
+        '   CABEÇALHO DO DOCUMENTO
+        '----------------------------------
+        MyDoc.Header.TipoMovimento = sQual          'S / E / T
+        MyDoc.Header.TipoTerceiro = iTpterc         '3 -> outros / 1 -> fornecedor / 2 -> cliente
+        MyDoc.Header.Terceiro = sTerceiro
+        MyDoc.Header.DescontoCabecalho = 0
+        MyDoc.Header.TipoDocumento = sTpDocumento
+        MyDoc.Header.Serie = sSerieDoc
+        MyDoc.Header.Sector = sSetorDoc
+        MyDoc.Header.Finaliza = False
+        MyDoc.Header.NumeracaoExterna = False
+        MyDoc.Header.NossoNoDocumento = 0           ' zero ==> gerado automáticamente
+        MyDoc.Header.Origem = brileVex.BaseXGCOApi.NextOrigemDocumento.OutroModulo
+        MyDoc.Header.TipoPreco = iTipoPreco
+        MyDoc.Header.IVAIncluido = 0
+        MyDoc.Header.RegimeIva = sRegimeIva
+
+        If sData = "" Then sData = dtp_PrData.Value.ToString("dd-MM-yyyy")
+        MyDoc.Header.Data = sData
+        MyDoc.Header.GeraMovContabilistico = True
+        MyDoc.Header.Imprime = False
+        MyDoc.Header.Observacoes = sObs
+        MyDoc.Header.Processo = sProcesso
+        MyDoc.Header.VossoNoDocumento = sVnum
+
+        ' Morada de descarga (cliente da versão A)
+        If sQual = "S" Then
+            MyDoc.Header.MoradaDescarga = sMoradaDescarga
+            MyDoc.Header.LocalDescarga = sLocalDescarga
+            MyDoc.Header.CodigoPostalDescarga = scdPostalDescarga
+            MyDoc.Header.PaisDescarga = sPaisDescarga
+        End If
+
+        MyDoc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")
+        MyDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "hh:mm")
+
+        '----------------------------------
+        '     LINHAS DO DOCUMENTO
+        '----------------------------------
+        For i As Short = 1 To CShort(UBound(sArtigos))
+            Dim l As New brileVex.IsiDocComLine
+
+            l.TipoDeLinha = iTipoLinha(i)
+            l.Artigo = sArtigos(i)
+            l.Quantidade = dQtd(i)
+            l.PrecoUnitario = dPrUnit(i)
+            l.Armazem = sArm(i)
+            l.Desconto = sDesconto(i)
+            l.TaxaDesconto = dDesconto(i)
+            l.Factor = 1
+            If dTaxaIva Is Nothing Then
+                l.UseDefaultTaxaIva = True
+            Else
+                l.TaxaIva = dTaxaIva(i)
+            End If
+            l.UseDefaultUnidade = True
+            l.Descricao = sDescr(i)
+            l.LinhaDeContagem = i
+
+            MyDoc.Lines.Add(l)
+        Next i
+
+        mDocCom = New brileVex.DocumentoComercial(mApiXGCO)
+
+        EndResult = mDocCom.InsertFromIsiDoc(MyDoc, Nothing)
+
+        If EndResult.Tipo = evbeVia.Result.EnumResultType.Sucesso Then
+
+            lNumeroFinal = MyDoc.Header.NossoNoDocumento
+
+            ' The document line each array line went into (the measures and RAL are kept by it).
+            ReDim iNrLinha(UBound(sArtigos))
+            For i As Short = 1 To CShort(UBound(sArtigos))
+                iNrLinha(i) = CShort(MyDoc.Lines(i - 1).NumeroDaLinhaIns)
+            Next
+
+        Else
+            MsgBox(EndResult.Mensagem.ToString, MsgBoxStyle.Critical, "Importar Doc 100c")
+        End If
+
+    End Sub
 
 #End Region
 

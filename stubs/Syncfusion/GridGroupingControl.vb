@@ -182,7 +182,7 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
         Private Sub AcertarColuna(ByVal col As DataGridViewColumn, ByVal d As GridColumnDescriptor)
             Dim st As GridStyleInfo = d.Appearance.AnyRecordFieldCell
             col.HeaderText = d.HeaderText
-            col.Width = Math.Max(d.Width, 2)
+            col.Width = Math.Max(d.Width, 5)
             col.Visible = d.Visivel
             col.ReadOnly = d.ReadOnly
             col.DefaultCellStyle.Alignment = st.Alinhamento()

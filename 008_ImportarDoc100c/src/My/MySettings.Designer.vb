@@ -45,3 +45,21 @@ Namespace My
         End Property
     End Class
 End Namespace
+
+Namespace My
+
+    ' The My.Settings accessor that the settings designer writes beside MySettings (the class
+    ' above calls it under MyType WindowsForms).
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(), _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(), _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()> _
+    Friend Module MySettingsProperty
+
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")> _
+        Friend ReadOnly Property Settings() As Global.ImportarDoc100c.My.MySettings
+            Get
+                Return Global.ImportarDoc100c.My.MySettings.Default
+            End Get
+        End Property
+    End Module
+End Namespace

@@ -1,0 +1,245 @@
+Imports System.Data.SqlClient
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Syncfusion.XlsIO
+Imports Xunit
+
+' The windows are modal and WinForms runs on one thread at a time under Mono.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' 008 behind its licence check: the SQL Server stand-in with the sample companies, the INI file in
+''' the home folder the program reads (home\Lorveno) with the SQL and ERP API settings and the
+''' [Diversos] parameters of the edition, the ERP API stand-in on the same server, and FrmImportar
+''' with what its Load does past the check: the edition set as Licenciamento sets it from the
+''' licence, then its parameters, Limpar and (D) the database list. Every message box is answered
+''' with its first button and its text kept in Mensagens.
+''' </summary>
+Public Class Programa
+    Implements IDisposable
+
+    Public ReadOnly Sql As SqlStandIn
+    Public ReadOnly Versao As String
+    Public ReadOnly Mensagens As New List(Of String)
+    Public Principal As FrmImportar
+
+    Private mVistas As New HashSet(Of Form)
+
+    Public Sub New(ByVal sVersao As String)
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
+        Versao = sVersao
+        Sql = New SqlStandIn(True)
+        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
+        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
+        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
+        AddHandler Application.Idle, AddressOf ResponderMensagens
+        EscreverIni()
+    End Sub
+
+    ''' <summary>The INI file as LigaBD names it (home\Lorveno\product name.isi).</summary>
+    Public ReadOnly Property FicheiroIni As String
+        Get
+            Return Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Lorveno\" & NomeProduto & ".isi"
+        End Get
+    End Property
+
+    ''' <summary>The program has no product attribute: WinForms names it after its assembly.</summary>
+    Private ReadOnly Property NomeProduto As String
+        Get
+            Return GetType(FrmImportar).Assembly.GetName().Name
+        End Get
+    End Property
+
+    Public Function Ini(ByVal sSeccao As String, ByVal sChave As String) As String
+        Return New Geral.ini With {.FicheiroIni = FicheiroIni}.Ler(sSeccao, sChave)
+    End Function
+
+    Public Sub EscreverIni(ByVal sSeccao As String, ByVal sChave As String, ByVal sValor As String)
+        Dim oIni As New Geral.ini With {.FicheiroIni = FicheiroIni}
+        oIni.Escrever(sSeccao, sChave, sValor)
+    End Sub
+
+    ''' <summary>What the two start-up dialogs write, and the [Diversos] parameters of the edition.</summary>
+    Private Sub EscreverIni()
+        Dim oBase As New Geral.Base
+        oBase.Directoria_Criar(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Lorveno")
+        IO.File.Delete(FicheiroIni)
+        EscreverIni("SQL", "Servidor", Sql.Servidor)
+        EscreverIni("SQL", "Empresa", "DEMO")
+        EscreverIni("SQL", "Username", SqlStandIn.Utilizador)
+        EscreverIni("SQL", "Password", oBase.Encripta(SqlStandIn.Password))
+        Dim oSage As New Geral.cl_Sage100c With {.FicheiroIni = FicheiroIni, .PercursoSage = Sql.PastaDados, .PercursoLog = Sql.PastaDados,
+                                                 .Empresa = "DEMO", .User = "admin", .Password = "admin"}
+        oSage.Escrever()
+
+        EscreverIni("Diversos", "Setor", "S01")
+        EscreverIni("Diversos", "Armazem", "A1")
+        Select Case Versao
+            Case "A"
+                EscreverIni("Diversos", "Documentos", "FT,A")
+                EscreverIni("Diversos", "DocumentoEntrada", "EPR,A")
+            Case "B"
+                EscreverIni("Diversos", "Documentos", "VFA,A")
+            Case "C"
+                EscreverIni("Diversos", "Documentos", "FT,A;VFA,A")
+                EscreverIni("Diversos", "ArtDef", "A001")
+            Case "D"
+                EscreverIni("Diversos", "Documentos", "VFA,A;VNC,A")
+                EscreverIni("Diversos", "Descritor", "D001")
+                ' NIFs left out of the register.
+                EscreverIni("Diversos", "Fornec", "504567890")
+                EscreverIni("BD", "BD01", "DEMO")
+                EscreverIni("BD", "BD02", "DEMONOVA")
+            Case "E"
+                EscreverIni("Diversos", "Armazem", "A1,A2")
+                EscreverIni("Diversos", "Documentos", "TRF,A")
+        End Select
+    End Sub
+
+    ''' <summary>Creates the window and does what its Load does past the licence check.</summary>
+    Public Sub Abrir()
+        Principal = New FrmImportar
+        ' Load's first line: sFicheiroisi = Application.ProductName.
+        Campo("sFicheiroisi") = NomeProduto
+        Chamar("LigaBD")
+        ' What Licenciamento sets from a licence that passes.
+        Campo("sVersaoAPP") = Versao
+        Chamar("LerParametros_V" & Versao)
+        Principal.Limpar()
+        If Versao = "D" Then Principal.CarregarBD()
+    End Sub
+
+    ''' <summary>Chooses the file in the window's dialog (Bt_Folder) and checks it.</summary>
+    Public Sub Carregar(ByVal sFicheiro As String)
+        EscolherFicheiro(sFicheiro)
+        Chamar("Bt_Folder_Click")
+    End Sub
+
+    ''' <summary>Runs a handler or routine of the window (its buttons are not shown, so PerformClick does nothing).</summary>
+    Public Sub Chamar(ByVal sNome As String)
+        Dim m As MethodInfo = GetType(FrmImportar).GetMethod(sNome, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+        m.Invoke(Principal, If(m.GetParameters().Length = 0, Nothing, New Object() {Principal, EventArgs.Empty}))
+    End Sub
+
+    Public Property Campo(ByVal sNome As String) As Object
+        Get
+            Return GetType(FrmImportar).GetField(sNome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Principal)
+        End Get
+        Set(value As Object)
+            GetType(FrmImportar).GetField(sNome, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Principal, value)
+        End Set
+    End Property
+
+    Public Function Controlo(ByVal sNome As String) As Control
+        Return Principal.Controls.Find(sNome, True).First()
+    End Function
+
+    ''' <summary>The grid's records (those past the filter), each as the given fields joined by "|".</summary>
+    Public Function Registos(ByVal ParamArray aCampos() As String) As String()
+        Dim oGrid = CType(Controlo("Grid"), Syncfusion.Windows.Forms.Grid.Grouping.GridGroupingControl)
+        Dim l As New List(Of String)
+        For i As Integer = 0 To oGrid.Table.Records.Count - 1
+            Dim r = oGrid.Table.Records(i)
+            l.Add(String.Join("|", aCampos.Select(Function(c) Convert.ToString(r.GetValue(c)))))
+        Next
+        Return l.ToArray()
+    End Function
+
+    ''' <summary>Rows of a query on a database, each as its fields joined by spaces.</summary>
+    Public Function Ler(ByVal sSql As String, Optional ByVal sBaseDados As String = "DEMO") As String()
+        Dim dt As New DataTable
+        Using da As New SqlDataAdapter(sSql, Sql.ConnectionString(sBaseDados))
+            da.Fill(dt)
+        End Using
+        Return dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)).ToArray()
+    End Function
+
+#Region "Ficheiros"
+
+    ''' <summary>An .xlsx in the data folder with these rows from the first sheet row on.</summary>
+    Public Function Excel(ByVal sNome As String, ByVal ParamArray aLinhas()() As Object) As String
+        Dim sFicheiro As String = IO.Path.Combine(Sql.PastaDados, sNome)
+        Dim dt As New DataTable
+        For c As Integer = 0 To aLinhas(0).Length - 1
+            dt.Columns.Add("C" & c, GetType(Object))
+        Next
+        For Each aLinha As Object() In aLinhas
+            dt.Rows.Add(aLinha)
+        Next
+        Using oMotor As New ExcelEngine
+            Dim oLivro As IWorkbook = oMotor.Excel.Workbooks.Create(1)
+            oLivro.Worksheets(0).ImportDataTable(dt, False, 1, 1)
+            oLivro.SaveAs(sFicheiro)
+            oLivro.Close()
+        End Using
+        Return sFicheiro
+    End Function
+
+    ''' <summary>A text file in the data folder.</summary>
+    Public Function Texto(ByVal sNome As String, ByVal ParamArray aLinhas() As String) As String
+        Dim sFicheiro As String = IO.Path.Combine(Sql.PastaDados, sNome)
+        IO.File.WriteAllLines(sFicheiro, aLinhas)
+        Return sFicheiro
+    End Function
+
+#End Region
+
+#Region "Janelas"
+
+    ''' <summary>Answers the next file dialog with this file, once the message loop is idle.</summary>
+    Public Shared Sub EscolherFicheiro(ByVal sFicheiro As String)
+        Dim h As EventHandler = Nothing
+        h = Sub(s, e)
+                Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "DialogForm")
+                If f IsNot Nothing Then
+                    RemoveHandler Application.Idle, h
+                    f.BeginInvoke(Sub()
+                                      Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
+                                      Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                                  End Sub)
+                End If
+            End Sub
+        AddHandler Application.Idle, h
+    End Sub
+
+    ''' <summary>Once a window of this type shows, does this to it (with its controls by name).</summary>
+    Public Shared Sub Quando(ByVal sTipo As String, ByVal acao As Action(Of Func(Of String, Control)))
+        Dim h As EventHandler = Nothing
+        h = Sub(s, e)
+                Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = sTipo)
+                If f IsNot Nothing Then
+                    RemoveHandler Application.Idle, h
+                    f.BeginInvoke(Sub() acao(Function(sNome) f.Controls.Find(sNome, True).First()))
+                End If
+            End Sub
+        AddHandler Application.Idle, h
+    End Sub
+
+    Private Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
+    End Function
+
+    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
+                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                Dim oBotao As Button = f.Controls.OfType(Of Button).First()
+                f.BeginInvoke(Sub() oBotao.PerformClick())
+            End If
+        Next
+    End Sub
+
+#End Region
+
+    ''' <summary>Closes the window and ends the API session, which lives in the module for the whole process, as the program's exit would.</summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        If Principal IsNot Nothing Then Principal.Dispose()
+        Dim oCampo As FieldInfo = GetType(FrmImportar).Assembly.GetType("ImportarDoc100c.Variaveis").GetField("mApiXGCO")
+        Dim oApi As brileVex.BaseXGCOApi = CType(oCampo.GetValue(Nothing), brileVex.BaseXGCOApi)
+        If oApi IsNot Nothing Then oApi.Terminar()
+        oCampo.SetValue(Nothing, Nothing)
+        Sql.Dispose()
+    End Sub
+
+End Class
