@@ -640,8 +640,8 @@ Public Class Cl_Dados
             sSql = sSql & " ar.DtUltCp as 'UltimaCompra',ar.DtSaid as 'UltimaVenda',"
             sSql = sSql & " StkMin=coalesce(ar.StcMinAr,0) ,"
         Else
-            ' Without a warehouse, StkTotal is 0 and the article stock is only in StDisp.
-            sSql = sSql & " 0 As 'StkTotal',a.StDisp,coalesce(a.TotEncCl,0) as 'ENC',0.0 as 'ENCR',0.0 as 'ENCS',coalesce(a.TotEncFo,0) as 'ENF',"
+            ' Without a warehouse, StkTotal is the article stock, StDisp.
+            sSql = sSql & " a.StDisp As 'StkTotal',a.StDisp,coalesce(a.TotEncCl,0) as 'ENC',0.0 as 'ENCR',0.0 as 'ENCS',coalesce(a.TotEncFo,0) as 'ENF',"
             sSql = sSql & " a.StDisp+coalesce(a.TotEncFo,0)-coalesce(a.TotEncCl,0) as 'StkPrev',"
             sSql = sSql & " a.DtUltCp as 'UltimaCompra',a.DtSaid as 'UltimaVenda',"
             sSql = sSql & " coalesce(a.StMin, 0) as 'StkMin',"
@@ -1151,7 +1151,7 @@ Public Class Cl_Dados
         Return bRes
     End Function
     ''' <summary>
-    ''' Movement lines of one article by type. iTp also takes 9, 10 and 11 beyond the list below.
+    ''' Movement lines of one article by type. iTp also takes 9 to 12 beyond the list below.
     ''' </summary>
     Public Function LerMovimentos(ByVal sArt As String, ByVal iTp As Short, ByVal sDataI As String, ByVal sDataF As String, ByVal sArm As String, ByVal sVersaoAPP As String) As DataTable
         Dim sSql As String = String.Empty
@@ -1181,7 +1181,7 @@ Public Class Cl_Dados
         ' The join must match one of the iTp values handled below. An iTp outside both lists never
         ' joins t, and the query fails on t.Nome.
         Select Case iTp
-            Case 1, 3, 5, 9, 10, 11
+            Case 1, 3, 5, 9, 10, 11, 12
                 sSql = sSql & " inner Join Clientes as t ON t.Codigo=c.Terceiro "
             Case 2, 4, 6
                 sSql = sSql & " inner Join Fornec as t ON t.Codigo=c.terceiro"
@@ -1195,14 +1195,14 @@ Public Class Cl_Dados
         End If
         Select Case iTp
             Case 1
-                ' In version E, sales for the last order are read only from RES documents.
+                ' In version E, the customer orders are the reserve documents ENC sums.
                 If sVersaoAPP <> "E" Then
                     sSql = sSql & " And c.Tpterc = 2"
                     sSql = sSql & " And (c.Areag = 2 Or c.Areag=0)"  'Para se verificar a Compra de Interesse também
                     sSql = sSql & " order by c.Data"
                 Else
                     sSql = sSql & " And c.Tpterc = 2"
-                    sSql = sSql & " And c.TpDoc='RES' "
+                    sSql = sSql & " And c.TpDoc IN ('RES','ENM','EII','ETE') "
                     sSql = sSql & " order by c.Data"
                 End If
 
@@ -1226,10 +1226,11 @@ Public Class Cl_Dados
                 sSql = sSql & " and c.Tpterc = 1 And c.AREAG = 4 And c.NATCONTA = 1"
                 sSql = sSql & " and l.Ano = Year(getdate())"
                 sSql = sSql & " order by c.Data Desc"
-            ' Case 9 keeps only RCL documents of third-party type 2, oldest first.
-            Case 9
+            ' Case 9 keeps only RCL documents (ENCR) of third-party type 2, oldest first; 12 the ESS
+            ' documents (ENCS).
+            Case 9, 12
                 sSql = sSql & " And c.Tpterc = 2"
-                sSql = sSql & " And c.TpDoc='RCL' "
+                sSql = sSql & " And c.TpDoc='" & IIf(iTp = 9, "RCL", "ESS") & "' "
                 sSql = sSql & " order by c.Data"
             Case 10 'Vendas do ano -1
                 sSql = sSql & " and c.Tpterc = 2 And c.AREAG = 4 And c.NATCONTA = 1"
@@ -1316,6 +1317,9 @@ Public Class Cl_Dados
                 sSql = sSql & " And l.Artigo='" & SqlTexto(sArt) & "' "
             Else
                 sSql = sSql & " And l.Artigo='" & SqlTexto(sArt_CL) & "' "
+            End If
+            If sArm > "" Then
+                sSql = sSql & " and l.Armazem='" & SqlTexto(sArm) & "' "
             End If
 
             Select Case iTp
@@ -1559,7 +1563,7 @@ Public Class Cl_Dados
         If sArm = "" Then
             sSql = sSql & " ) As NV_Ano,"
         Else
-            sSql = sSql & "  And ar.Armazem='" & SqlTexto(sArm) & "' ) as NV_Ano,"
+            sSql = sSql & "  And l.Armazem='" & SqlTexto(sArm) & "' ) as NV_Ano,"
         End If
         sSql = sSql & " (Select count(l.Artigo) As NV_Ano from docgclin As l inner Join TpDoc As t On t.Codigo=l.Tpdocum where l.Artigo=a.Codigo  And l.Ano=" & iAno & " -1 And l.MovStc <> 0 And l.LinAnu = 0 "
         sSql = sSql & " And t.AREAG = 4 And t.ENTIDADE = 2 And t.NATCONTA = 1 "
@@ -1567,14 +1571,14 @@ Public Class Cl_Dados
         If sArm = "" Then
             sSql = sSql & " ) as NV_Ano_1,"
         Else
-            sSql = sSql & "  and ar.Armazem='" & SqlTexto(sArm) & "' ) as  NV_Ano_1,"
+            sSql = sSql & "  and l.Armazem='" & SqlTexto(sArm) & "' ) as  NV_Ano_1,"
         End If
         sSql = sSql & " (Select count(l.Artigo) As NV_Ano from docgclin As l inner Join TpDoc As t On t.Codigo=l.Tpdocum where l.Artigo=a.Codigo  And l.Ano=" & iAno & " -2 And l.MovStc <> 0 And l.LinAnu = 0 "
         sSql = sSql & " And t.AREAG = 4 And t.ENTIDADE = 2 And t.NATCONTA = 1 "
         If sArm = "" Then
             sSql = sSql & " ) as NV_Ano_2,"
         Else
-            sSql = sSql & " and ar.Armazem='" & SqlTexto(sArm) & "' ) as NV_Ano_2,"
+            sSql = sSql & " and l.Armazem='" & SqlTexto(sArm) & "' ) as NV_Ano_2,"
         End If
         sSql = sSql & " 0.0 as Media, 0.0 as PrUnit,0.0 as Desconto,0.0 as NewStkMin,"
         If sCampoLivre > "" Then

@@ -208,7 +208,7 @@ Public Class Cl_Listas
 
             tabela = objDados.ListaSubFamilias(sGrupo, sFam)
 
-            objListas.Titulo = "Lista de Famílias"
+            objListas.Titulo = "Lista de SubFamílias"
             objListas.LarguraDaJanela = 605
             objListas.Lista_Prepara(tabela)
             objListas.Grelha.TableDescriptor.Columns(0).Width = 150

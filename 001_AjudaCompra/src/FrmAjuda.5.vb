@@ -62,11 +62,11 @@ Partial Public Class FrmAjuda
                             ValorDec = Math.Round(CDbl(GridCurrentCell.Renderer.ControlText) * PesoLiq, 2)
                             Registo.SetValue("Peso", ValorDec)
                             ValorDec = CDec(GridCurrentCell.Renderer.ControlText)
-                            ' Rounds the quantity up to a multiple of QtdMin, e.g. QtdMin 12 and
+                            ' Rounds the quantity up to a multiple of QtdEmb, e.g. QtdEmb 12 and
                             ' 25 typed gives Mult 3 and QtdEnc 36.
-                            If Registo.GetValue("QtdMin") > 0 Then
-                                Mult = Math.Ceiling(ValorDec / Registo.GetValue("QtdMin"))
-                                ValorDec = Math.Round(Registo.GetValue("QtdMin") * Mult, 2)
+                            If Registo.GetValue("QtdEmb") > 0 Then
+                                Mult = Math.Ceiling(ValorDec / Registo.GetValue("QtdEmb"))
+                                ValorDec = Math.Round(Registo.GetValue("QtdEmb") * Mult, 2)
                                 GridCurrentCell.Renderer.ControlText = ValorDec
                                 Registo.SetValue("QtdEnc", ValorDec)
                             Else
@@ -107,8 +107,8 @@ Partial Public Class FrmAjuda
                                 GridCurrentCell.Renderer.ControlText = Replace(GridCurrentCell.Renderer.ControlText, ",", ".")
                             End If
                             If GridCurrentCell.Renderer.ControlText > "" Then 'VC
-                                ' Mult stays 1 when QtdEmb is zero or less, so the calculated
-                                ' quantity is then just QtdEmb.
+                                ' Without a package size (QtdEmb zero or less) the typed
+                                ' quantity is kept as entered.
                                 If Registo.GetValue("QtdEmb") > 0 Then
                                     Mult = Math.Ceiling(GridCurrentCell.Renderer.ControlText / Registo.GetValue("QtdEmb"))
                                 End If
@@ -118,7 +118,7 @@ Partial Public Class FrmAjuda
                                 Registo.SetValue("PrUnit", PrecoCompra)
                                 Registo.SetValue("Desconto", Desconto)
                                 If ViewStylesinfo.TableCellIdentity.Column.Name = "QtdEnc_1" Then
-                                    Registo.SetValue("QtdCalc_1", Registo.GetValue("QtdEmb") * Mult)
+                                    Registo.SetValue("QtdCalc_1", IIf(Registo.GetValue("QtdEmb") > 0, Registo.GetValue("QtdEmb") * Mult, GridCurrentCell.Renderer.ControlText))
                                     ' Value is price times quantity less the percentage discount,
                                     ' e.g. 2.50 x 24 x (100 - 10) / 100 = 54.00.
                                     ValorDec = Math.Round(Registo.GetValue("PrUnit") * Registo.GetValue("QtdCalc_1") * ((100 - Registo.GetValue("Desconto")) / 100), 2)
@@ -127,7 +127,7 @@ Partial Public Class FrmAjuda
                                     ' ordering.
                                     Registo.SetValue("GeraENF", -1)
                                 Else
-                                    Registo.SetValue("QtdCalc_2", Registo.GetValue("QtdEmb") * Mult)
+                                    Registo.SetValue("QtdCalc_2", IIf(Registo.GetValue("QtdEmb") > 0, Registo.GetValue("QtdEmb") * Mult, GridCurrentCell.Renderer.ControlText))
                                     ValorDec = Math.Round(Registo.GetValue("PrUnit") * Registo.GetValue("QtdCalc_2") * ((100 - Registo.GetValue("Desconto")) / 100), 2)
                                     Registo.SetValue("Valor_2", ValorDec)
                                     Registo.SetValue("GeraENF", -1)

@@ -506,10 +506,13 @@ Partial Public Class FrmAjuda
             Case "STKTOTAL"
                 iTipo = 7
 
-            ' ENCR and ENCS open the same detail type. Any other column gives 0, and then no
-            ' detail opens.
-            Case "ENCR", "ENCS"
+            ' ENCR (RCL documents) and ENCS (ESS documents) each open their own detail type. Any
+            ' other column gives 0, and then no detail opens.
+            Case "ENCR"
                 iTipo = 9
+
+            Case "ENCS"
+                iTipo = 12
 
             Case "VENDASANO_1"
                 iTipo = 10

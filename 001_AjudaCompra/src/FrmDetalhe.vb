@@ -39,7 +39,7 @@ Public Class FrmDetalhe
                 Me.Text = "Lotes por Armazém"
             Case 8
                 Me.Text = "Lotes (Todos Armazéns)"
-            Case 9
+            Case 9, 12
                 Me.Text = "Detalhe Encomendas de Cliente (Reservas)"
             Case 10
                 Me.Text = "Detalhe Vendas do Ano-1"

@@ -2,6 +2,12 @@ Module Variaveis
 #Region "Constantes"
     Public Const sNomeAplicacao As String = "Ajuda à Compra"
     Public Const iNumeroAplicacao As Integer = 55
+    ''' <summary>
+    ''' The name FrmAjuda gives the success value of evbeVia.Result.Tipo.
+    ''' </summary>
+    Public Enum CE_TipoResultado
+        TR_DadosObtidosSucesso = evbeVia.Result.EnumResultType.success
+    End Enum
 
 #End Region
 

@@ -8,7 +8,7 @@ Public Class Licenca
 
     ''' <summary>Named program numbers; only the name that 001 uses is known.</summary>
     Public Enum Aplicacoes
-        Ajuda_Compra
+        Ajuda_Compra = 55
     End Enum
 
     Public Property Aplicacao As Integer

@@ -1,0 +1,231 @@
+Imports System.Data.SqlClient
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports Syncfusion.Windows.Forms.Grid.Grouping
+Imports Xunit
+
+' The windows are modal and WinForms runs on one thread at a time under Mono.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>
+''' 001 behind its licence check: the SQL Server stand-in with the sample company DEMO (and its
+''' history database DEMOHIST), the INI file (SQL, ERP API and [Diversos]), the ERP API stand-in on
+''' the same server, and FrmAjuda with what its Load does past the check, for the edition letter the
+''' licence would give. FrmAjuda is never shown (its Load would end the process at the licence), so
+''' its grid is shown in a window of its own. Every message box is answered and its text kept in
+''' Mensagens; other windows are answered by Responder.
+''' </summary>
+Public Class Programa
+    Implements IDisposable
+
+    Public ReadOnly Sql As SqlStandIn
+    Public ReadOnly Pasta As String
+    Public ReadOnly Mensagens As New List(Of String)
+    Public Principal As FrmAjuda
+    Public Grelha As GridGroupingControl
+    Private mJanela As Form
+    Private mVistas As New HashSet(Of Form)
+    Private mRespostas As New Dictionary(Of String, Action(Of Form))
+    Private ReadOnly sPastaPerfil As String = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Lorveno"
+    Private ReadOnly bPastaPerfil As Boolean = IO.Directory.Exists(sPastaPerfil)
+
+    Public Sub New()
+        ' As LANG=pt_PT does for the program (under Mono the form's decimal separator comes from Application).
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
+        Application.CurrentCulture = Threading.Thread.CurrentThread.CurrentCulture
+        Sql = New SqlStandIn(True)
+        Pasta = IO.Path.Combine(Sql.PastaDados, "PUBLIC")
+        IO.Directory.CreateDirectory(Pasta)
+        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
+        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
+        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
+        AddHandler Application.Idle, AddressOf Responder
+        EscreverIni()
+    End Sub
+
+    ''' <summary>
+    ''' The INI base name the program takes from its command line, here a relative path from
+    ''' %USERPROFILE%\Lorveno\ into the test's folder, so that nothing is written in the profile.
+    ''' </summary>
+    Public ReadOnly Property NomeIni As String
+        Get
+            Return String.Concat(Enumerable.Repeat("/..", 30)) & Pasta.Replace("\", "/") & "/AjudaCompra"
+        End Get
+    End Property
+
+    ''' <summary>The INI file as LigaBD names it.</summary>
+    Public ReadOnly Property FicheiroIni As String
+        Get
+            Return sPastaPerfil & "\" & NomeIni & ".isi"
+        End Get
+    End Property
+
+    ''' <summary>What the two start-up dialogs write, and the [Diversos] parameters.</summary>
+    Private Sub EscreverIni()
+        Dim oBase As New Geral.Base
+        Dim oIni As New Geral.ini With {.FicheiroIni = FicheiroIni}
+        oIni.Escrever("SQL", "Servidor", Sql.Servidor)
+        oIni.Escrever("SQL", "Empresa", "DEMO")
+        oIni.Escrever("SQL", "Username", SqlStandIn.Utilizador)
+        oIni.Escrever("SQL", "Password", oBase.Encripta(SqlStandIn.Password))
+        Dim oSage As New Geral.cl_Sage100c With {.FicheiroIni = FicheiroIni, .PercursoSage = Pasta, .PercursoLog = Pasta,
+                                                 .Empresa = "DEMO", .User = "admin", .Password = "admin"}
+        oSage.Escrever()
+        For Each kv In {({"Controlados", "CL01"}), ({"DocENF", "ENF"}), ({"SerieENF", "A"}), ({"SetorENF", "S01"}),
+                        ({"Armazem", "A1"}), ({"Datas", "1"}), ({"Decisao", "1"}), ({"Opcao", "1"}),
+                        ({"CamposControlados", "2"}), ({"BDHistorico", "DEMOHIST"})}
+            oIni.Escrever("Diversos", kv(0), kv(1))
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Creates the window for edition sVersao (what Licenca.Versao gives) and does what its Load does
+    ''' past the licence check; its grid goes into a window of its own, shown.
+    ''' </summary>
+    Public Sub Abrir(Optional ByVal sVersao As String = "")
+        Principal = New FrmAjuda
+        Campo("sFicheiroisi") = NomeIni
+        Campo("sVersaoAPP") = sVersao
+        Chamar("LigaBD")
+        Principal.LerParametros()
+        Principal.LerEmpresa()
+        Dim cbContr As ComboBox = Controlo(Of ComboBox)("cb_Contr")
+        cbContr.Items.AddRange({"Só Controlados", "Não Controlados", "Todos"})
+        Controlo(Of ComboBox)("Cb_Opcao").Items.AddRange({"Necessidades", "Stock Mínimo", "Ambos", "Livre"})
+        Principal.Limpar()
+        Campo("dtFornecGrelha") = New Cl_Dados().ListaFornecedores
+        Grelha = Controlo(Of GridGroupingControl)("Grid")
+        mJanela = New Form With {.Width = 1600, .Height = 600}
+        Grelha.Dock = DockStyle.Fill
+        mJanela.Controls.Add(Grelha)
+        mJanela.Show()
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Runs a handler or routine of the window (it is not shown, so PerformClick does nothing).</summary>
+    Public Function Chamar(ByVal sNome As String, ParamArray ByVal aArgs() As Object) As Object
+        Return Chamar(Principal, sNome, aArgs)
+    End Function
+
+    Public Shared Function Chamar(ByVal oForm As Object, ByVal sNome As String, ParamArray ByVal aArgs() As Object) As Object
+        Dim m As MethodInfo = oForm.GetType().GetMethod(sNome, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance)
+        If aArgs.Length = 0 AndAlso m.GetParameters().Length = 2 Then aArgs = {oForm, EventArgs.Empty}
+        Try
+            Return m.Invoke(oForm, aArgs)
+        Catch ex As TargetInvocationException
+            Throw ex.InnerException
+        End Try
+    End Function
+
+    Public Property Campo(ByVal sNome As String) As Object
+        Get
+            Return GetType(FrmAjuda).GetField(sNome, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Principal)
+        End Get
+        Set(value As Object)
+            GetType(FrmAjuda).GetField(sNome, BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Principal, value)
+        End Set
+    End Property
+
+    Public Function Controlo(Of T As Control)(ByVal sNome As String) As T
+        Return CType(Principal.Controls.Find(sNome, True).First(), T)
+    End Function
+
+    ''' <summary>A grid column's value, by article code.</summary>
+    Public Function Valor(ByVal sArtigo As String, ByVal sColuna As String) As Object
+        For Each r As Syncfusion.Grouping.Record In Grelha.Table.FilteredRecords
+            If CStr(r.GetValue("Codigo")) = sArtigo Then Return r.GetValue(sColuna)
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>The grid row (1-based) and visible column (1-based) of an article's field.</summary>
+    Public Sub IrPara(ByVal sArtigo As String, ByVal sColuna As String)
+        Dim iLinha As Integer = 1
+        For Each r As Syncfusion.Grouping.Record In Grelha.Table.FilteredRecords
+            If CStr(r.GetValue("Codigo")) = sArtigo Then Exit For
+            iLinha += 1
+        Next
+        Dim iColuna As Integer = 1
+        For i As Integer = 0 To Grelha.TableDescriptor.VisibleColumns.Count - 1
+            If Grelha.TableDescriptor.VisibleColumns.Item(i).Name = sColuna Then iColuna = i + 1
+        Next
+        Assert.True(Grelha.TableControl.CurrentCell.MoveTo(iLinha, iColuna))
+    End Sub
+
+    Public Function Ler(ByVal sSql As String, ParamArray ByVal aValores() As Object) As DataTable
+        Return LerEm("DEMO", sSql, aValores)
+    End Function
+
+    Public Function LerEm(ByVal sBase As String, ByVal sSql As String, ParamArray ByVal aValores() As Object) As DataTable
+        Dim dt As New DataTable
+        Using cn As New SqlConnection(Sql.ConnectionString(sBase))
+            Dim cmd As New SqlCommand(sSql, cn)
+            For i As Integer = 0 To aValores.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, aValores(i))
+            Next
+            Using da As New SqlDataAdapter(cmd)
+                da.Fill(dt)
+            End Using
+        End Using
+        Return dt
+    End Function
+
+    ''' <summary>Rows as text, fields joined by spaces (numbers and dates as pt-PT writes them).</summary>
+    Public Shared Function Linhas(ByVal dt As DataTable) As String()
+        Return dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray.Select(Function(v) If(TypeOf v Is Date, CDate(v).ToString("yyyy-MM-dd"), CStr(v & ""))))).ToArray()
+    End Function
+
+#Region "Janelas"
+
+    ''' <summary>Runs this on the next window of the type named when it opens, once the loop is idle.</summary>
+    Public Sub Responder(ByVal sTipo As String, ByVal resposta As Action(Of Form))
+        mRespostas(sTipo) = resposta
+    End Sub
+
+    ''' <summary>Answers the next file dialog with this file.</summary>
+    Public Sub EscolherFicheiro(ByVal sFicheiro As String)
+        Responder("DialogForm", Sub(f)
+                                    Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
+                                    Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
+                                End Sub)
+    End Sub
+
+    Public Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
+    End Function
+
+    Private Sub Responder(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            If Not f.Visible OrElse mVistas.Contains(f) Then Continue For
+            Dim sTipo As String = f.GetType().Name
+            If sTipo = "MessageBoxForm" Then
+                mVistas.Add(f)
+                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                Dim oBotao As Button = f.Controls.OfType(Of Button).First()
+                f.BeginInvoke(Sub() oBotao.PerformClick())
+            ElseIf mRespostas.ContainsKey(sTipo) Then
+                mVistas.Add(f)
+                Dim resposta As Action(Of Form) = mRespostas(sTipo)
+                mRespostas.Remove(sTipo)
+                f.BeginInvoke(Sub() resposta(f))
+            End If
+        Next
+    End Sub
+
+#End Region
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveHandler Application.Idle, AddressOf Responder
+        If mJanela IsNot Nothing Then mJanela.Dispose()
+        If Principal IsNot Nothing Then Principal.Dispose()
+        ' The API session lives in the module for the whole process: end it, as the program's exit does.
+        Dim oCampo As FieldInfo = GetType(FrmAjuda).Assembly.GetType("AjudaCompra.Variaveis").GetField("mApiXGCO")
+        Dim oApi As brileVex.BaseXGCOApi = CType(oCampo.GetValue(Nothing), brileVex.BaseXGCOApi)
+        If oApi IsNot Nothing Then oApi.Terminar()
+        oCampo.SetValue(Nothing, Nothing)
+        ' LigaBD makes the profile's Lorveno folder; it stays only if it was there before.
+        If Not bPastaPerfil AndAlso IO.Directory.Exists(sPastaPerfil) Then IO.Directory.Delete(sPastaPerfil, True)
+        Sql.Dispose()
+    End Sub
+
+End Class
