@@ -8,7 +8,7 @@ Public Class FrmDiagRecibos
     Dim DtTemp As DataTable
 
     Private Sub FrmDiagRecibos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        Syncfusion.Windows.Forms.LocalizationProvider.Provider = New ObdeDex.Localizer
+        Syncfusion.Windows.Forms.LocalizationProvider.Provider = New Global.ObdeDex.Localizer
         ' Centres the form on the screen's working area, which excludes the taskbar.
         Me.Top = My.Computer.Screen.WorkingArea.Height \ 2 - Me.Height \ 2
         Me.Left = My.Computer.Screen.WorkingArea.Width \ 2 - Me.Width \ 2

@@ -226,7 +226,7 @@ Public Class FrmImportarInv
                         ' purchase price is used instead, which avoids dividing by zero.
                         If dtLinha(2) = 0 Then
                             If oDt.Rows(0).Item("StDisp") = 0 Then
-                                dPrCusto = CDec(oDt.Rows(0).Item("UltPrComp"))
+                                dPrCusto = CDec(oDt.Rows(0).Item("UltPrCom"))
                             Else
                                 dPrCusto = CDec(oDt.Rows(0).Item("VlrExist") / oDt.Rows(0).Item("StDisp"))
                             End If

@@ -27,7 +27,7 @@ Public Class FrmMain
         End If
 
 
-        ' Compatibiliza03 runs only when isi_Imp_Parametros has no SerieNum column.
+        ' Compatibiliza03 runs only when isi_Imp_DocRec has no SerieRec column, the last one it adds.
         tb = PodeCompatibilizar_03()
         If tb.Rows.Count = 0 Then
             Compatibiliza03()
@@ -242,7 +242,8 @@ Public Class FrmMain
         sS = sS & " [TpDocExterno] [nvarchar](10) Not NULL,"
         sS = sS & "            [NoDocExterno] [Int] Not NULL,"
         sS = sS & "            [DataDoc] [DateTime] NULL,"
-        sS = sS & "            [Terceiro] [nvarchar](15) NULL,"
+        ' Terceiro is in the key below, and SQL Server refuses a key on a nullable column.
+        sS = sS & "            [Terceiro] [nvarchar](15) Not NULL,"
 
         sS = sS & " [Vendedor] [nvarchar](6) NULL,"
         sS = sS & "            [Matricula] [nvarchar](20) NULL,"
@@ -273,8 +274,9 @@ Public Class FrmMain
         sS = sS & "            [Quant] [money] NULL,"
         sS = sS & " [Unidade] [nvarchar](10) NULL,"
         sS = sS & "            [PrUnit] [money] NULL,"
-        sS = sS & "            [Desc1] [money] NULL,"
-        sS = sS & "            [Desc2] [money] NULL,"
+        ' The discounts are kept as text ("" or "10+5"), as the import writes and compares them.
+        sS = sS & "            [Desc1] [nvarchar](20) NULL,"
+        sS = sS & "            [Desc2] [nvarchar](20) NULL,"
         sS = sS & "            [TpDocERP] [nvarchar](3) NULL, "
         sS = sS & "            [SerieERP] [nvarchar](100) NULL,"
         sS = sS & " [AnoERP] [smallint] NULL,"
@@ -471,10 +473,12 @@ Public Class FrmMain
 
         ' Terceiro is set to '' on every line so it can become NOT NULL. The new key still
         ' contains TpDocExterno, NoDocExterno and NoLinhaExterno, so rows that were unique under
-        ' the old key stay unique with the shared ''.
+        ' the old key stay unique with the shared ''. The two columns are added apart: on a new
+        ' database CriarTabelas already made TpTerc, and that ADD fails alone.
         sS = " ALTER TABLE  isi_Imp_DocLin ADD "
-        sS = sS & " TpTerc smallint NULL,Terceiro nvarchar(15) null"
+        sS = sS & " TpTerc smallint NULL"
         gAl.ExecutaSql(sS)
+        gAl.ExecutaSql(" ALTER TABLE  isi_Imp_DocLin ADD Terceiro nvarchar(15) null")
 
         sS = "Update isi_Imp_DocLin set TpTerc=2,Terceiro=''"
         gAl.ExecutaSql(sS)
@@ -623,8 +627,8 @@ Public Class FrmMain
         Dim tabela As New DataTable
         sS = " Select * "
         sS = sS & " From INFORMATION_SCHEMA.COLUMNS"
-        sS = sS & " Where TABLE_NAME = 'isi_Imp_Parametros'"
-        sS = sS & " And COLUMN_NAME = 'SerieNum'"
+        sS = sS & " Where TABLE_NAME = 'isi_Imp_DocRec'"
+        sS = sS & " And COLUMN_NAME = 'SerieRec'"
 
         Dim aldb As New Geral.AcessoDados With {
                 .ConectionString = mySession.ConnectionString.ToString
