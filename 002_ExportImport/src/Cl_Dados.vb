@@ -95,8 +95,8 @@ Public Class Cl_Dados
     End Function
 
     ''' <summary>
-    ''' Returns one row per document line, with the header fields repeated on each. sSerie "0" means
-    ''' any series and lNoDoc 0 means any number.
+    ''' Returns one row per document line, with the header fields repeated on each. sSerie "0" or blank
+    ''' means any series and lNoDoc 0 means any number.
     ''' </summary>
     Function LerDocumentos(ByVal sCliente As String, ByVal sTpDoc As String, ByVal sDataIn As String, ByVal sDataF As String, ByVal sSerie As String, ByVal lNoDoc As Long) As DataTable
         Dim sSql As String = String.Empty
@@ -114,7 +114,7 @@ Public Class Cl_Dados
         ' Style 102 makes SQL Server parse both dates as yyyy.mm.dd, so callers must pass them in
         ' that form. Both bounds are inclusive.
         sSql += " and c.Data >= Convert(DateTime, '" & Replace(sDataIn, "'", "''") & "', 102) and  c.Data <= Convert(DateTime, '" & Replace(sDataF, "'", "''") & "', 102) "
-        If Not sSerie = "0" Then
+        If Not sSerie = "0" And Not sSerie = "" Then
             sSql += " And c.Serie ='" & Replace(sSerie, "'", "''") & "' "
         End If
         If Not lNoDoc = 0 Then

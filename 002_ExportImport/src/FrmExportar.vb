@@ -244,8 +244,9 @@ Public Class FrmExportar
     End Sub
 
     Public Sub Limpar()
-        dtp_UltData.Text = Now
-        dtp_PrData.Text = Now
+        ' Value rather than Text: Mono reads a picker's Text with the short date pattern only.
+        dtp_UltData.Value = Now
+        dtp_PrData.Value = Now
         Tb_Folder.Text = ""
         Tb_NoDoc.Text = ""
     End Sub
@@ -398,7 +399,8 @@ Public Class FrmExportar
         Using excelEngine As ExcelEngine = New ExcelEngine()
 
             Dim application As IApplication = excelEngine.Excel
-            application.DefaultVersion = ExcelVersion.Excel97to2003
+            ' The format follows the file's extension (the default name gets .xlsx).
+            application.DefaultVersion = If(LCase(Tb_Folder.Text).EndsWith(".xlsx"), ExcelVersion.Excel2016, ExcelVersion.Excel97to2003)
 
             'Create a Workbook
             Dim workbook As IWorkbook = application.Workbooks.Create(1)

@@ -285,7 +285,8 @@ Public Class FrmImportar
 	End Sub
 
 	Public Sub Limpar()
-		dtp_PrData.Text = Now
+		' Value rather than Text: Mono reads a picker's Text with the short date pattern only.
+		dtp_PrData.Value = Now
 		Tb_Folder.Text = ""
 		Me.Grid.Visible = False
 	End Sub
@@ -890,10 +891,9 @@ Public Class FrmImportar
 
 		Dim sDocsCriados As String = String.Empty
 
-		' And binds before Or. The check fails when supplier or type is empty, or when both path
-		' and series are empty. A filled series with no file therefore passes. Warehouse and
-		' sector are not checked here.
-		If Tb_Forn.Text = "" Or Tb_TpDoc.Text = "" Or Tb_Folder.Text = "" And Tb_Serie.Text = "" Then
+		' Supplier, type, file and series are all required; warehouse and sector are not checked
+		' here. After a run the file is cleared, so the hidden grid is not generated again.
+		If Tb_Forn.Text = "" Or Tb_TpDoc.Text = "" Or Tb_Folder.Text = "" Or Tb_Serie.Text = "" Then
 
 			MsgBox("Falta informação para proceder à importação!", MsgBoxStyle.Critical, "Importar Documentos")
 			Exit Sub
@@ -1125,7 +1125,7 @@ Public Class FrmImportar
 				sArm(tlinhas) = Tb_Arm.Text
 				iTipoLinha(tlinhas) = myRec.GetValue("TpLinha")
 				dDesconto(tlinhas) = myRec.GetValue("TxDesc")
-				sDesconto(tlinhas) = myRec.GetValue("Desconto")
+				sDesconto(tlinhas) = myRec.GetValue("Desconto").ToString
 				sValores = myRec.GetValue("TpDoc").ToString & "/" &
 					myRec.GetValue("NNumdoc") & "/" & myRec.GetValue("Serie") & "/" &
 					myRec.GetValue("Ano")
@@ -1155,7 +1155,7 @@ Public Class FrmImportar
 				sArm(tlinhas) = Tb_Arm.Text
 				iTipoLinha(tlinhas) = myRec.GetValue("TpLinha")
 				dDesconto(tlinhas) = myRec.GetValue("TxDesc")
-				sDesconto(tlinhas) = myRec.GetValue("Desconto")
+				sDesconto(tlinhas) = myRec.GetValue("Desconto").ToString
 				sValores = myRec.GetValue("TpDoc").ToString & "/" &
 					   myRec.GetValue("NNumdoc") & "/" & myRec.GetValue("Serie") & "/" &
 					   myRec.GetValue("Ano")
@@ -1352,15 +1352,15 @@ Public Class FrmImportar
 		End If
 
 		' TIPO DE DADOS DA SERIE ACTUALIZADO?
-		If Not oDados.TipoDadosSerie("isi_DocsImportados") Then
+		If Not oDados.TipoDadosSerie("velvovo_DocsImportados") Then
 
 			' ALTERA TIPO DE DADOS NOVO
-			oDados.AlteraSerie_DropChave("isi_DocsImportados", "[PK_isi_DocsImportados]")
+			oDados.AlteraSerie_DropChave("velvovo_DocsImportados", "[PK_velvovo_DocsImportados]")
 			' The key is dropped just above, before the type change, and is re-added right after
 			' it.
-			oDados.AlteraSerie_AlteraTipo("isi_DocsImportados")
-			oDados.AlteraSerie_AddChave("isi_DocsImportados", "[PK_isi_DocsImportados]")
-			oDados.AlteraSerie_AlteraTipo_Outro("isi_DocsImportados")
+			oDados.AlteraSerie_AlteraTipo("velvovo_DocsImportados")
+			oDados.AlteraSerie_AddChave("velvovo_DocsImportados", "[PK_velvovo_DocsImportados]")
+			oDados.AlteraSerie_AlteraTipo_Outro("velvovo_DocsImportados")
 
 		End If
 	End Sub
