@@ -129,6 +129,7 @@ Public Class FrmProcessar
         Cb_EIN.Checked = False
         Cb_GEF.Checked = False
         Cb_PTID.Checked = False
+        Cb_DIN.Checked = False
 
 
     End Sub
@@ -383,7 +384,7 @@ Public Class FrmProcessar
 
     Private Sub Bt_Cancelar_Click(sender As Object, e As EventArgs) Handles Bt_Cancelar.Click
 
-        ' Limpar resets the filter, prefix, process and three tick boxes; sector, type and series
+        ' Limpar resets the filter, prefix, process and the four tick boxes; sector, type and series
         ' keep their values.
         Call Limpar()
 
@@ -1290,8 +1291,7 @@ Public Class FrmProcessar
 
 ''' <summary>
 ''' Copies only the first source row. NUMERO, CODIGO and NOME are replaced and DBTS is left unset.
-''' Any other non-null value containing a single quote is stored with the quote doubled; other
-''' values keep their type.
+''' Every other value is copied as it is (EscreverArtigo saves it through parameters).
 ''' </summary>
 Public Sub DataTableCopy(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTable, sArt_Novo As String, sDescr_Nova As String, PrxNumero As Long)
         Dim oField As String
@@ -1321,7 +1321,7 @@ Public Sub DataTableCopy(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTab
 
                         If Not IsDBNull(dtOrigem.Rows(0)(dc1.ColumnName)) Then
                             If InStr(dtOrigem.Rows(0)(dc1.ColumnName), "'") > 0 Then
-                                myNewRow(dc1.ColumnName) = Replace(dtOrigem.Rows(0)(dc1.ColumnName), "'", "''")
+                                myNewRow(dc1.ColumnName) = dtOrigem.Rows(0)(dc1.ColumnName)
                             Else
                                 myNewRow(dc1.ColumnName) = dtOrigem.Rows(0)(dc1.ColumnName)
                             End If
@@ -1367,7 +1367,7 @@ Public Sub DataTableCopy(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTab
                         Case Else
 
                             If Not IsDBNull(dtOrigem.Rows(pos)(dc1.ColumnName)) Then
-                                myNewRow(dc1.ColumnName) = Replace(dtOrigem.Rows(pos)(dc1.ColumnName), "'", "''")
+                                myNewRow(dc1.ColumnName) = dtOrigem.Rows(pos)(dc1.ColumnName)
                             Else
                                 myNewRow(dc1.ColumnName) = dtOrigem.Rows(pos)(dc1.ColumnName)
                             End If
@@ -1389,10 +1389,9 @@ Public Sub DataTableCopy(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTab
 
 
     ''' <summary>
-    ''' Copies every source row, putting the new code in ARTIGO and leaving DBTS unset. Replace
-    ''' turns each non-null value into text with quotes doubled, and the row converts it to the
-    ''' column type on assignment. A table name outside the list below is copied in memory but never
-    ''' written.
+    ''' Copies every source row, putting the new code in ARTIGO and leaving DBTS unset. Every other
+    ''' value is copied as it is (the Escreve methods quote text through Aspas). A table name outside
+    ''' the list below is copied in memory but never written.
     ''' </summary>
     Public Sub DataTableCopyGeral(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTable, sArt_Novo As String, sTabela As String)
         Dim oField As String
@@ -1418,7 +1417,7 @@ Public Sub DataTableCopy(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTab
                         Case Else
 
                             If Not IsDBNull(dtOrigem.Rows(pos)(dc1.ColumnName)) Then
-                                myNewRow(dc1.ColumnName) = Replace(dtOrigem.Rows(pos)(dc1.ColumnName), "'", "''")
+                                myNewRow(dc1.ColumnName) = dtOrigem.Rows(pos)(dc1.ColumnName)
                             Else
                                 myNewRow(dc1.ColumnName) = dtOrigem.Rows(pos)(dc1.ColumnName)
                             End If
@@ -1487,7 +1486,7 @@ Public Sub DataTableCopy(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTab
                         Case Else
 
                             If Not IsDBNull(dtOrigem.Rows(pos)(dc1.ColumnName)) Then
-                                myNewRow(dc1.ColumnName) = Replace(dtOrigem.Rows(pos)(dc1.ColumnName), "'", "''")
+                                myNewRow(dc1.ColumnName) = dtOrigem.Rows(pos)(dc1.ColumnName)
                             Else
                                 myNewRow(dc1.ColumnName) = dtOrigem.Rows(pos)(dc1.ColumnName)
                             End If
@@ -1529,7 +1528,7 @@ Public Sub DataTableCopy(ByRef dtOrigem As DataTable, ByRef dtDestino As DataTab
 
                         If Not IsDBNull(dtOrigem.Rows(0)(dc1.ColumnName)) Then
                             If InStr(dtOrigem.Rows(0)(dc1.ColumnName), "'") > 0 Then
-                                myNewRow(dc1.ColumnName) = Replace(dtOrigem.Rows(0)(dc1.ColumnName), "'", "''")
+                                myNewRow(dc1.ColumnName) = dtOrigem.Rows(0)(dc1.ColumnName)
                             Else
                                 myNewRow(dc1.ColumnName) = dtOrigem.Rows(0)(dc1.ColumnName)
                             End If
