@@ -14,9 +14,8 @@ Public Class Cl_EnviarMail
         Dim Attachment As Attachment
         Dim SmtpClient As SmtpClient
 
-        ' UsaTls is a string compared with a number, so it is converted first. A non-numeric value
-        ' throws here, outside the Try, and the exception reaches the caller.
-        If UsaTls = 1 Then
+        ' UsaTls is the INI text ("1" = TLS); Val reads an empty or other value as 0 (no TLS).
+        If Val(UsaTls) = 1 Then
             EnviarTLS(sRemete, sPara, sAssunto, sTexto, sCC, sBCC, sErro, sEmailEmissorSMTP, sPasswordSMTP, sPortaSMTP, sServidorSMTP, sAttach)
             ' True is returned whatever EnviarTLS did; a failure shows only as a non-empty sErro.
             Return True

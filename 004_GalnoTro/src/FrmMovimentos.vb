@@ -461,9 +461,9 @@ Public Class FrmMovimentos
     Dim ColIndex As Short
     Dim myList As New cl_Listas
     Dim sDado As String = ""
-    ' L on column index 1 opens the article list. Only a cell in the Artigo column receives the
+    ' Ctrl+L on column index 1 opens the article list. Only a cell in the Artigo column receives the
     ' chosen code.
-    If e.Inner.KeyCode = Keys.L Then
+    If e.Inner.KeyCode = Keys.L AndAlso e.Inner.Control Then
       ColIndex = e.TableControl.CurrentCell.ColIndex
       Select Case ColIndex
         Case 1
@@ -511,9 +511,10 @@ Public Class FrmMovimentos
                 rec.SetValue("Desconto", 0)
                 rec.SetValue("CCusto", "")
                 rec.SetValue("StkDisp", dtTmp.Rows(0).Item("StDisp"))
-                ' Stock within deadline is available stock plus pending supplier orders. For
-                ' example, StDisp 10 and TotEncFo 5 give 15.
-                rec.SetValue("StkPrz", dtTmp.Rows(0).Item("StDisp") + dtTmp.Rows(0).Item("TotEncFo"))
+                ' Stock within deadline is available stock plus pending supplier orders less
+                ' customer orders, as on a saved line. For example, StDisp 10, TotEncFo 5 and
+                ' TotEncCl 3 give 12.
+                rec.SetValue("StkPrz", dtTmp.Rows(0).Item("StDisp") + dtTmp.Rows(0).Item("TotEncFo") - dtTmp.Rows(0).Item("TotEncCl"))
               Else
                 If TransformaEmString(rec.GetValue("Nome")) = "" Then
                   rec.SetValue("Nome", dtTmp.Rows(0).Item("Nome"))
@@ -1098,7 +1099,7 @@ Public Class FrmMovimentos
           Dim frmPF As New FrmPedeFornec()
           frmPF.inFornec = ""
           frmPF.inMoedas = ""
-          frmPF.inSelForn = True
+          frmPF.inSelForn = False
           frmPF.ShowDialog()
           If frmPF.inSelForn = False Then
             frmPF = Nothing
@@ -1514,8 +1515,9 @@ Public Class FrmMovimentos
           dPrUnit(iLin) = CDec(xRec.GetValue("PrUnit"))
           dDesc(iLin) = CDec(xRec.GetValue("Desconto"))
           ' DocOrcDetalhe is "type/year/series/number/line", built by CarregaLinhasOrcamento. ty,
-          ' ta, lDocOrc and iAnoOrc keep the last line's values. CriaDOC applies them to every
-          ' line with a source line number, so all imported lines must come from one quotation.
+          ' ta, lDocOrc and iAnoOrc keep the last imported line's values (a line typed by hand
+          ' leaves them). CriaDOC applies them to every line with a source line number, so all
+          ' imported lines must come from one quotation.
           If Not IsDBNull(xRec.GetValue("DocOrcDetalhe")) AndAlso xRec.GetValue("DocOrcDetalhe") > "" Then
             aDoc = Split(xRec.GetValue("DocOrcDetalhe"), "/")
             iLinhasOrc(iLin) = TransformaEmInteiro(aDoc(4))
@@ -1525,10 +1527,6 @@ Public Class FrmMovimentos
             iAnoOrc = TransformaEmInteiro(aDoc(1))
           Else
             iLinhasOrc(iLin) = 0
-            ty = ""
-            ta = ""
-            lDocOrc = 0
-            iAnoOrc = 0
           End If
         End If
         sArmaz(iLin) = sArm

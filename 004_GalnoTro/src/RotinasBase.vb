@@ -150,7 +150,7 @@ Module RotinasBase
         Else
             ' The fields are not zero-padded, and the value must be convertible to a date, because
             ' DBNull is the only case turned into NULL.
-            sValor = "Convert(DateTime, '" & Year(oIn) & "-" & Month(oIn) & "-" & Day(oIn) & " " & Hour(oIn) & ":" & Minute(oIn) & ":" & Second(oIn) & "', 102)"
+            sValor = "Convert(DateTime, '" & Year(oIn) & "-" & Month(oIn) & "-" & DateAndTime.Day(oIn) & " " & Hour(oIn) & ":" & Minute(oIn) & ":" & Second(oIn) & "', 102)"
         End If
 
         Return sValor

@@ -149,7 +149,6 @@ CREATE TABLE U_ISI_VNDLIN (TpDocum NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT,
 CREATE TABLE U_ISI_CPDOCGCLIN (TpDocum NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT, Ano SMALLINT,
   NumLinha SMALLINT, FamDescr NVARCHAR(50), ArtAbrev NVARCHAR(30), ArtObserv NVARCHAR(200),
   CONSTRAINT PK_U_ISI_CPDOCGCLIN PRIMARY KEY (TpDocum, Serie, NNumDoc, Ano, NumLinha));
-CREATE TABLE isi_sistema (Numero INT, VersaoCatalogo INT, CONSTRAINT PK_isi_sistema PRIMARY KEY (Numero));
 CREATE TABLE velvovoPicking5_DocCab (Pic_Id NVARCHAR(40), Estado SMALLINT, De_Numero INT, De_Ano SMALLINT,
   Preparacao_Id INT, IntegrResultCod INT, IntegrResultTexto NVARCHAR(200),
   CONSTRAINT PK_velvovoPicking5_DocCab PRIMARY KEY (Pic_Id));
@@ -438,8 +437,6 @@ INSERT INTO IMPRESSA VALUES (1, 'ADMIN', 'FT', 2026, 'A', 1, 1, '');
 -- U_ISI_VNDLIN
 INSERT INTO U_ISI_VNDLIN VALUES ('FT', 'A', 1, 2026, 1, '9010');
 
--- isi_sistema
-INSERT INTO isi_sistema VALUES (77, 0);
 
 -- velvovoPicking5_DocCab
 INSERT INTO velvovoPicking5_DocCab VALUES ('PIC0001', 0, 0, 0, 0, 0, '');

@@ -147,7 +147,6 @@ CREATE TABLE U_ISI_VNDLIN (TpDocum NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT,
 CREATE TABLE U_ISI_CPDOCGCLIN (TpDocum NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT, Ano SMALLINT,
   NumLinha SMALLINT, FamDescr NVARCHAR(50), ArtAbrev NVARCHAR(30), ArtObserv NVARCHAR(200),
   CONSTRAINT PK_U_ISI_CPDOCGCLIN PRIMARY KEY (TpDocum, Serie, NNumDoc, Ano, NumLinha));
-CREATE TABLE isi_sistema (Numero INT, VersaoCatalogo INT, CONSTRAINT PK_isi_sistema PRIMARY KEY (Numero));
 CREATE TABLE velvovoPicking5_DocCab (Pic_Id NVARCHAR(40), Estado SMALLINT, De_Numero INT, De_Ano SMALLINT,
   Preparacao_Id INT, IntegrResultCod INT, IntegrResultTexto NVARCHAR(200),
   CONSTRAINT PK_velvovoPicking5_DocCab PRIMARY KEY (Pic_Id));
