@@ -1069,7 +1069,7 @@ Partial Public Class FrmImportar
         End If
 
         MyDoc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")
-        MyDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "hh:mm")
+        MyDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
 
         '----------------------------------
         '     LINHAS DO DOCUMENTO

@@ -123,7 +123,7 @@ Public Class GalnoTroTests
                          p.Linhas("SELECT NoPedido, IdDoc, Fornec FROM isi_STP_PedidosOrc ORDER BY Id"))
             Dim aNum() As String = aDocs(0).Split(" "c)
             Assert.Equal({" Pedido Interno Nº 1 0", "A001 Parafuso M6x20 10"},
-                         p.Linhas("SELECT Artigo, Descr, Quant FROM DocGcLin WHERE TpDocum = 'ORF' AND NNumDoc = @p0 ORDER BY NumLinha", CInt(aNum(3))))
+                         p.Linhas("SELECT Artigo, Descr, Quant FROM DocGcLin WHERE TpDocum = 'ORF' AND NNumDoc = @p0 AND Ano = @p1 ORDER BY NumLinha", CInt(aNum(3)), CInt(aNum(1))))
             Assert.Equal({"A001 True", "A002 False"}, p.Linhas("SELECT Artigo, Cotada FROM isi_STP_Mov_Lin WHERE Numero = @p0 ORDER BY Id", n))
             Assert.Equal({"2 1"}, p.Linhas("SELECT Estado, AbertoParaOrc FROM isi_STP_Mov_Cab WHERE Numero = @p0", n))
             Dim m As CaixaSmtp.Mensagem = p.Correio.Mensagens.Last()
@@ -162,7 +162,7 @@ Public Class GalnoTroTests
             Dim sOrc As String = CStr(p.Valor("SELECT IdDoc FROM isi_STP_PedidosOrc"))
             Dim aOrc() As String = sOrc.Split("/"c)
             ' the supplier's price, entered on the quotation in the ERP
-            p.Executar("UPDATE DocGcLin SET PrUnit = 0.3 WHERE TpDocum = 'ORF' AND NNumDoc = @p0 AND Artigo = 'A001'", CInt(aOrc(3)))
+            p.Executar("UPDATE DocGcLin SET PrUnit = 0.3 WHERE TpDocum = 'ORF' AND NNumDoc = @p0 AND Ano = @p1 AND Artigo = 'A001'", CInt(aOrc(3)), CInt(aOrc(1)))
 
             ' a new order request: supplier, then its quotation picked from the list
             Dim f As FrmMovimentos = p.AbrirPedidos(1)
@@ -191,7 +191,7 @@ Public Class GalnoTroTests
             Dim e() As String = aEnc(0).Split(" "c)
             Assert.Equal("F001 EUR", e(4) & " " & e(5))
             Assert.Equal({"A001 10 0,3 " & String.Join(" ", aOrc) & " 2"},
-                         p.Linhas("SELECT Artigo, Quant, PrUnit, OrDoc, OrAno, OrSerie, OrNum, OrLin FROM DocGcLin WHERE TpDocum = 'ENF' AND NNumDoc = @p0 AND Artigo <> ''", CInt(e(3))))
+                         p.Linhas("SELECT Artigo, Quant, PrUnit, OrDoc, OrAno, OrSerie, OrNum, OrLin FROM DocGcLin WHERE TpDocum = 'ENF' AND NNumDoc = @p0 AND Ano = @p1 AND Artigo <> ''", CInt(e(3)), CInt(e(1))))
             Assert.Equal({"7 " & String.Join("/", e.Take(4))}, p.Linhas("SELECT Estado, Doc_Seg FROM isi_STP_Mov_Cab WHERE Tipo = 1"))
             Assert.Equal("Documento Gerado - Empresa Demonstração, Lda", p.Correio.Mensagens.Last().Assunto)
 
@@ -437,7 +437,7 @@ Public Class GalnoTroTests
             Programa.Chamar(p.AbrirDoMenu(1, 1), "bt_Aprov_Click")
             Programa.Chamar(p.AbrirDoMenu(1, 1), "bt_Aprov_Click")
             Assert.Equal({"A001 " & String.Join(" ", aOrc) & " 2", "A003  0  0 0"},
-                         p.Linhas("SELECT Artigo, OrDoc, OrAno, OrSerie, OrNum, OrLin FROM DocGcLin WHERE TpDocum = 'ENF' AND Artigo <> '' AND NNumDoc = (SELECT MAX(NNumDoc) FROM DocGcLin WHERE TpDocum = 'ENF') ORDER BY NumLinha"))
+                         p.Linhas("SELECT l.Artigo, l.OrDoc, l.OrAno, l.OrSerie, l.OrNum, l.OrLin FROM DocGcLin l INNER JOIN DocGcCab c ON c.TpDoc = l.TpDocum AND c.Serie = l.Serie AND c.NNumDoc = l.NNumDoc AND c.Ano = l.Ano WHERE c.TpDoc = 'ENF' AND c.Processo = 'Obra 1' AND l.Artigo <> '' ORDER BY l.NumLinha"))
         End Using
     End Sub
 

@@ -8,7 +8,8 @@ Imports Xunit
 ''' </summary>
 Public Class ImportarDoc100cTests
 
-    Private Shared ReadOnly iAno As Integer = Now.Year
+    ' The documents' date that Programa picks.
+    Private Const iAno As Integer = 2026
 
 #Region "Ficheiros"
 
@@ -259,6 +260,23 @@ Public Class ImportarDoc100cTests
             Assert.Equal({"ENC,A;ENF,A", "S02", "A2", "A002"}, {p.Ini("Diversos", "Documentos"), p.Ini("Diversos", "Setor"), p.Ini("Diversos", "Armazem"), p.Ini("Diversos", sChaveArtigo)})
             Assert.Equal({"ENC", "ENF"}, CType(p.Campo("sDocs"), String()).Skip(1))
             Assert.Equal({"S02", "A2", "A002"}, {p.Campo("sSetor"), p.Campo("sArmazem"), p.Campo("sArtDef")})
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Parametros_VersaoE_ArmazensOrigemDestinoETipoDocumento()
+        Using p As New Programa("E")
+            p.Abrir()
+            Programa.Quando("FrmParametros", Sub(c)
+                                                 c("Tb_Doc").Text = "TRF,B"
+                                                 c("Tb_Setor").Text = "S02"
+                                                 c("Tb_Arm").Text = "A2,A1"
+                                                 CType(c("BtConf"), Button).PerformClick()
+                                             End Sub)
+            p.Chamar("Bt_Param_Click")
+
+            Assert.Equal({"TRF,B", "S02", "A2,A1"}, {p.Ini("Diversos", "Documentos"), p.Ini("Diversos", "Setor"), p.Ini("Diversos", "Armazem")})
+            Assert.Equal({"A2", "A1", "S02", "TRF", "B"}, {p.Campo("sArm_Or_E"), p.Campo("sArm_Ds_E"), p.Campo("sSetor_E"), p.Campo("sDoc_E"), p.Campo("sSerie_E")})
         End Using
     End Sub
 

@@ -107,6 +107,9 @@ Public Class Programa
         Chamar("LerParametros_V" & Versao)
         Principal.Limpar()
         If Versao = "D" Then Principal.CarregarBD()
+        ' The documents' date, as the user picks it (Limpar gives today): the year of the sample
+        ' documents, so that the ERP numbers them after those.
+        CType(Controlo("dtp_PrData"), DateTimePicker).Value = New Date(2026, 12, 15)
     End Sub
 
     ''' <summary>Chooses the file in the window's dialog (Bt_Folder) and checks it.</summary>
