@@ -66,8 +66,6 @@ Friend Class Motor
     Private mTran As Integer
     Private mPontos As New List(Of String)
     Private Shared mDescritor As Long
-    Private mUltimaContagem As Long
-    Private mParar As Boolean
 
     Public BaseAtual As String = "master"
     Public FmtOnly As Boolean
@@ -178,18 +176,6 @@ Friend Class Motor
         Return mTiposVars.TryGetValue(nome.ToLowerInvariant(), t) AndAlso Tradutor.EhTipoTexto(t)
     End Function
 
-    Public Function ValorSistema(nome As String) As String
-        Select Case nome
-            Case "@@ROWCOUNT" : Return mUltimaContagem.ToString()
-            Case "@@TRANCOUNT" : Return mTran.ToString()
-            Case "@@ERROR" : Return "0"
-            Case "@@SPID" : Return "51"
-            Case "@@VERSION" : Return "'Microsoft SQL Server stand-in 11.0 (SQLite " & mConn.ServerVersion & ")'"
-            Case "@@SERVERNAME" : Return "'localhost'"
-            Case Else : Return "NULL"
-        End Select
-    End Function
-
 #End Region
 
 #Region "Transactions"
@@ -257,24 +243,23 @@ Friend Class Motor
     Public Sub Executa(sql As String, parametros As Dictionary(Of String, Object), tiposParametros As Dictionary(Of String, String), saida As List(Of Object))
         mVars = New Dictionary(Of String, Object)(parametros)
         mTiposVars = New Dictionary(Of String, String)(tiposParametros)
-        mParar = False
         Dim t = Tradutor.Tokeniza(sql)
         Dim i = 0
-        While i < t.Count AndAlso Not mParar
+        While i < t.Count
             i = Instrucao(t, i, t.Count, True, saida)
         End While
     End Sub
 
     Private Shared ReadOnly sInicios As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {
         "SELECT", "INSERT", "UPDATE", "DELETE", "DECLARE", "SET", "IF", "BEGIN", "COMMIT", "ROLLBACK", "SAVE", "CREATE", "ALTER", "DROP",
-        "EXEC", "EXECUTE", "PRINT", "RETURN", "TRUNCATE", "USE", "WHILE", "RAISERROR"}
+        "EXEC", "EXECUTE", "TRUNCATE", "USE"}
 
     ''' <summary>Runs (or, with executar False, skips) the statement at i; returns the index after it.</summary>
     Private Function Instrucao(t As List(Of Tok), i As Integer, fim As Integer, executar As Boolean, saida As List(Of Object)) As Integer
         If t(i).Eh(";") Then Return i + 1
         If t(i).Eh("BEGIN") AndAlso Not (i + 1 < fim AndAlso (t(i + 1).Eh("TRAN") OrElse t(i + 1).Eh("TRANSACTION") OrElse t(i + 1).Eh("DISTRIBUTED"))) Then
             Dim j = i + 1
-            While j < fim AndAlso Not t(j).Eh("END") AndAlso Not mParar
+            While j < fim AndAlso Not t(j).Eh("END")
                 j = Instrucao(t, j, fim, executar, saida)
             End While
             Return j + 1
@@ -402,10 +387,6 @@ Friend Class Motor
                 Reverte(sNome, saida)
             Case "SAVE"
                 Guarda(st(st.Count - 1).Valor)
-            Case "PRINT", "WHILE", "RAISERROR"
-                If st(0).Eh("RAISERROR") Then Throw New ErroSql(50000, If(st.Count > 2 AndAlso st(2).Tipo = TipoTok.Texto, st(2).Valor, "RAISERROR"))
-            Case "RETURN"
-                mParar = True
             Case "USE"
                 Dim antiga = BaseAtual
                 Abre(st(1).Valor)
@@ -461,7 +442,6 @@ Friend Class Motor
                             Atribui(vars(n), c.Linhas(c.Linhas.Count - 1)(n))
                         Next
                     End If
-                    mUltimaContagem = c.Linhas.Count
                 End If
             Case Else
                 ' a batch that is just a procedure name runs it, as EXEC would
@@ -603,7 +583,6 @@ Friend Class Motor
                             c.Colunas.Add(col)
                         Next
                         saida.Add(c)
-                        mUltimaContagem = c.Linhas.Count
                     Else
                         Dim iCmd As UShort = 0
                         Select Case sPrimeira
@@ -613,7 +592,6 @@ Friend Class Motor
                         End Select
                         Dim nLinhas = If(iCmd = 0, 0, Math.Max(0, r.RecordsAffected))
                         saida.Add(New Contagem With {.Linhas = nLinhas, .Comando = iCmd})
-                        mUltimaContagem = nLinhas
                     End If
                 End Using
             End Using

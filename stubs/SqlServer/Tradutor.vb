@@ -16,7 +16,7 @@ Friend Enum TipoTok
     Nome        ' [quoted] or "quoted" name
     Texto       ' 'string' or N'string'
     Numero
-    Variavel    ' @x or @@x
+    Variavel    ' @x
     Simbolo
     Cru         ' SQLite text made here (virtual tables)
 End Enum
@@ -548,14 +548,6 @@ Friend Class Tradutor
     End Function
 
     Private Function Variavel(v As String) As String
-        If v.StartsWith("@@") Then
-            Select Case v.ToUpperInvariant()
-                Case "@@IDENTITY"
-                    Return "last_insert_rowid()"
-                Case Else
-                    Return mMotor.ValorSistema(v.ToUpperInvariant())
-            End Select
-        End If
         Dim n = v.ToLowerInvariant()
         Parametros.Add(n)
         Return n

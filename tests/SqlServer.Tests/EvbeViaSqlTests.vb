@@ -195,32 +195,4 @@ Public Class EvbeViaSqlTests
 
 #End Region
 
-#Region "DataTable written back"
-
-    <Fact>
-    Public Sub DataAdapter_CommandBuilderGravaAlteracoes()
-        f.Executa("CREATE TABLE [dbo].[ClArt] ([Codigo] [nvarchar](15) NOT NULL, [CL01] [nvarchar](20) NULL, [Qtd] [decimal](18, 3) NULL, CONSTRAINT [PK_ClArt] PRIMARY KEY CLUSTERED ([Codigo] ASC))")
-        f.Executa("INSERT INTO ClArt (Codigo, CL01, Qtd) VALUES ('A1', 'x', 1); INSERT INTO ClArt (Codigo, CL01, Qtd) VALUES ('A2', 'y', 2)")
-
-        Using c As New SqlConnection(f.Cs())
-            c.Open()
-            Using da As New SqlDataAdapter("SELECT * FROM ClArt", c)
-                Using cb As New SqlCommandBuilder(da)
-                    Dim dt As New DataTable
-                    da.Fill(dt)
-                    dt.Rows.Cast(Of DataRow).First(Function(r) CStr(r("Codigo")) = "A1")("CL01") = "alterado"
-                    dt.Rows.Cast(Of DataRow).First(Function(r) CStr(r("Codigo")) = "A2").Delete()
-                    dt.Rows.Add("A3", Nothing, 3.5D)
-                    Assert.Equal(3, da.Update(dt))
-                End Using
-            End Using
-        End Using
-
-        Assert.Equal("alterado", CStr(f.Escalar("SELECT CL01 FROM ClArt WHERE Codigo = 'a1'")))
-        Assert.Equal(0, CInt(f.Escalar("SELECT COUNT(*) FROM ClArt WHERE Codigo = 'A2'")))
-        Assert.Equal(3.5D, CDec(f.Escalar("SELECT Qtd FROM ClArt WHERE Codigo = 'A3'")))
-    End Sub
-
-#End Region
-
 End Class

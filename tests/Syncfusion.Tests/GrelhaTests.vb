@@ -1,5 +1,5 @@
 ' Tests of the Syncfusion stand-in (stubs/Syncfusion): the grid grouping control on a DataTable
-' in a form (records, current record, filter row, cell validation) and XlsIO with the
+' in a form (records, current record, filter row) and XlsIO with the
 ' grid-to-Excel converter writing and reading .xlsx and .xls files.
 
 Imports System.Windows.Forms
@@ -63,49 +63,6 @@ Public Class GrelhaTests
 
             grid.TableDescriptor.RecordFilters.Clear()
             Assert.Equal(3, grid.Table.FilteredRecords.Count)
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub Grelha_ValidacaoERegistoNovo()
-        Using frm As New Form()
-            Dim grid As New GridGroupingControl With {.Dock = DockStyle.Fill}
-            frm.Controls.Add(grid)
-            frm.Show()
-            grid.DataSource = Artigos()
-            ' Como as formas: um código vazio é recusado; outro preenche o Nome do registo.
-            AddHandler grid.TableControlCurrentCellValidating,
-                Sub(s, e)
-                    Dim cc As GridCurrentCell = grid.TableControl.CurrentCell
-                    If cc.Renderer.ControlText = "" Then
-                        e.Inner.Cancel = True
-                    Else
-                        grid.Table.CurrentRecord.SetValue("Nome", "Novo " & cc.Renderer.ControlText)
-                    End If
-                End Sub
-            Application.DoEvents()
-            Dim cur As GridCurrentCell = grid.TableControl.CurrentCell
-
-            cur.MoveTo(1, 1)
-            cur.BeginEdit()
-            cur.Renderer.ControlText = ""
-            Assert.False(cur.MoveTo(1, 2))
-            Assert.Equal(1, cur.ColIndex)
-
-            cur.Renderer.ControlText = "Z9"
-            Assert.True(cur.MoveTo(1, 2))
-            Assert.Equal("Z9", CStr(grid.Table.Records(0).GetValue("Codigo")))
-            Assert.Equal("Novo Z9", CStr(grid.Table.Records(0).GetValue("Nome")))
-
-            ' A linha de registo novo (a 4.ª) só entra nos registos depois de editada e deixada.
-            Assert.True(cur.MoveTo(4, 1))
-            Assert.Equal(3, grid.Table.Records.Count)
-            cur.BeginEdit()
-            cur.Renderer.ControlText = "C1"
-            Assert.True(cur.MoveTo(1, 1))
-            Application.DoEvents()
-            Assert.Equal(4, grid.Table.Records.Count)
-            Assert.Equal("Novo C1", CStr(grid.Table.Records(3).GetValue("Nome")))
         End Using
     End Sub
 

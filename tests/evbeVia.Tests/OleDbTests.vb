@@ -1,4 +1,3 @@
-Imports System.Data.SqlClient
 Imports NPOI.HSSF.UserModel
 Imports NPOI.SS.UserModel
 Imports NPOI.XSSF.UserModel
@@ -89,8 +88,8 @@ Public Class OleDbTests
 End Class
 
 ''' <summary>
-''' evbeVia's Provider=sqloledb calls against the SQL Server stand-in, started once for these tests, with
-''' a database OLEDBTESTE whose EMPRESA table holds SIGLA 'DEMO' and an empty database OLEDBVAZIA.
+''' evbeVia's Provider=sqloledb calls against the SQL Server stand-in, started once for these tests with
+''' the sample databases: DEMO (its EMPRESA holds SIGLA 'DEMO') and DEMOHIST (no EMPRESA table).
 ''' </summary>
 Public Class OleDbSqlTests
     Implements IClassFixture(Of OleDbSqlTests.Servidor)
@@ -98,23 +97,7 @@ Public Class OleDbSqlTests
     Public Class Servidor
         Implements IDisposable
 
-        Public ReadOnly Sql As New SqlStandIn()
-
-        Public Sub New()
-            Sql.CriaBaseDados("OLEDBTESTE")
-            Sql.CriaBaseDados("OLEDBVAZIA")
-            Using oLigacao As New SqlConnection(Sql.ConnectionString("OLEDBTESTE"))
-                oLigacao.Open()
-                Using oComando As New SqlCommand("CREATE TABLE EMPRESA (SIGLA NVARCHAR(10), NOME NVARCHAR(80))", oLigacao)
-                    oComando.ExecuteNonQuery()
-                End Using
-                Using oComando As New SqlCommand("INSERT INTO EMPRESA (SIGLA, NOME) VALUES (@sigla, @nome)", oLigacao)
-                    oComando.Parameters.AddWithValue("@sigla", "DEMO")
-                    oComando.Parameters.AddWithValue("@nome", "Empresa de teste")
-                    oComando.ExecuteNonQuery()
-                End Using
-            End Using
-        End Sub
+        Public ReadOnly Sql As New SqlStandIn(bAmostra:=True)
 
         Public Sub Dispose() Implements IDisposable.Dispose
             Sql.Dispose()
@@ -134,7 +117,8 @@ Public Class OleDbSqlTests
     <Fact>
     Public Sub MsSql_DataBases_ListaAsBasesEOPedido()
         Dim lBases As List(Of String) = NovoMsSql().DataBases()
-        Assert.Contains("OLEDBTESTE", lBases)
+        Assert.Contains("DEMO", lBases)
+        Assert.Contains("DEMOHIST", lBases)
         Assert.Equal("Procurar bases de dados ...", lBases.Last())
     End Sub
 
@@ -150,11 +134,11 @@ Public Class OleDbSqlTests
     <Fact>
     Public Sub MsSql_IsSageNextValidDataBase_ProcuraASigla()
         Dim oMsSql As evbeVia.MsSql = NovoMsSql()
-        Assert.True(oMsSql.IsSageNextValidDataBase("OLEDBTESTE", "DEMO"))
-        Assert.False(oMsSql.IsSageNextValidDataBase("OLEDBTESTE", "OUTRA"))
+        Assert.True(oMsSql.IsSageNextValidDataBase("demo", "DEMO"))
+        Assert.False(oMsSql.IsSageNextValidDataBase("DEMO", "OUTRA"))
         ' An empty sigla only asks whether EMPRESA has rows; a database without EMPRESA gives False.
-        Assert.True(oMsSql.IsSageNextValidDataBase("OLEDBTESTE", ""))
-        Assert.False(oMsSql.IsSageNextValidDataBase("OLEDBVAZIA", ""))
+        Assert.True(oMsSql.IsSageNextValidDataBase("DEMO", ""))
+        Assert.False(oMsSql.IsSageNextValidDataBase("DEMOHIST", ""))
     End Sub
 
     <Fact>
