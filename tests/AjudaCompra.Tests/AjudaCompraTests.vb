@@ -196,10 +196,10 @@ Public Class AjudaCompraTests
             ' A003 (lot-controlled) has an empty CL01, which SQL Server reads as 0 in Coalesce(CL01,0)
             ' and the SQL stand-in does not: given as 0 here.
             p.Ler("UPDATE ClArt SET CL01='0' WHERE Codigo='A003'")
-            ' A sale of A003 in the history database, one line from warehouse A1 and one from A2.
-            p.LerEm("DEMOHIST", "INSERT INTO DocGcCab (TpDoc, Serie, NNumDoc, Ano, Data, TpTerc, Terceiro, NVias, AreaG, NatConta, SinalCt) VALUES ('FT', 'A', 6, @p0, @p1, 2, 'C001', 1, 4, 1, 1)", Year(Now), Today.AddDays(-60))
+            ' A sale of A003 in the history database in the period, one line from warehouse A1 and one from A2.
+            p.LerEm("DEMOHIST", "INSERT INTO DocGcCab (TpDoc, Serie, NNumDoc, Ano, Data, TpTerc, Terceiro, NVias, AreaG, NatConta, SinalCt) VALUES ('FT', 'A', 6, @p0, @p1, 2, 'C001', 1, 4, 1, 1)", p.Ano, New Date(p.Ano, 10, 16))
             For Each a In {({1, "A1"}), ({2, "A2"})}
-                p.LerEm("DEMOHIST", "INSERT INTO DocGcLin (TpDocum, Serie, NNumDoc, Ano, NumLinha, Artigo, Armazem, Quant, PrUnit, Valor, Data) VALUES ('FT', 'A', 6, @p0, @p1, 'A003', @p2, @p1, 15, 15, @p3)", Year(Now), a(0), a(1), Today.AddDays(-60))
+                p.LerEm("DEMOHIST", "INSERT INTO DocGcLin (TpDocum, Serie, NNumDoc, Ano, NumLinha, Artigo, Armazem, Quant, PrUnit, Valor, Data) VALUES ('FT', 'A', 6, @p0, @p1, 'A003', @p2, @p1, 15, 15, @p3)", p.Ano, a(0), a(1), New Date(p.Ano, 10, 16))
             Next
             p.Abrir()
             p.Controlo(Of ComboBox)("Cb_Opcao").SelectedIndex = 3
@@ -213,7 +213,7 @@ Public Class AjudaCompraTests
                                           Dim aLinhas As String() = Grelha(f, "Doc", "Quant")
                                           sDetalhe = f.Text & "|" & f.Controls.Find("Tb_Conta", True).First().Text & "|" & String.Join("|", aLinhas.OrderBy(Function(x) x))
                                           Dim g As GridGroupingControl = CType(f.Controls.Find("Grid", True).First(), GridGroupingControl)
-                                          g.TableControl.CurrentCell.MoveTo(Array.IndexOf(aLinhas, "FT/2026/A/2/1 2") + 1, 1)
+                                          g.TableControl.CurrentCell.MoveTo(Array.IndexOf(aLinhas, "FT/" & p.Ano & "/A/2/1 2") + 1, 1)
                                           Programa.Chamar(f, "Grid_TableControlCurrentCellKeyDown", g, New GridTableControlKeyEventArgs(g.TableControl, New KeyEventArgs(Keys.F6)))
                                           f.Close()
                                       End Sub)
@@ -221,7 +221,7 @@ Public Class AjudaCompraTests
             p.Chamar("Grid_TableControlCurrentCellControlDoubleClick", p.Grelha, New GridTableControlControlEventArgs(p.Grelha.TableControl, New ControlEventArgs(p.Grelha)))
 
             ' Warehouse A1 only, from both databases.
-            Assert.Equal("Detalhe Vendas do Período|A003/Tinta Branca 5L|FT/2026/A/2/1 2|FT/" & Year(Now) & "/A/6/1 1", sDetalhe)
+            Assert.Equal("Detalhe Vendas do Período|A003/Tinta Branca 5L|FT/" & p.Ano & "/A/2/1 2|FT/" & p.Ano & "/A/6/1 1", sDetalhe)
             Assert.Equal("L2026-01 FL-7781 2", sLotes)
         End Using
     End Sub

@@ -41,7 +41,16 @@ Public Class Programa
         Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
         AddHandler Application.Idle, AddressOf Responder
         EscreverIni()
+        ' The sample's documents are of 2026 (its day is 15-12-2026): they are moved by whole years
+        ' to this year, so that this year's sales, numbering and history stand as on that day.
+        For Each a In {({"DEMO", "DocGcCab"}), ({"DEMO", "DocGcLin"}), ({"DEMOHIST", "DocGcCab"}), ({"DEMOHIST", "DocGcLin"})}
+            LerEm(a(0), "UPDATE " & a(1) & " SET Ano = Ano + @p0, Data = DATEADD(year, @p0, Data)", Ano - 2026)
+        Next
+        Ler("UPDATE LoteMovs SET Ano = Ano + @p0", Ano - 2026)
     End Sub
+
+    ''' <summary>This year, to which the sample's 2026 is moved.</summary>
+    Public ReadOnly Property Ano As Integer = Today.Year
 
     ''' <summary>
     ''' The INI base name the program takes from its command line, here a relative path from
@@ -93,6 +102,9 @@ Public Class Programa
         cbContr.Items.AddRange({"Só Controlados", "Não Controlados", "Todos"})
         Controlo(Of ComboBox)("Cb_Opcao").Items.AddRange({"Necessidades", "Stock Mínimo", "Ambos", "Livre"})
         Principal.Limpar()
+        ' The period [Diversos] Datas gives (two quarters), up to the sample's day in this year.
+        Controlo(Of DateTimePicker)("dtp_UltData").Value = New Date(Ano, 12, 15)
+        Controlo(Of DateTimePicker)("dtp_PrData").Value = New Date(Ano, 6, 15)
         Campo("dtFornecGrelha") = New Cl_Dados().ListaFornecedores
         Grelha = Controlo(Of GridGroupingControl)("Grid")
         mJanela = New Form With {.Width = 1600, .Height = 600}
