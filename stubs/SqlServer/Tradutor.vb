@@ -573,6 +573,8 @@ Friend Class Tradutor
                 Return "last_insert_rowid()"
             Case "LEFT", "RIGHT"
                 Return "TSQL_" & nome.ToUpperInvariant() & "(" & todos() & ")"
+            Case "YEAR", "MONTH", "DAY"
+                Return "DATEPART(" & Literal(nome.ToLowerInvariant()) & "," & todos() & ")"
             Case "DATEADD", "DATEDIFF", "DATEPART", "DATENAME"
                 Dim s = Literal(t(args(0)(0)).Valor)
                 For n = 1 To args.Count - 1
@@ -1007,36 +1009,6 @@ Friend Class FNewId
     Inherits FuncaoSegura
     Protected Overrides Function Calcula(a() As Object) As Object
         Return Guid.NewGuid().ToString().ToUpperInvariant()
-    End Function
-End Class
-
-<SqliteFunction(Name:="YEAR", Arguments:=1, FuncType:=FunctionType.Scalar)>
-Friend Class FYear
-    Inherits FuncaoSegura
-    Protected Overrides Function Calcula(a() As Object) As Object
-        Dim d As DateTime
-        If Not LeData(a(0), d) Then Return DBNull.Value
-        Return CLng(d.Year)
-    End Function
-End Class
-
-<SqliteFunction(Name:="MONTH", Arguments:=1, FuncType:=FunctionType.Scalar)>
-Friend Class FMonth
-    Inherits FuncaoSegura
-    Protected Overrides Function Calcula(a() As Object) As Object
-        Dim d As DateTime
-        If Not LeData(a(0), d) Then Return DBNull.Value
-        Return CLng(d.Month)
-    End Function
-End Class
-
-<SqliteFunction(Name:="DAY", Arguments:=1, FuncType:=FunctionType.Scalar)>
-Friend Class FDay
-    Inherits FuncaoSegura
-    Protected Overrides Function Calcula(a() As Object) As Object
-        Dim d As DateTime
-        If Not LeData(a(0), d) Then Return DBNull.Value
-        Return CLng(d.Day)
     End Function
 End Class
 
