@@ -8,7 +8,8 @@
 '     else the environment variable MSSQL_SA_PASSWORD, else "sa". A wrong user or password is refused
 '     with error 18456, a database that does not exist with error 4060.
 '     --sample first creates, for each Sample/<Database>.sql beside this program whose database does not
-'     exist yet, that database from the script. --parent <pid>: ends when that process has ended.
+'     exist yet, that database: the ERP's tables from Sample/Tabelas.sql, then the script's rows.
+'     --parent <pid>: ends when that process has ended.
 '   mono SqlServer.exe --init <data folder> <script.sql> [database]
 '     Runs a T-SQL script (batches split by GO lines) through this server's own translator. Without
 '     CREATE DATABASE / USE in the script, it goes into <database> (default: the script's file name),
@@ -45,8 +46,13 @@ Module Program
             If args.Contains("--sample") Then
                 Dim sAmostras = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sample")
                 If Directory.Exists(sAmostras) Then
-                    For Each f In Directory.GetFiles(sAmostras, "*.sql").OrderBy(Function(x) x)
-                        If New Motor(sPasta).Ficheiro(Path.GetFileNameWithoutExtension(f)) Is Nothing Then CorreScript(sPasta, f, Nothing)
+                    Dim sTabelas = Path.Combine(sAmostras, "Tabelas.sql")
+                    For Each f In Directory.GetFiles(sAmostras, "*.sql").Where(Function(x) x <> sTabelas).OrderBy(Function(x) x)
+                        Dim sBase = Path.GetFileNameWithoutExtension(f)
+                        If New Motor(sPasta).Ficheiro(sBase) Is Nothing Then
+                            CorreScript(sPasta, sTabelas, sBase)
+                            CorreScript(sPasta, f, Nothing)
+                        End If
                     Next
                 End If
             End If

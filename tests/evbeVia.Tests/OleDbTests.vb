@@ -89,7 +89,7 @@ End Class
 
 ''' <summary>
 ''' evbeVia's Provider=sqloledb calls against the SQL Server stand-in, started once for these tests with
-''' the sample databases: DEMO (its EMPRESA holds SIGLA 'DEMO') and DEMOHIST (no EMPRESA table).
+''' the sample databases: DEMO (its EMPRESA holds SIGLA 'DEMO') and DEMOHIST (its EMPRESA has no row).
 ''' </summary>
 Public Class OleDbSqlTests
     Implements IClassFixture(Of OleDbSqlTests.Servidor)
@@ -136,7 +136,7 @@ Public Class OleDbSqlTests
         Dim oMsSql As evbeVia.MsSql = NovoMsSql()
         Assert.True(oMsSql.IsSageNextValidDataBase("demo", "DEMO"))
         Assert.False(oMsSql.IsSageNextValidDataBase("DEMO", "OUTRA"))
-        ' An empty sigla only asks whether EMPRESA has rows; a database without EMPRESA gives False.
+        ' An empty sigla only asks whether EMPRESA has rows; DEMOHIST's has none.
         Assert.True(oMsSql.IsSageNextValidDataBase("DEMO", ""))
         Assert.False(oMsSql.IsSageNextValidDataBase("DEMOHIST", ""))
     End Sub

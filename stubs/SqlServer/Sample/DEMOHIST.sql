@@ -1,20 +1,8 @@
 -- DEMOHIST: history database for 001_AjudaCompra ([Diversos] BDHistorico = DEMOHIST).
--- 001 reads [DEMOHIST].dbo.DocGcCab and .DocGcLin only (types, clients and suppliers come
--- from the company database). Same columns as in DEMO.sql. 'ANT-0001' is A001's old code
+-- Rows on the ERP's tables (Tabelas.sql): 001 reads [DEMOHIST].dbo.DocGcCab and .DocGcLin only
+-- (types, clients and suppliers come from the company database). 'ANT-0001' is A001's old code
 -- (DEMO ClArt.CL05), for edition D.
 -- Plain T-SQL, each statement ends with a semicolon at the end of a line.
-
-CREATE TABLE DocGcCab (TpDoc NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT, Ano SMALLINT, Data DATETIME,
-  TpTerc SMALLINT, Terceiro NVARCHAR(15), Sector NVARCHAR(10), Moeda NVARCHAR(5), Processo NVARCHAR(50),
-  VNumDoc NVARCHAR(30), Observ NVARCHAR(200), IvaInc SMALLINT, NVias SMALLINT, AreaG SMALLINT,
-  NatConta SMALLINT, TpOper SMALLINT, TpFStc SMALLINT, SinalCt SMALLINT, [Convert] SMALLINT, JaLiq SMALLINT,
-  CONSTRAINT PK_DocGcCab PRIMARY KEY (TpDoc, Serie, NNumDoc, Ano));
-CREATE TABLE DocGcLin (TpDocum NVARCHAR(5), Serie NVARCHAR(10), NNumDoc INT, Ano SMALLINT, NumLinha SMALLINT,
-  TpLinha SMALLINT, Artigo NVARCHAR(30), Descr NVARCHAR(100), Armazem NVARCHAR(10), Unidade NVARCHAR(5),
-  Factor FLOAT, Quant FLOAT, QtdOrig FLOAT, PrUnit FLOAT, TxDesc FLOAT, Desconto NVARCHAR(20), Iva FLOAT,
-  Valor FLOAT, CCusto NVARCHAR(10), Data DATETIME, MovStc SMALLINT, LinAnu SMALLINT, OrDoc NVARCHAR(5),
-  OrAno SMALLINT, OrSerie NVARCHAR(10), OrNum INT, OrLin SMALLINT, VlMovOri FLOAT, VlMovStk FLOAT, Vendedor NVARCHAR(10),
-  CONSTRAINT PK_DocGcLin PRIMARY KEY (TpDocum, Serie, NNumDoc, Ano, NumLinha));
 
 -- DocGcCab
 INSERT INTO DocGcCab VALUES ('FT', 'A', 5, 2025, '2025-12-20', 2, 'C001', 'S01', 'EUR', 'F 905', '', '', 0, 1, 4, 1, 2, 2, 1, 0, 0);
