@@ -79,42 +79,9 @@ Friend Class Tradutor
                 i = If(f < 0, n, f + 2)
             ElseIf c = "'"c OrElse ((c = "N"c OrElse c = "n"c) AndAlso i + 1 < n AndAlso s(i + 1) = "'"c) Then
                 If c <> "'"c Then i += 1
-                Dim sb As New StringBuilder
-                i += 1
-                While i < n
-                    If s(i) = "'"c Then
-                        If i + 1 < n AndAlso s(i + 1) = "'"c Then
-                            sb.Append("'"c)
-                            i += 2
-                        Else
-                            i += 1
-                            Exit While
-                        End If
-                    Else
-                        sb.Append(s(i))
-                        i += 1
-                    End If
-                End While
-                l.Add(New Tok(TipoTok.Texto, sb.ToString()))
+                l.Add(New Tok(TipoTok.Texto, Delimitado(s, i, "'"c)))
             ElseIf c = "["c OrElse c = """"c Then
-                Dim fecho As Char = If(c = "["c, "]"c, """"c)
-                Dim sb As New StringBuilder
-                i += 1
-                While i < n
-                    If s(i) = fecho Then
-                        If i + 1 < n AndAlso s(i + 1) = fecho Then
-                            sb.Append(fecho)
-                            i += 2
-                        Else
-                            i += 1
-                            Exit While
-                        End If
-                    Else
-                        sb.Append(s(i))
-                        i += 1
-                    End If
-                End While
-                l.Add(New Tok(TipoTok.Nome, sb.ToString()))
+                l.Add(New Tok(TipoTok.Nome, Delimitado(s, i, If(c = "["c, "]"c, """"c))))
             ElseIf Char.IsDigit(c) OrElse (c = "."c AndAlso i + 1 < n AndAlso Char.IsDigit(s(i + 1))) Then
                 Dim ini = i
                 If c = "0"c AndAlso i + 1 < n AndAlso (s(i + 1) = "x"c OrElse s(i + 1) = "X"c) Then
@@ -162,6 +129,30 @@ Friend Class Tradutor
     End Function
 
     ''' <summary>Index of the ')' that closes the '(' at i (or the end).</summary>
+    ''' <summary>
+    ''' The text after the opening delimiter at i up to the closing one (a doubled one stands for
+    ''' itself); i ends past the closing delimiter.
+    ''' </summary>
+    Private Shared Function Delimitado(s As String, ByRef i As Integer, fecho As Char) As String
+        Dim sb As New StringBuilder
+        i += 1
+        While i < s.Length
+            If s(i) = fecho Then
+                If i + 1 < s.Length AndAlso s(i + 1) = fecho Then
+                    sb.Append(fecho)
+                    i += 2
+                Else
+                    i += 1
+                    Exit While
+                End If
+            Else
+                sb.Append(s(i))
+                i += 1
+            End If
+        End While
+        Return sb.ToString()
+    End Function
+
     Public Shared Function FimParentese(t As List(Of Tok), i As Integer, fim As Integer) As Integer
         Dim d As Integer = 0
         For k = i To fim - 1
