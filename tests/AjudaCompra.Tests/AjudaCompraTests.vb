@@ -25,14 +25,14 @@ Public Class AjudaCompraTests
     Public Sub Parametros_GravaEFicamNoFormulario()
         Using p As New Programa
             p.Abrir()
-            p.Responder("FrmParametros", Sub(f)
-                                             f.Controls.Find("Tb_Arm", True).First().Text = "A2"
-                                             CType(f.Controls.Find("cb_Datas", True).First(), ComboBox).SelectedIndex = 3
-                                             CType(f.Controls.Find("Cb_Decidir", True).First(), ComboBox).SelectedIndex = 2
-                                             CType(f.Controls.Find("Cb_Opcao", True).First(), ComboBox).SelectedIndex = 3
-                                             CType(f.Controls.Find("cb_Contr", True).First(), ComboBox).SelectedIndex = 0
-                                             Programa.Chamar(f, "BtConf_Click")
-                                         End Sub)
+            Janelas.Quando("FrmParametros", Sub(f)
+                                                f.Controls.Find("Tb_Arm", True).First().Text = "A2"
+                                                CType(f.Controls.Find("cb_Datas", True).First(), ComboBox).SelectedIndex = 3
+                                                CType(f.Controls.Find("Cb_Decidir", True).First(), ComboBox).SelectedIndex = 2
+                                                CType(f.Controls.Find("Cb_Opcao", True).First(), ComboBox).SelectedIndex = 3
+                                                CType(f.Controls.Find("cb_Contr", True).First(), ComboBox).SelectedIndex = 0
+                                                Programa.Chamar(f, "BtConf_Click")
+                                            End Sub)
             p.Chamar("Bt_Param_Click")
 
             Dim oIni As New Geral.ini With {.FicheiroIni = p.FicheiroIni}
@@ -56,10 +56,10 @@ Public Class AjudaCompraTests
                 ' The focus comes to the field first, as when the user moves on from the one before
                 ' (leaving a group clears the family below it).
                 p.Controlo(Of TextBox)(a(1)).Select()
-                p.Responder("Lista", Sub(f)
-                                         lTitulos.Add(f.Text)
-                                         Programa.Chamar(f, "bt_Escolher_Click")
-                                     End Sub)
+                Janelas.Quando("Lista", Sub(f)
+                                            lTitulos.Add(f.Text)
+                                            Programa.Chamar(f, "bt_Escolher_Click")
+                                        End Sub)
                 p.Chamar(a(0))
                 Assert.Equal(a(2), p.Controlo(Of TextBox)(a(1)).Text)
             Next
@@ -205,18 +205,18 @@ Public Class AjudaCompraTests
             p.Controlo(Of ComboBox)("Cb_Opcao").SelectedIndex = 3
             p.Chamar("bt_Atual_Click")
             Dim sDetalhe As String = "", sLotes As String = ""
-            p.Responder("FrmLotes_NumSerie", Sub(f)
-                                                 sLotes = String.Join("|", Grelha(f, "CodLot", "VossLote", "Quant"))
-                                                 f.Close()
-                                             End Sub)
-            p.Responder("FrmDetalhe", Sub(f)
-                                          Dim aLinhas As String() = Grelha(f, "Doc", "Quant")
-                                          sDetalhe = f.Text & "|" & f.Controls.Find("Tb_Conta", True).First().Text & "|" & String.Join("|", aLinhas.OrderBy(Function(x) x))
-                                          Dim g As GridGroupingControl = CType(f.Controls.Find("Grid", True).First(), GridGroupingControl)
-                                          g.TableControl.CurrentCell.MoveTo(Array.IndexOf(aLinhas, "FT/" & p.Ano & "/A/2/1 2") + 1, 1)
-                                          Programa.Chamar(f, "Grid_TableControlCurrentCellKeyDown", g, New GridTableControlKeyEventArgs(g.TableControl, New KeyEventArgs(Keys.F6)))
-                                          f.Close()
-                                      End Sub)
+            Janelas.Quando("FrmLotes_NumSerie", Sub(f)
+                                                    sLotes = String.Join("|", Grelha(f, "CodLot", "VossLote", "Quant"))
+                                                    f.Close()
+                                                End Sub)
+            Janelas.Quando("FrmDetalhe", Sub(f)
+                                             Dim aLinhas As String() = Grelha(f, "Doc", "Quant")
+                                             sDetalhe = f.Text & "|" & f.Controls.Find("Tb_Conta", True).First().Text & "|" & String.Join("|", aLinhas.OrderBy(Function(x) x))
+                                             Dim g As GridGroupingControl = CType(f.Controls.Find("Grid", True).First(), GridGroupingControl)
+                                             g.TableControl.CurrentCell.MoveTo(Array.IndexOf(aLinhas, "FT/" & p.Ano & "/A/2/1 2") + 1, 1)
+                                             Programa.Chamar(f, "Grid_TableControlCurrentCellKeyDown", g, New GridTableControlKeyEventArgs(g.TableControl, New KeyEventArgs(Keys.F6)))
+                                             f.Close()
+                                         End Sub)
             p.IrPara("A003", "VendasPeriodo")
             p.Chamar("Grid_TableControlCurrentCellControlDoubleClick", p.Grelha, New GridTableControlControlEventArgs(p.Grelha.TableControl, New ControlEventArgs(p.Grelha)))
 
@@ -241,10 +241,10 @@ Public Class AjudaCompraTests
 
             Dim sDetalhe As String = ""
             For Each sColuna As String In {"ENC", "ENCS"}
-                p.Responder("FrmDetalhe", Sub(f)
-                                              sDetalhe &= f.Controls.Find("Tb_Conta", True).First().Text & "|" & String.Join("|", Grelha(f, "Doc", "Quant")) & "|"
-                                              f.Close()
-                                          End Sub)
+                Janelas.Quando("FrmDetalhe", Sub(f)
+                                                 sDetalhe &= f.Controls.Find("Tb_Conta", True).First().Text & "|" & String.Join("|", Grelha(f, "Doc", "Quant")) & "|"
+                                                 f.Close()
+                                             End Sub)
                 p.IrPara("A001", sColuna)
                 p.Chamar("Grid_TableControlCurrentCellControlDoubleClick", p.Grelha, New GridTableControlControlEventArgs(p.Grelha.TableControl, New ControlEventArgs(p.Grelha)))
             Next
@@ -266,7 +266,7 @@ Public Class AjudaCompraTests
             p.Abrir()
             p.Chamar("bt_Atual_Click")
             Dim sFicheiro As String = IO.Path.Combine(p.Pasta, "Proposta")
-            p.EscolherFicheiro(sFicheiro)
+            Janelas.EscolherFicheiro(sFicheiro)
             p.Chamar("Bt_Excel_Click")
 
             Using oExcel As New Syncfusion.XlsIO.ExcelEngine

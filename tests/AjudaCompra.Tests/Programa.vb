@@ -4,42 +4,35 @@ Imports System.Windows.Forms
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 Imports Xunit
 
-' The windows are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' 001 behind its licence check: the SQL Server stand-in with the sample company DEMO (and its
 ''' history database DEMOHIST), the INI file (SQL, ERP API and [Diversos]), the ERP API stand-in on
 ''' the same server, and FrmAjuda with what its Load does past the check, for the edition letter the
 ''' licence would give. FrmAjuda is never shown (its Load would end the process at the licence), so
 ''' its grid is shown in a window of its own. Every message box is answered and its text kept in
-''' Mensagens; other windows are answered by Responder.
+''' Mensagens; other windows are answered with Janelas.Quando.
 ''' </summary>
 Public Class Programa
     Implements IDisposable
 
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly Pasta As String
-    Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Mensagens As List(Of String)
     Public Principal As FrmAjuda
     Public Grelha As GridGroupingControl
     Private mJanela As Form
-    Private mVistas As New HashSet(Of Form)
-    Private mRespostas As New Dictionary(Of String, Action(Of Form))
+    Private ReadOnly mJanelas As Janelas
     Private ReadOnly sPastaPerfil As String = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile) & "\Lorveno"
     Private ReadOnly bPastaPerfil As Boolean = IO.Directory.Exists(sPastaPerfil)
 
     Public Sub New()
-        ' As LANG=pt_PT does for the program (under Mono the form's decimal separator comes from Application).
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
-        Application.CurrentCulture = Threading.Thread.CurrentThread.CurrentCulture
         Sql = New SqlStandIn(True)
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
+        ' As LANG=pt_PT does for the program (under Mono the form's decimal separator comes from Application).
+        Application.CurrentCulture = Threading.Thread.CurrentThread.CurrentCulture
         Pasta = IO.Path.Combine(Sql.PastaDados, "PUBLIC")
         IO.Directory.CreateDirectory(Pasta)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
-        AddHandler Application.Idle, AddressOf Responder
         EscreverIni()
         ' The sample's documents are of 2026 (its day is 15-12-2026): they are moved by whole years
         ' to this year, so that this year's sales, numbering and history stand as on that day.
@@ -187,54 +180,11 @@ Public Class Programa
         Return dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray.Select(Function(v) If(TypeOf v Is Date, CDate(v).ToString("yyyy-MM-dd"), CStr(v & ""))))).ToArray()
     End Function
 
-#Region "Janelas"
-
-    ''' <summary>Runs this on the next window of the type named when it opens, once the loop is idle.</summary>
-    Public Sub Responder(ByVal sTipo As String, ByVal resposta As Action(Of Form))
-        mRespostas(sTipo) = resposta
-    End Sub
-
-    ''' <summary>Answers the next file dialog with this file.</summary>
-    Public Sub EscolherFicheiro(ByVal sFicheiro As String)
-        Responder("DialogForm", Sub(f)
-                                    Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
-                                    Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                End Sub)
-    End Sub
-
-    Public Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
-    End Function
-
-    Private Sub Responder(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If Not f.Visible OrElse mVistas.Contains(f) Then Continue For
-            Dim sTipo As String = f.GetType().Name
-            If sTipo = "MessageBoxForm" Then
-                mVistas.Add(f)
-                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                Dim oBotao As Button = f.Controls.OfType(Of Button).First()
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            ElseIf mRespostas.ContainsKey(sTipo) Then
-                mVistas.Add(f)
-                Dim resposta As Action(Of Form) = mRespostas(sTipo)
-                mRespostas.Remove(sTipo)
-                f.BeginInvoke(Sub() resposta(f))
-            End If
-        Next
-    End Sub
-
-#End Region
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler Application.Idle, AddressOf Responder
+        mJanelas.Dispose()
         If mJanela IsNot Nothing Then mJanela.Dispose()
         If Principal IsNot Nothing Then Principal.Dispose()
-        ' The API session lives in the module for the whole process: end it, as the program's exit does.
-        Dim oCampo As FieldInfo = GetType(FrmAjuda).Assembly.GetType("AjudaCompra.Variaveis").GetField("mApiXGCO")
-        Dim oApi As brileVex.BaseXGCOApi = CType(oCampo.GetValue(Nothing), brileVex.BaseXGCOApi)
-        If oApi IsNot Nothing Then oApi.Terminar()
-        oCampo.SetValue(Nothing, Nothing)
+        Janelas.TerminarApi(GetType(FrmAjuda).Assembly.GetType("AjudaCompra.Variaveis"))
         ' LigaBD makes the profile's Lorveno folder; it stays only if it was there before.
         If Not bPastaPerfil AndAlso IO.Directory.Exists(sPastaPerfil) Then IO.Directory.Delete(sPastaPerfil, True)
         Sql.Dispose()

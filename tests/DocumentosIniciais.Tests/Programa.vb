@@ -1,10 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Xunit
-
-' The windows are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' 006 behind its licence check: the SQL Server stand-in with the sample companies DEMO (the old one,
@@ -18,21 +14,18 @@ Public Class Programa
 
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly PastaLog As String
-    Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Mensagens As List(Of String)
     Public Principal As FrmDocumentos
 
-    Private mVistas As New HashSet(Of Form)
+    Private ReadOnly mJanelas As Janelas
 
     ''' <summary>With bBdNova the INI also holds the new database's SQL and API settings.</summary>
     Public Sub New(Optional ByVal bBdNova As Boolean = True)
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
         Sql = New SqlStandIn(True)
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
         PastaLog = IO.Path.Combine(Sql.PastaDados, "Logs")
         IO.Directory.CreateDirectory(PastaLog)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
-        AddHandler Application.Idle, AddressOf ResponderMensagens
         EscreverIni(bBdNova)
     End Sub
 
@@ -134,28 +127,15 @@ Public Class Programa
         Return dt.Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)).ToArray()
     End Function
 
-    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
-                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                Dim oBotao As Button = f.Controls.OfType(Of Button).First()
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            End If
-        Next
-    End Sub
-
     ''' <summary>Closes the window and ends the API session, which lives in the module for the whole process, as the program's exit would.</summary>
     Public Sub Fechar()
         If Principal IsNot Nothing Then Principal.Dispose()
         Principal = Nothing
-        Dim oCampo As FieldInfo = GetType(FrmDocumentos).Assembly.GetType("DocumentosIniciais.Variaveis").GetField("mApiXGCO")
-        Dim oApi As brileVex.BaseXGCOApi = CType(oCampo.GetValue(Nothing), brileVex.BaseXGCOApi)
-        If oApi IsNot Nothing Then oApi.Terminar()
-        oCampo.SetValue(Nothing, Nothing)
+        Janelas.TerminarApi(GetType(FrmDocumentos).Assembly.GetType("DocumentosIniciais.Variaveis"))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas.Dispose()
         Fechar()
         Sql.Dispose()
     End Sub

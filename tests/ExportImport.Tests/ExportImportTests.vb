@@ -131,7 +131,7 @@ Public Class ExportImportTests
     Private Shared Sub Carregar(ByVal f As FrmImportar, ByVal sFicheiro As String)
         Programa.Preencher(f, "Tb_Forn", "F001", "Tb_TpDoc", "VFA", "Tb_Serie", "A", "Tb_Arm", "A1", "Tb_Setor", "S01")
         CType(Programa.Campo(f, "dtp_PrData"), DateTimePicker).Value = New Date(2026, 12, 15)
-        Programa.EscolherFicheiro(sFicheiro)
+        Janelas.EscolherFicheiro(sFicheiro)
         Programa.Carregar(f, "Bt_Folder")
     End Sub
 

@@ -1,10 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Xunit
-
-' The windows are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' 002 as its start leaves it: the SQL Server stand-in with the sample company DEMO, a PUBLIC folder
@@ -17,21 +13,18 @@ Public Class Programa
 
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly PastaPublica As String
-    Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Mensagens As List(Of String)
 
-    Private ReadOnly mVistas As New HashSet(Of Form)
-    Private ReadOnly mJanelas As New List(Of Form)
+    Private ReadOnly mJanelas As Janelas
+    Private ReadOnly mAbertas As New List(Of Form)
 
     Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
         Sql = New SqlStandIn(True)
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
         PastaPublica = IO.Path.Combine(Sql.PastaDados, "PUBLIC")
         IO.Directory.CreateDirectory(PastaPublica)
         Environment.SetEnvironmentVariable("PUBLIC", PastaPublica)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
-        AddHandler Application.Idle, AddressOf ResponderMensagens
         EscreverIni()
     End Sub
 
@@ -63,7 +56,7 @@ Public Class Programa
     ''' <summary>Creates a screen and shows it (its Load runs).</summary>
     Public Function Abrir(Of T As {Form, New})() As T
         Dim f As New T
-        mJanelas.Add(f)
+        mAbertas.Add(f)
         f.Show()
         f.Activate()
         Application.DoEvents()
@@ -107,62 +100,23 @@ Public Class Programa
         Application.DoEvents()
     End Sub
 
-    ''' <summary>Answers the next file dialog with this file, once the message loop is idle.</summary>
-    Public Shared Sub EscolherFicheiro(ByVal sFicheiro As String)
-        Dim h As EventHandler = Nothing
-        h = Sub(s, e)
-                Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "DialogForm")
-                If f IsNot Nothing Then
-                    RemoveHandler Application.Idle, h
-                    f.BeginInvoke(Sub()
-                                      Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
-                                      Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                  End Sub)
-                End If
-            End Sub
-        AddHandler Application.Idle, h
-    End Sub
-
     ''' <summary>
     ''' Answers the next pick list (Geral.Lista): keeps the codes it shows and chooses the row of this
     ''' code with its Escolher button.
     ''' </summary>
     Public Shared Function EscolherNaLista(ByVal sCodigo As String) As List(Of String)
         Dim lCodigos As New List(Of String)
-        Dim h As EventHandler = Nothing
-        h = Sub(s, e)
-                Dim f As Form = Application.OpenForms.OfType(Of Geral.Lista).FirstOrDefault(Function(x) x.Visible)
-                If f IsNot Nothing Then
-                    RemoveHandler Application.Idle, h
-                    f.BeginInvoke(Sub()
-                                      Dim rede As DataGridView = Todos(f).OfType(Of DataGridView).First()
-                                      For Each r As DataGridViewRow In rede.Rows
-                                          Dim sLinha As String = CType(r.DataBoundItem, DataRowView)("Código").ToString()
-                                          lCodigos.Add(sLinha)
-                                          If sLinha = sCodigo Then rede.CurrentCell = r.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
-                                      Next
-                                      CType(Campo(f, "bt_Escolher"), Button).PerformClick()
-                                  End Sub)
-                End If
-            End Sub
-        AddHandler Application.Idle, h
+        Janelas.Quando("Lista", Sub(f)
+                                    Dim rede As DataGridView = Janelas.Todos(f).OfType(Of DataGridView).First()
+                                    For Each r As DataGridViewRow In rede.Rows
+                                        Dim sLinha As String = CType(r.DataBoundItem, DataRowView)("Código").ToString()
+                                        lCodigos.Add(sLinha)
+                                        If sLinha = sCodigo Then rede.CurrentCell = r.Cells.Cast(Of DataGridViewCell).First(Function(c) c.Visible)
+                                    Next
+                                    CType(Campo(f, "bt_Escolher"), Button).PerformClick()
+                                End Sub)
         Return lCodigos
     End Function
-
-    Private Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
-    End Function
-
-    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
-                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                Dim aBotoes As List(Of Button) = f.Controls.OfType(Of Button).ToList()
-                Dim oBotao As Button = If(aBotoes.FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Yes"), aBotoes.First())
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            End If
-        Next
-    End Sub
 
 #End Region
 
@@ -195,12 +149,12 @@ Public Class Programa
 
     Public Sub Dispose() Implements IDisposable.Dispose
         ' Closing a screen ends its API session (FrmImportar_Closing), as the program's exit does.
-        For Each f As Form In mJanelas
+        For Each f As Form In mAbertas
             If Not f.IsDisposed Then f.Close()
             f.Dispose()
         Next
         Application.DoEvents()
-        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas.Dispose()
         ' The API object lives in the module for the whole process: the next start makes a new one.
         GetType(Export_Import.FrmImportar).Assembly.GetType("Export_Import.Variaveis").GetField("mApiXGCO").SetValue(Nothing, Nothing)
         Sql.Dispose()

@@ -4,9 +4,6 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports Xunit
 
-' The windows are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
-
 ''' <summary>
 ''' 004 behind its licence check: the SQL Server stand-in with the sample company DEMO, the INI file
 ''' (SQL, ERP API and SMTP settings) under the user's LORVENO folder with a name of its own, the ERP
@@ -19,29 +16,26 @@ Public Class Programa
 
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly Correio As New CaixaSmtp
-    Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Mensagens As List(Of String)
     Public ReadOnly NomeIni As String = "GalnoTro-Teste-" & Guid.NewGuid().ToString("N").Substring(0, 8)
     Public ReadOnly FicheiroIni As String
 
     Private ReadOnly mPastaLorveno As String
     Private ReadOnly mCriouPasta As Boolean
-    Private ReadOnly mVistas As New HashSet(Of Form)
+    Private ReadOnly mJanelas As Janelas
     Private ReadOnly mAbertas As New List(Of Form)
 
     Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
         Sql = New SqlStandIn(True)
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
         Environment.SetEnvironmentVariable("PUBLIC", Sql.PastaDados)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
         Dim sPerfil As String = Environment.GetFolderPath(Environment.SpecialFolder.UserProfile)
         mPastaLorveno = IO.Path.Combine(sPerfil, "LORVENO")
         mCriouPasta = Not IO.Directory.Exists(mPastaLorveno)
         IO.Directory.CreateDirectory(mPastaLorveno)
         ' As FrmLogin names it: %USERPROFILE%\LORVENO\<name>.isi
         FicheiroIni = sPerfil & "\LORVENO\" & NomeIni & ".isi"
-        AddHandler Application.Idle, AddressOf ResponderMensagens
         EscreverIni()
     End Sub
 
@@ -144,15 +138,8 @@ Public Class Programa
 
     ''' <summary>Answers the next file dialog with this file, once the message loop is idle.</summary>
     Public Shared Sub EscolherFicheiro(ByVal sFicheiro As String)
-        QuandoAbrir("DialogForm", Sub(f)
-                                      Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
-                                      Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                  End Sub)
+        QuandoAbrir("DialogForm", Sub(f) Janelas.ResponderDialogo(f, sFicheiro))
     End Sub
-
-    Private Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
-    End Function
 
     ''' <summary>FrmMovimentos as FrmMain opens it (inTipo), shown; its Load has run.</summary>
     Public Function AbrirPedidos(ByVal iTipo As Short) As FrmMovimentos
@@ -293,16 +280,6 @@ Public Class Programa
         Chamar(f, sHandler, New Syncfusion.Windows.Forms.Grid.Grouping.GridTableControlControlEventArgs(g.TableControl, Nothing))
     End Sub
 
-    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
-                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                Dim oBotao As Button = f.Controls.OfType(Of Button).First()
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            End If
-        Next
-    End Sub
-
 #End Region
 
 #Region "Dados"
@@ -347,7 +324,7 @@ Public Class Programa
     Public Sub Dispose() Implements IDisposable.Dispose
         Dim oErro As Exception = ErroNaJanela
         ErroNaJanela = Nothing
-        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas.Dispose()
         For Each f As Form In mAbertas
             f.Dispose()
         Next

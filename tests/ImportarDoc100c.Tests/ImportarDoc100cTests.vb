@@ -226,7 +226,7 @@ Public Class ImportarDoc100cTests
             p.Abrir()
             p.Carregar(FolhaE(p, {"A001", 10}))
             Dim sFicheiro As String = IO.Path.Combine(p.Sql.PastaDados, "grelha")
-            Programa.EscolherFicheiro(sFicheiro)
+            Janelas.EscolherFicheiro(sFicheiro)
             p.Chamar("Bt_Excel_Click")
 
             Using oMotor As New Syncfusion.XlsIO.ExcelEngine

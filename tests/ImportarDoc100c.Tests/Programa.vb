@@ -2,10 +2,6 @@ Imports System.Data.SqlClient
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports Syncfusion.XlsIO
-Imports Xunit
-
-' The windows are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' 008 behind its licence check: the SQL Server stand-in with the sample companies, the INI file in
@@ -20,19 +16,16 @@ Public Class Programa
 
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly Versao As String
-    Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Mensagens As List(Of String)
     Public Principal As FrmImportar
 
-    Private mVistas As New HashSet(Of Form)
+    Private ReadOnly mJanelas As Janelas
 
     Public Sub New(ByVal sVersao As String)
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
         Versao = sVersao
         Sql = New SqlStandIn(True)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
-        AddHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
         EscreverIni()
     End Sub
 
@@ -114,7 +107,7 @@ Public Class Programa
 
     ''' <summary>Chooses the file in the window's dialog (Bt_Folder) and checks it.</summary>
     Public Sub Carregar(ByVal sFicheiro As String)
-        EscolherFicheiro(sFicheiro)
+        Janelas.EscolherFicheiro(sFicheiro)
         Chamar("Bt_Folder_Click")
     End Sub
 
@@ -189,59 +182,18 @@ Public Class Programa
 
 #Region "Janelas"
 
-    ''' <summary>Answers the next file dialog with this file, once the message loop is idle.</summary>
-    Public Shared Sub EscolherFicheiro(ByVal sFicheiro As String)
-        Dim h As EventHandler = Nothing
-        h = Sub(s, e)
-                Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "DialogForm")
-                If f IsNot Nothing Then
-                    RemoveHandler Application.Idle, h
-                    f.BeginInvoke(Sub()
-                                      Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
-                                      Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                  End Sub)
-                End If
-            End Sub
-        AddHandler Application.Idle, h
-    End Sub
-
     ''' <summary>Once a window of this type shows, does this to it (with its controls by name).</summary>
     Public Shared Sub Quando(ByVal sTipo As String, ByVal acao As Action(Of Func(Of String, Control)))
-        Dim h As EventHandler = Nothing
-        h = Sub(s, e)
-                Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = sTipo)
-                If f IsNot Nothing Then
-                    RemoveHandler Application.Idle, h
-                    f.BeginInvoke(Sub() acao(Function(sNome) f.Controls.Find(sNome, True).First()))
-                End If
-            End Sub
-        AddHandler Application.Idle, h
-    End Sub
-
-    Private Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
-    End Function
-
-    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
-                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                Dim oBotao As Button = f.Controls.OfType(Of Button).First()
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            End If
-        Next
+        Janelas.Quando(sTipo, Sub(f) acao(Function(sNome) f.Controls.Find(sNome, True).First()))
     End Sub
 
 #End Region
 
     ''' <summary>Closes the window and ends the API session, which lives in the module for the whole process, as the program's exit would.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas.Dispose()
         If Principal IsNot Nothing Then Principal.Dispose()
-        Dim oCampo As FieldInfo = GetType(FrmImportar).Assembly.GetType("ImportarDoc100c.Variaveis").GetField("mApiXGCO")
-        Dim oApi As brileVex.BaseXGCOApi = CType(oCampo.GetValue(Nothing), brileVex.BaseXGCOApi)
-        If oApi IsNot Nothing Then oApi.Terminar()
-        oCampo.SetValue(Nothing, Nothing)
+        Janelas.TerminarApi(GetType(FrmImportar).Assembly.GetType("ImportarDoc100c.Variaveis"))
         Sql.Dispose()
     End Sub
 

@@ -8,7 +8,7 @@ Public Class ImportarSAFTTests
     Public Sub EscolherFicheiro_FicaNoCampo()
         Using p As New Programa
             p.Abrir()
-            Programa.EscolherFicheiro(sSaft)
+            Janelas.EscolherFicheiro(sSaft)
             p.Chamar("Bt_Fic_Ar_Click")
             Assert.Equal(sSaft, p.Texto("Tb_Fic_Ar"))
         End Using

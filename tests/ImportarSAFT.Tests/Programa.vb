@@ -1,10 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.Reflection
 Imports System.Windows.Forms
-Imports Xunit
-
-' The windows are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' 009 behind its licence check: the SQL Server stand-in with the sample company DEMO, a PUBLIC folder
@@ -18,23 +14,20 @@ Public Class Programa
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly PastaPublica As String
     Public ReadOnly PastaLog As String
-    Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Mensagens As List(Of String)
     Public Principal As FrmImportar
 
-    Private mVistas As New HashSet(Of Form)
+    Private ReadOnly mJanelas As Janelas
 
     Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
         Sql = New SqlStandIn(True)
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
         PastaPublica = IO.Path.Combine(Sql.PastaDados, "PUBLIC")
         PastaLog = IO.Path.Combine(Sql.PastaDados, "Logs")
         IO.Directory.CreateDirectory(PastaPublica)
         IO.Directory.CreateDirectory(PastaLog)
         Environment.SetEnvironmentVariable("PUBLIC", PastaPublica)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
-        AddHandler Application.Idle, AddressOf ResponderMensagens
         EscreverIni()
     End Sub
 
@@ -97,48 +90,10 @@ Public Class Programa
         Return dt
     End Function
 
-#Region "Janelas"
-
-    ''' <summary>Answers the next file dialog with this file, once the message loop is idle.</summary>
-    Public Shared Sub EscolherFicheiro(ByVal sFicheiro As String)
-        Dim h As EventHandler = Nothing
-        h = Sub(s, e)
-                Dim f As Form = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(x) x.Visible AndAlso x.GetType().Name = "DialogForm")
-                If f IsNot Nothing Then
-                    RemoveHandler Application.Idle, h
-                    f.BeginInvoke(Sub()
-                                      Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
-                                      Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                                  End Sub)
-                End If
-            End Sub
-        AddHandler Application.Idle, h
-    End Sub
-
-    Private Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
-    End Function
-
-    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
-                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                Dim oBotao As Button = f.Controls.OfType(Of Button).First()
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            End If
-        Next
-    End Sub
-
-#End Region
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas.Dispose()
         If Principal IsNot Nothing Then Principal.Dispose()
-        ' The API session lives in the module for the whole process: end it, as the program's exit does.
-        Dim oCampo As FieldInfo = GetType(FrmImportar).Assembly.GetType("ImportarSAFT.Variaveis").GetField("mApiXGCO")
-        Dim oApi As brileVex.BaseXGCOApi = CType(oCampo.GetValue(Nothing), brileVex.BaseXGCOApi)
-        If oApi IsNot Nothing Then oApi.Terminar()
-        oCampo.SetValue(Nothing, Nothing)
+        Janelas.TerminarApi(GetType(FrmImportar).Assembly.GetType("ImportarSAFT.Variaveis"))
         Sql.Dispose()
     End Sub
 

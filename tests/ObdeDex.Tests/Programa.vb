@@ -1,10 +1,5 @@
 Imports System.Data.SqlClient
-Imports System.Reflection
 Imports System.Windows.Forms
-Imports Xunit
-
-' The forms are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' 003 as its start runs it: the SQL Server stand-in with the sample company DEMO, a PUBLIC folder
@@ -17,23 +12,18 @@ Public Class Programa
 
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly PastaPublica As String
-    Public ReadOnly Mensagens As New List(Of String)
-    ''' <summary>A message containing this text is answered No.</summary>
-    Public Property ResponderNao As String = Nothing
+    Public ReadOnly Mensagens As List(Of String)
     Public Principal As FrmMain
 
-    Private mVistas As New HashSet(Of Form)
+    Private ReadOnly mJanelas As Janelas
 
     Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
         Sql = New SqlStandIn(True)
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
         PastaPublica = IO.Path.Combine(Sql.PastaDados, "PUBLIC")
         IO.Directory.CreateDirectory(PastaPublica)
         Environment.SetEnvironmentVariable("PUBLIC", PastaPublica)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
-        AddHandler Application.Idle, AddressOf ResponderMensagens
         Erros.Clear()
     End Sub
 
@@ -147,11 +137,7 @@ Public Class Programa
 
     ''' <summary>Answers the next file dialog with this file.</summary>
     Public Shared Sub EscolherFicheiro(ByVal sFicheiro As String)
-        AoAbrir(Of Form)(Sub(f)
-                             Dim oNome As ComboBox = Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-                             oNome.Text = sFicheiro
-                             Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
-                         End Sub, Function(f) f.GetType().Name = "DialogForm")
+        AoAbrir(Of Form)(Sub(f) Janelas.ResponderDialogo(f, sFicheiro), Function(f) f.GetType().Name = "DialogForm")
     End Sub
 
     Public Shared Function Campo(ByVal f As Control, ByVal sNome As String) As Control
@@ -168,27 +154,10 @@ Public Class Programa
         CType(Campo(f, sBotao), Button).PerformClick()
     End Sub
 
-    Private Shared Function Todos(ByVal c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control).SelectMany(Function(x) {x}.Concat(Todos(x)))
-    End Function
-
-    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
-                Dim sTexto As String = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
-                Mensagens.Add(sTexto)
-                Dim sBotao As String = If(ResponderNao IsNot Nothing AndAlso sTexto.Contains(ResponderNao), "No", "Yes")
-                Dim oBotoes = f.Controls.OfType(Of Button).ToList()
-                Dim oBotao As Button = If(oBotoes.FirstOrDefault(Function(b) b.Text = sBotao), oBotoes.First())
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            End If
-        Next
-    End Sub
-
 #End Region
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas.Dispose()
         If Principal IsNot Nothing AndAlso Not Principal.IsDisposed Then Principal.Close()
         Sql.Dispose()
     End Sub

@@ -2,10 +2,6 @@ Imports System.Data.SqlClient
 Imports System.Reflection
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
-Imports Xunit
-
-' The forms are modal and WinForms runs on one thread at a time under Mono.
-<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
 ''' 005 as its start runs it: the SQL Server stand-in with the sample company DEMO, a PUBLIC folder
@@ -18,10 +14,10 @@ Public Class Programa
 
     Public ReadOnly Sql As SqlStandIn
     Public ReadOnly PastaPublica As String
-    Public ReadOnly Mensagens As New List(Of String)
+    Public ReadOnly Mensagens As List(Of String)
     Public Principal As FrmProcessar
 
-    Private mVistas As New HashSet(Of Form)
+    Private ReadOnly mJanelas As Janelas
 
     ''' <summary>The command line Command() reads: Mono keeps it in the runtime, set here as the program's own start would get it.</summary>
     <DllImport("__Internal", EntryPoint:="mono_runtime_set_main_args")>
@@ -29,15 +25,12 @@ Public Class Programa
     End Function
 
     Public Sub New()
-        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("pt-PT")
         Sql = New SqlStandIn(True)
+        mJanelas = New Janelas(Sql)
+        Mensagens = mJanelas.Mensagens
         PastaPublica = IO.Path.Combine(Sql.PastaDados, "PUBLIC")
         IO.Directory.CreateDirectory(PastaPublica)
         Environment.SetEnvironmentVariable("PUBLIC", PastaPublica)
-        Environment.SetEnvironmentVariable("ERPAPI_SERVER", Sql.Servidor)
-        Environment.SetEnvironmentVariable("ERPAPI_USER", SqlStandIn.Utilizador)
-        Environment.SetEnvironmentVariable("ERPAPI_PASSWORD", SqlStandIn.Password)
-        AddHandler Application.Idle, AddressOf ResponderMensagens
     End Sub
 
     ''' <summary>The INI file the program uses without an argument (PUBLIC\LORVENO\isiSubstituirArtigos.isi).</summary>
@@ -126,17 +119,9 @@ Public Class Programa
 
 #Region "Janelas"
 
-    ''' <summary>Runs acao on the first visible window of type T once the message loop is idle.</summary>
+    ''' <summary>Runs acao on the first visible window of class T once the message loop is idle.</summary>
     Public Shared Sub AoAbrir(Of T As Form)(ByVal acao As Action(Of T))
-        Dim h As EventHandler = Nothing
-        h = Sub(s, e)
-                Dim f As T = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(x) x.Visible)
-                If f IsNot Nothing Then
-                    RemoveHandler Application.Idle, h
-                    f.BeginInvoke(Sub() acao(f))
-                End If
-            End Sub
-        AddHandler Application.Idle, h
+        Janelas.Quando(GetType(T).Name, Sub(f) acao(CType(f, T)))
     End Sub
 
     ''' <summary>Picks row iLinha (1 = first) of the next pick list.</summary>
@@ -190,21 +175,10 @@ Public Class Programa
         Next
     End Sub
 
-    Private Sub ResponderMensagens(ByVal sender As Object, ByVal e As EventArgs)
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-            If f.Visible AndAlso f.GetType().Name = "MessageBoxForm" AndAlso mVistas.Add(f) Then
-                Mensagens.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                Dim oBotoes = f.Controls.OfType(Of Button).ToList()
-                Dim oBotao As Button = If(oBotoes.FirstOrDefault(Function(b) b.Text = "Yes"), oBotoes.First())
-                f.BeginInvoke(Sub() oBotao.PerformClick())
-            End If
-        Next
-    End Sub
-
 #End Region
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        RemoveHandler Application.Idle, AddressOf ResponderMensagens
+        mJanelas.Dispose()
         If Principal IsNot Nothing AndAlso Not Principal.IsDisposed Then Principal.Close()
         Sql.Dispose()
     End Sub
