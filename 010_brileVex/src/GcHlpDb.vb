@@ -350,6 +350,7 @@ Public Class GcHlpDb
                     Using connection As New SqlConnection(DbSysBuildConnectionString())
                         connection.Open()
                         Using daArmaz As New SqlDataAdapter(sSQL, connection)
+                            dt.Clear()
                             daArmaz.Fill(dt)
                         End Using
                         connection.Close()
@@ -500,6 +501,8 @@ Public Class GcHlpDb
                 Case Else
                     If IsNothing(drTerc(dataTab.ColumnName)) OrElse IsDBNull(drTerc(dataTab.ColumnName)) Then
                         sVALUES += "NULL" + vbCrLf + ", "
+                    ElseIf TypeOf drTerc(dataTab.ColumnName) Is Date Then
+                        sVALUES += "'" + Format(drTerc(dataTab.ColumnName), "yyyy-MM-dd HH:mm:ss") + "'" + vbCrLf + ", "
                     Else
                         dsValor = drTerc(dataTab.ColumnName).ToString
                         dsValor = dsValor.Replace(",", ".")
@@ -657,9 +660,13 @@ Public Class GcHlpDb
                     Continue For
 
                 Case Else
-                    dsValor = drTerc(dataTab.ColumnName).ToString
-                    dsValor = dsValor.Replace(",", ".")
-                    sVALUES += dsValor + vbCrLf + ", "
+                    If IsNothing(drTerc(dataTab.ColumnName)) OrElse IsDBNull(drTerc(dataTab.ColumnName)) Then
+                        sVALUES += "NULL" + vbCrLf + ", "
+                    Else
+                        dsValor = drTerc(dataTab.ColumnName).ToString
+                        dsValor = dsValor.Replace(",", ".")
+                        sVALUES += dsValor + vbCrLf + ", "
+                    End If
                     Continue For
             End Select
 

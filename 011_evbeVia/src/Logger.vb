@@ -153,8 +153,31 @@ Public Class Logger
         If escreve Then WriteEntry(message, tipo, identificador)
     End Sub
 
+    ''' <summary>
+    ''' No entry with that Id gives an entry with Id -1, and a failed query gives Nothing.
+    ''' </summary>
     Public Function ReadEntryById(Id As Long) As LogEntry
         Dim result As LogEntry = Nothing
+        Dim dt As New DataTable
+
+        Try
+            Using da As New SqlDataAdapter("SELECT [Id], [DataCriacao], [Tipo], [Mensagem], [Identificador], [Origem], [Utilizador] FROM isi_SysLog WHERE [Id]=@Id", mConnstr)
+                da.SelectCommand.Parameters.AddWithValue("@Id", Id)
+                da.Fill(dt)
+            End Using
+            result = New LogEntry With {.Id = -1}
+            If dt.Rows.Count > 0 Then
+                result.Id = dt.Rows(0).Item("Id")
+                result.DataCriacao = dt.Rows(0).Item("DataCriacao")
+                result.Tipo = dt.Rows(0).Item("Tipo")
+                result.Message = dt.Rows(0).Item("Mensagem")
+                result.Identificador = dt.Rows(0).Item("Identificador")
+                result.Origem = dt.Rows(0).Item("Origem")
+                result.Utilizador = dt.Rows(0).Item("Utilizador")
+            End If
+        Catch ex As Exception
+
+        End Try
 
         Return result
     End Function

@@ -31,9 +31,10 @@ Public Class Registry
 
         Try
 
-            ' This reads a value named keyname on the HKEY_LOCAL_MACHINE root itself, not on a
-            ' subkey. An absent value gives defaultvalue, and an exception gives "".
-            Result = My.Computer.Registry.LocalMachine.GetValue(keyname, defaultvalue)
+            ' keyname is the value's path under HKEY_LOCAL_MACHINE (key path\value name). An absent
+            ' value gives defaultvalue, and an exception (such as a missing key) gives "".
+            Dim i As Integer = keyname.LastIndexOf("\")
+            Result = My.Computer.Registry.LocalMachine.OpenSubKey(keyname.Substring(0, Math.Max(i, 0))).GetValue(keyname.Substring(i + 1), defaultvalue)
 
         Catch ex As Exception
 

@@ -232,8 +232,8 @@ Public Class XclDataReader
 
             Dim dr As DataRow
 
-            ' The line at pos only sets the column count, and its fields become the names when
-            ' HasTitles is True. Data rows start on the line after it.
+            ' The line at pos sets the column count. When HasTitles is True its fields become the
+            ' names and data rows start on the line after it; otherwise it is the first data row.
             Dim itemLine() As String = csvLines(pos).Replace(Convert.ToString(Chr(13)), "").Split(";")
 
             If HasTitles Then
@@ -248,7 +248,7 @@ Public Class XclDataReader
 
 
             Dim line As String = ""
-            For Each csvLine As String In csvLines.Skip(CInt(pos + 1))
+            For Each csvLine As String In csvLines.Skip(CInt(pos + If(HasTitles, 1, 0)))
                 ' Zero-length pieces, such as the one after a final line feed, are skipped.
                 If csvLine.Length <> 0 Then
                     dr = dt.NewRow()

@@ -445,13 +445,13 @@ Public Class GuiaTransporteFornecedor
                 ' If the production entry cannot be inserted, the consumption document already
                 ' inserted is deleted, so the pair is never left half created. It uses the number
                 ' held in the consumption header after its insertion.
+                ret.Result.ResTipo = SdkResult.EnumResultType.error
+                ret.Result.ResMensagem = resultDoc.Mensagem
                 Dim resDelete As Result = mDocCom.Delete(
                     isiDocCons.Header.TipoDocumento,
                     isiDocCons.Header.NossoNoDocumento,
                     isiDocCons.Header.Serie,
                     isiDocCons.Header.Ano)
-                ret.Result.ResTipo = SdkResult.EnumResultType.error
-                ret.Result.ResMensagem = resultDoc.Mensagem
                 If resDelete.Tipo = Result.EnumResultType.error Then
                     Dim msgBase As String = String.Format("{0}-{1}-{2}-{3}",
                         isiDocCons.Header.TipoDocumento,

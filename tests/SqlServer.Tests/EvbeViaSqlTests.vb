@@ -71,6 +71,7 @@ Public Class EvbeViaSqlTests
         Dim erro = log.ReadEntryLast("teste_ler", 5)
         Assert.Equal("Falhou o documento FT 1", erro.Message)
         Assert.Equal(-1L, log.ReadEntryLast("OUTRA", -1).Id)
+        Assert.Equal("Stock baixo", log.ReadEntryById(erro.Id + 1).Message)
 
         Assert.True(log.ExistEntryErrors(0, "TESTE_LER"))
         Assert.False(log.ExistEntryErrors(erro.Id, "TESTE_LER"))

@@ -278,4 +278,28 @@ Public Class BrileVexTests
         Assert.Contains("FT A/999/2026 não existe", r.Mensagem)
     End Sub
 
+    <Fact>
+    Public Sub GcHlpDb_ArtigoTemExistenciaSuficiente_EmCadaArmazem()
+        ' A001: 60 em A1, 20 em A2.
+        Assert.False(GcHlpDb.ArtigoTemExistenciaSuficiente("A001", 30, "A1;A2"))
+        Assert.True(GcHlpDb.ArtigoTemExistenciaSuficiente("A001", 20, "A1;A2"))
+    End Sub
+
+    <Fact>
+    Public Sub GcHlpDb_TerceirosInsereNovo_CampoNumericoNulo()
+        Dim dr As DataRow = mSessao.Consulta("SELECT * FROM Clientes WHERE Codigo='C001'").Rows(0)
+        dr("Codigo") = "C901"
+        dr("TpCred") = DBNull.Value
+        GcHlpDb.TerceirosInsereNovo(dr, True)
+        Assert.True(IsDBNull(mSessao.Consulta("SELECT TpCred FROM Clientes WHERE Codigo='C901'").Rows(0)(0)))
+    End Sub
+
+    <Fact>
+    Public Sub GcHlpDb_ArtigosInsereNovo_CopiaComDatas()
+        Dim dr As DataRow = mSessao.Consulta("SELECT * FROM Artigos WHERE Codigo='A001'").Rows(0)
+        dr("Codigo") = "A901"
+        GcHlpDb.ArtigosInsereNovo(dr)
+        Assert.Equal(CDate(dr("DataRecons_PCM")), CDate(mSessao.Consulta("SELECT DataRecons_PCM FROM Artigos WHERE Codigo='A901'").Rows(0)(0)))
+    End Sub
+
 End Class

@@ -26,8 +26,7 @@ Public Class LibraryTests
             Dim oLeitor As New evbeVia.XclDataReader With {.FileName = sFicheiro, .HasTitles = False, .LinhaInicial = 2}
             Dim dt As DataTable = oLeitor.ReadCSV(sFicheiro)
             Assert.Equal(2, dt.Columns.Count)
-            Assert.Equal(1, dt.Rows.Count)
-            Assert.Equal("B2", dt.Rows(0)(0))
+            Assert.Equal({"A1", "B2"}, dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))).ToArray())
         Finally
             IO.File.Delete(sFicheiro)
         End Try
@@ -46,17 +45,13 @@ Public Class LibraryTests
         Dim oReg As New evbeVia.Registry
         Assert.False(oReg.LocalMachineKeyExists(sChave))
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(sChave).Close()
-        Microsoft.Win32.Registry.LocalMachine.SetValue("evbeViaValor", "abc")
-        Try
-            Assert.True(oReg.LocalMachineKeyExists(sChave))
-            Assert.Equal("abc", oReg.LocalMachineKeyGetValue("evbeViaValor", "x"))
-            Assert.Equal("x", oReg.LocalMachineKeyGetValue("evbeViaNaoExiste", "x"))
-            Assert.True(oReg.LocalMachineKeyDelete(sChave))
-            Assert.False(oReg.LocalMachineKeyExists(sChave))
-            Assert.False(oReg.LocalMachineKeyDelete(sChave))
-        Finally
-            Microsoft.Win32.Registry.LocalMachine.DeleteValue("evbeViaValor", False)
-        End Try
+        Microsoft.Win32.Registry.LocalMachine.OpenSubKey(sChave, True).SetValue("evbeViaValor", "abc")
+        Assert.True(oReg.LocalMachineKeyExists(sChave))
+        Assert.Equal("abc", oReg.LocalMachineKeyGetValue(sChave & "\evbeViaValor", "x"))
+        Assert.Equal("x", oReg.LocalMachineKeyGetValue(sChave & "\evbeViaNaoExiste", "x"))
+        Assert.True(oReg.LocalMachineKeyDelete(sChave))
+        Assert.False(oReg.LocalMachineKeyExists(sChave))
+        Assert.False(oReg.LocalMachineKeyDelete(sChave))
     End Sub
 
 End Class

@@ -187,4 +187,18 @@ Public Class SdkSolutionTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Guia_PutComEntradaInexistente_AnulaConsumoEDizPorque()
+        Dim sIni As String = File.ReadAllText(mAmb.FichConf)
+        File.WriteAllText(mAmb.FichConf, sIni.Replace("EntProducao=EPR", "EntProducao=EPX"))
+        Try
+            Dim oOut As SdkOutGuiaTransporteFornecedor = mAmb.Solucao().AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Put, 1))
+            Assert.Equal(SdkResult.EnumResultType.error, oOut.Result.ResTipo)
+            Assert.Contains("EPX", oOut.Result.ResMensagem)
+            Assert.Equal(0, mAmb.Consulta("SELECT TpDoc FROM DocGcCab WHERE TpDoc='CPR'").Rows.Count)
+        Finally
+            File.WriteAllText(mAmb.FichConf, sIni)
+        End Try
+    End Sub
+
 End Class
