@@ -556,6 +556,10 @@ Friend Class Tradutor
         Select Case nome.ToUpperInvariant()
             Case "ISNULL"
                 Return "IFNULL(" & todos() & ")"
+            Case "COALESCE"
+                ' A number among the arguments makes the result a number ('' gives 0), as SQL Server's
+                ' type precedence does; ISNULL keeps its first argument's type.
+                If args.Any(Function(x) x(1) = x(0) + 1 AndAlso t(x(0)).Tipo = TipoTok.Numero) Then Return "(COALESCE(" & todos() & ") + 0)"
             Case "GETDATE", "SYSDATETIME"
                 Return Agora()
             Case "GETUTCDATE", "SYSUTCDATETIME"

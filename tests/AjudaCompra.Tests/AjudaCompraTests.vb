@@ -127,6 +127,18 @@ Public Class AjudaCompraTests
     End Sub
 
     <Fact>
+    Public Sub Proposta_VersaoC_CampoLivreVazioContaComoZero()
+        Using p As New Programa
+            StockMinimo(p)
+            ' CL03 is '' in the sample's ClArt rows: Coalesce(cl.CL03,0) gives 0, not ''.
+            Call New Geral.ini With {.FicheiroIni = p.FicheiroIni}.Escrever("Diversos", "Controlados", "CL03")
+            p.Abrir("C")
+            p.Chamar("bt_Atual_Click")
+            Assert.Equal({"A001 False 100", "A002 False 100", "A005 False 2"}, Grelha(p, "Codigo", "Control", "QtdCalc_1"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Proposta_VersaoF_ArtigosDeReferencia()
         Using p As New Programa
             StockMinimo(p)
