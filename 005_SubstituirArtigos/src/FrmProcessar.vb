@@ -1010,10 +1010,10 @@ Public Class FrmProcessar
                     ' The exit document's lines are revalued first, then the entry document's
                     ' lines, warehouses and article average for the new code.
                     If lNoDocFinalCIN > 0 Then
-                        Call Martela_GCLIN_CIN(lNoDocFinalCIN, dPcm_A)
+                        Call Martela_GCLIN_CIN(lNoDocFinalCIN, dPcm_A, sArm_A)
                     End If
                     If lNoDocFinalEPR > 0 Then
-                        Call Martela_GCLIN(lNoDocFinalEPR, dr("Codigo_N").ToString, dPcm_A)
+                        Call Martela_GCLIN(lNoDocFinalEPR, dr("Codigo_N").ToString, dPcm_A, sArm_A)
                     End If
                     ' Warehouse settings are copied to the new code, and the old code's warehouse
                     ' entry dates are written back, after both documents exist.
@@ -1680,7 +1680,7 @@ saida:
                 '------------------------------------------------------
                 dt = oImportar.LerArtLot(sArt_A)
 
-                ' Every lot row is taken regardless of quantity, one document line per lot, using
+                ' Every lot row is taken regardless of quantity, one input line per lot, using
                 ' the average cost and settings of the lot's warehouse. When there are no lot
                 ' rows, bOk stays as passed in.
                 For Each dRow As DataRow In dt.Rows
@@ -2003,8 +2003,7 @@ saida:
             '96: Importante definir a quantidade ANTES de indicar o Preço unitário (caso contrário o  PVP do Artigo iria ser assumido  e o desconto considerado seria sobre o PVP definido na tabela de artigos
             itmLin.LinhaDeContagem = i
 
-            ' LinhaDeContagem carries the array index, giving the line order the revaluation
-            ' relies on.
+            ' LinhaDeContagem carries the array index.
             objDoc.Lines.Add(itmLin)
 
         Next i
@@ -2131,7 +2130,7 @@ saida:
     ''' Rewrites each entry line with quantity × average cost and adds each line value to its
     ''' warehouse. It then sets the new code's total value and average cost.
     ''' </summary>
-    Public Sub Martela_GCLIN(lNoDocFinalEPR As Long, sArt As String, dPcm_A() As Decimal)
+    Public Sub Martela_GCLIN(lNoDocFinalEPR As Long, sArt As String, dPcm_A() As Decimal, sArm_A() As String)
         Dim dt As DataTable
         Dim dSoma As Decimal
         Dim dDiv As Decimal
@@ -2144,9 +2143,10 @@ saida:
         If dt.Rows.Count > 0 Then
 
             For Each dr As DataRow In dt.Rows
-                iVez = iVez + 1
-                ' iVez pairs the n-th line read back with dPcm_A(n), so this relies on LerDocGCLIN
-                ' returning the lines in the order CriaDOC added them (LinhaDeContagem 1, 2, ...).
+                ' iVez is the first entry of the line's own warehouse: the API puts consecutive lots
+                ' or serial numbers of one warehouse into one line, and every entry of a warehouse
+                ' carries that warehouse's average cost.
+                iVez = Array.IndexOf(sArm_A, dr("Armazem"))
                 ' The line value is quantity times average cost rounded to 4 places; for example 3
                 ' × 41.833333 = 125.499999 is stored as 125.5000.
                 dSoma = Math.Round(dr("Quant") * dPcm_A(iVez), 4)
@@ -2180,7 +2180,7 @@ saida:
     ''' Only the exit document's line values are rewritten; the old code's warehouses and article
     ''' totals are not touched here.
     ''' </summary>
-    Public Sub Martela_GCLIN_CIN(lNoDocFinalCIN As Long, dPcm_A() As Decimal)
+    Public Sub Martela_GCLIN_CIN(lNoDocFinalCIN As Long, dPcm_A() As Decimal, sArm_A() As String)
         Dim dt As DataTable
         Dim dSoma As Decimal
         Dim dTotal As Decimal = 0
@@ -2192,7 +2192,7 @@ saida:
         If dt.Rows.Count > 0 Then
 
             For Each dr As DataRow In dt.Rows
-                iVez = iVez + 1
+                iVez = Array.IndexOf(sArm_A, dr("Armazem"))
                 dSoma = Math.Round(dr("Quant") * dPcm_A(iVez), 4)
                 Call oImportar.EscreveGCLIN(Tb_Doc_Sai.Text, Tb_Ser_Sai.Text, lNoDocFinalCIN, Year(Now), dr("NumLinha"), dSoma, dPcm_A(iVez))
             Next

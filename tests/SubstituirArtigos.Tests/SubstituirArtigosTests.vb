@@ -114,6 +114,32 @@ Public Class SubstituirArtigosTests
     End Sub
 
     <Fact>
+    Public Sub Substituir_LotesESeriesEmDoisArmazens_CadaLinhaAoCustoDoSeuArmazem()
+        Using p As New Programa
+            p.EscreverIni(p.FicheiroIniLoja)
+            p.Abrir(p.FicheiroIniLoja)
+            ' Lots: two in A1 at 5,00, one in A2 at 5,50. Serial numbers: two in A1 at 85, one in A2 at 90.
+            For Each s In {"INSERT INTO ArtLot VALUES ('A003', 'A1', 'L2026-03', 'FL-7799', 2, 0, 0, 'F001', '2026-10-20', '2026-10-20', '2028-10-31')",
+                           "UPDATE ArtArm SET Existenc = 20, VlrExist = 100 WHERE Artigo = 'A003' AND Armazem = 'A1'",
+                           "UPDATE ArtArm SET VlrExist = 55 WHERE Artigo = 'A003' AND Armazem = 'A2'",
+                           "UPDATE ArtArm SET VlrExist = 170 WHERE Artigo = 'A004'",
+                           "INSERT INTO ArtArm VALUES ('A004', 'A2', 1, 90, 0, 0, 1, 1, 5, 'B-05', 90, 90, 90, 0, 0, 0, '2026-09-15', '2026-11-20', '2026-09-15')",
+                           "INSERT INTO NSerExis VALUES ('A004', 'A2', 'SN0003')",
+                           "INSERT INTO isi_Subst_Art (Codigo_A, Descr_A, Codigo_N, Descr_N, Feito, Erro) VALUES ('A003', '', 'N003', 'Tinta', 0, ''), ('A004', '', 'N004', 'Berbequim', 0, '')"}
+                p.Executar(s)
+            Next
+
+            Programa.Carregar(p.Principal, "Bt_Artigos")
+
+            Assert.Equal({"SST|A003|A1|20|100|5", "SST|A003|A2|10|55|5,5", "SST|A004|A1|2|170|85", "SST|A004|A2|1|90|90",
+                          "EST|N003|A1|20|100|5", "EST|N003|A2|10|55|5,5", "EST|N004|A1|2|170|85", "EST|N004|A2|1|90|90"},
+                         p.Ler("SELECT TpDocum, Artigo, Armazem, Quant, VlMovStk, PrUnit FROM DocGcLin WHERE TpDocum IN ('SST','EST') ORDER BY TpDocum DESC, NNumDoc, NumLinha").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray())
+            Assert.Equal({"N003|155|5,166667", "N004|260|86,666667"},
+                         p.Ler("SELECT Codigo, VlrExist, UltPMP FROM Artigos WHERE Codigo IN ('N003','N004') ORDER BY Codigo").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r.ItemArray)).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CancelarESair_LimpamOpcoesETerminamApi()
         Using p As New Programa
             p.EscreverIni(p.FicheiroIniLoja)
