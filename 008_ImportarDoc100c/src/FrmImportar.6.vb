@@ -836,7 +836,7 @@ Partial Public Class FrmImportar
 
     ''' <summary>
     ''' Creates an article as a copy of the default article (sArtDef) with its own code, name,
-    ''' unit and the next number.
+    ''' unit and the next number, and no stock, ordered quantities or movement dates.
     ''' </summary>
     Function CriaArtigo(ByVal sCodigo As String, ByVal sNome As String, ByVal sUnidade As String) As Boolean
 
@@ -850,6 +850,12 @@ Partial Public Class FrmImportar
         drNovo("Nome") = Mid(sNome, 1, 80)
         drNovo("Numero") = IIf(IsDBNull(dtNumero.Rows(0)("Numero")), 0, dtNumero.Rows(0)("Numero")) + 1
         If sUnidade > "" Then drNovo("UnBase") = sUnidade
+        For Each sCampo As String In {"VlrExist", "StDisp", "TotEncFo", "TotEncCl"}
+            drNovo(sCampo) = 0
+        Next
+        For Each sCampo As String In {"DtEntr", "DtSaid", "DtExMin", "DtUltCp", "DataRecons_PCM"}
+            drNovo(sCampo) = DBNull.Value
+        Next
         dtNovo.Rows.Add(drNovo)
 
         Return oDados.GravarArtigo(dtNovo, sCodigo)

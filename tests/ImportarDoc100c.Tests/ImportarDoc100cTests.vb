@@ -135,7 +135,8 @@ Public Class ImportarDoc100cTests
                                  {"F", "P2", "F001", "Fornecedor", "A002", "Porca", 3, 0.1, "UN"}))
             p.Chamar("BtConf_Click")
 
-            Assert.Equal({"N100 10 Artigo Novo CX"}, p.Ler("SELECT Codigo, Numero, Nome, UnBase FROM Artigos WHERE Codigo='N100'"))
+            ' The default article A001's settings (family), not its stock, orders or movement dates.
+            Assert.Equal({"N100 10 Artigo Novo CX F01 0 0 0 0 "}, p.Ler("SELECT Codigo, Numero, Nome, UnBase, Familia, StDisp, VlrExist, TotEncCl, TotEncFo, DtUltCp FROM Artigos WHERE Codigo='N100'"))
             Assert.Equal({"FT 4 2 C001 P1", "VFA 3 1 F001 P2"}, p.Ler("SELECT TpDoc, NNumDoc, TpTerc, Terceiro, Processo FROM DocGcCab WHERE (TpDoc='FT' AND NNumDoc=4) OR (TpDoc='VFA' AND NNumDoc=3) ORDER BY TpDoc"))
             Assert.Equal({"FT A001 2 0,5", "FT N100 1 3", "VFA A002 3 0,1"}, p.Ler("SELECT TpDocum, Artigo, Quant, PrUnit FROM DocGcLin WHERE (TpDocum='FT' AND NNumDoc=4) OR (TpDocum='VFA' AND NNumDoc=3) ORDER BY TpDocum, NumLinha"))
             Assert.Equal("Operação concluída!", p.Mensagens.Last())
