@@ -420,15 +420,15 @@ Public Class Cl_Dados
         Dim dtRetorno As New DataTable
         Dim strSql As String = String.Empty
 
-        ' Returns one row per article with its quantity summed over every line of the matching
-        ' headers. For example, two documents with 3 and 4 of the same article give a single row
-        ' with Quant 7.
+        ' Returns one row per article with its quantity summed over the lines in state 0 of the
+        ' matching headers. For example, two documents with 3 and 4 of the same article give a
+        ' single row with Quant 7.
         strSql = " Select  l.Artigo ,sum(l.Quant) As Quant  "
         strSql += " From isi_Imp_DocCab As c"
         ' The join matches on type, number and TpTerc only. Terceiro is not part of it, unlike
         ' LerDiagVendasLin.
         strSql += " inner Join isi_Imp_DocLin as l on l.TpDocExterno=c.TpDocExterno And l.NoDocExterno =c.NoDocExterno And l.TpTerc  =c.TpTerc"
-        strSql += " WHERE  c.Estado=" & iEstado & " and c.TpTerc=" & iTp & " and c.TpDocExterno='" & TextoSql(sTpDoc) & "' "
+        strSql += " WHERE  c.Estado=" & iEstado & " and l.Estado=0 and c.TpTerc=" & iTp & " and c.TpDocExterno='" & TextoSql(sTpDoc) & "' "
         strSql += " group by   l.Artigo"
 
         Dim Dados As New Geral.AcessoDados

@@ -461,14 +461,12 @@ Public Class FrmImportarVendas
                     Case "CODIGO"
                         dr(Column.ColumnName) = sTerceiro
                     Case "NOME"
-                        ' The name is cut to 80 characters after the quotes are doubled, so each
-                        ' doubled quote takes up one of the 80.
-                        dr(Column.ColumnName) = Mid(Replace(cc(2), "'", "''"), 1, 80)
+                        dr(Column.ColumnName) = Mid(cc(2), 1, 80)
                     Case "DBTS"
                     Case "CONTACTO"
-                        dr(Column.ColumnName) = Mid(Replace(cc(3), "'", "''"), 1, 25)
+                        dr(Column.ColumnName) = Mid(cc(3), 1, 25)
                     Case "CDPOSTAL"
-                        dr(Column.ColumnName) = Replace(cc(6), "'", "''")
+                        dr(Column.ColumnName) = cc(6)
                     Case "NCONTRIB"
                         ' A leading "PT" is removed from the tax number: "PT123456789" is stored
                         ' as "123456789".
@@ -491,17 +489,11 @@ Public Class FrmImportarVendas
                         dr(Column.ColumnName) = sTerceiro
 
                     Case "MORADA"
-                        dr(Column.ColumnName) = Mid(Replace(cc(4), "'", "''"), 1, 50)
+                        dr(Column.ColumnName) = Mid(cc(4), 1, 50)
                     Case Else
-                        ' All columns not listed above are copied from the default party. Single
-                        ' quotes are doubled, so O'Neil is stored in the row as O''Neil.
+                        ' All columns not listed above are copied from the default party.
                         If Not IsDBNull(dtOrigem.Rows(0)(Column.ColumnName)) Then
-                            'verifica incidencias de '
-                            If InStr(dtOrigem.Rows(0)(Column.ColumnName), "'") > 0 Then
-                                dr(Column.ColumnName) = Replace(dtOrigem.Rows(0)(Column.ColumnName), "'", "''")
-                            Else
-                                dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
-                            End If
+                            dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
                         Else
                             dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
 
@@ -530,7 +522,7 @@ Public Class FrmImportarVendas
                     Case "CODIGO"
                         dr(Column.ColumnName) = cc(1)
                     Case "NOME"
-                        dr(Column.ColumnName) = Mid(Replace(cc(2), "'", "''"), 1, 80)
+                        dr(Column.ColumnName) = Mid(cc(2), 1, 80)
                     Case "DBTS"
                         'RETIRADO - > Null
                     Case "GRUPO"
@@ -544,14 +536,8 @@ Public Class FrmImportarVendas
                             dr(Column.ColumnName) = "-1"
                         End If
                     Case Else
-                        'VERIFICA INCIDENCIAS onde existem('')
-
                         If Not IsDBNull(dtOrigem.Rows(0)(Column.ColumnName)) Then
-                            If InStr(dtOrigem.Rows(0)(Column.ColumnName), "'") > 0 Then
-                                dr(Column.ColumnName) = Replace(dtOrigem.Rows(0)(Column.ColumnName), "'", "''")
-                            Else
-                                dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
-                            End If
+                            dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
                         Else
                             dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
                         End If
@@ -1128,11 +1114,10 @@ Public Class FrmImportarVendas
                 If dtLin.Rows.Count > 0 Then
 
                     For Each LinhaDoc As DataRow In dtLin.Rows
-                        ' Collection stops at the first line that is not in state 0, and any later
-                        ' lines are left out even if they are in state 0. If the first line is not
-                        ' in state 0, the document is sent with no lines.
+                        ' Lines not in state 0 are left out; the stock step (LerDocumentos_Ac) takes
+                        ' the same lines. If no line is in state 0, the document is sent with no lines.
                         If LinhaDoc("Estado") <> 0 Then
-                            Exit For
+                            Continue For
                         End If
                         iPos = iPos + 1
                         ReDim Preserve sArt(iPos), sDescr(iPos), dQtd(iPos), dPrUnit(iPos), sArm(iPos), iTipoLinha(iPos), sDesconto(iPos), dADesconto(iPos), sUnidade(iPos)
@@ -1534,8 +1519,10 @@ Public Class FrmImportarVendas
             For Each Linha As DataRow In dtLinhas.Rows
                 ' All lines of the document are listed first, then each is reread with the party
                 ' so purchase lines match their key. NoLinhaERP repeats the external line number.
+                ' Only lines in state 0 (those BuildDocERP sent) are updated; a line in error keeps
+                ' its state.
                 dtDocs = oImportar.LerDocLin(sTpDocExt, lNoDocExt, Linha("NoLinhaExterno"), inOp, sTerc)
-                If dtDocs.Rows.Count > 0 Then
+                If dtDocs.Rows.Count > 0 AndAlso dtDocs.Rows(0)("Estado") = 0 Then
                     dtDocs.Rows(0)("TpDocERP") = sTpDoc
                     dtDocs.Rows(0)("SerieERP") = sSerieFinal
                     dtDocs.Rows(0)("AnoERP") = iAno
@@ -1799,9 +1786,9 @@ Public Class FrmImportarVendas
                 sArtigo = LinhaDoc("Artigo")
                 'VER SE TRATA STOCKS
                 dtDocs = oImportar.LerArtigo(sArtigo)
-                ' Rows(0) is read without a count check, so every article listed here must exist
-                ' in the item table. Reassigning dtDocs here does not disturb the loop, because
-                ' For Each already holds the original Rows collection.
+                ' Rows(0) is read without a count check: only lines in state 0 are listed, and
+                ' their articles exist in the item table. Reassigning dtDocs here does not disturb
+                ' the loop, because For Each already holds the original Rows collection.
                 If dtDocs.Rows(0)("ArtouDes") = 0 Then
                     'ir buscar o UltPrCom como custo
                     sNomeArt = dtDocs.Rows(0)("Nome")

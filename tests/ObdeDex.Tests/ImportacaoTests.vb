@@ -26,20 +26,20 @@ Public Class ImportacaoTests
             p.EscreverIni()
             p.Abrir()
             p.GravarParametros()
-            Dim sCli = Ficheiro(p, "cli.txt", {"00000C010", "PT509999990", "Cliente Novo, Lda", "Joana", "Rua Nova, 1", "Lisboa", "1000-200", "",
+            Dim sCli = Ficheiro(p, "cli.txt", {"00000C010", "PT509999990", "O'Neil & Filhos", "Joana", "Rua Nova, 1", "Lisboa", "1000-200", "",
                                                "Rua Entrega, 2", "Lisboa", "1000-201", "", "", "", "210000010", "", "novo@cliente.pt"})
-            Dim sArt = Ficheiro(p, "art.txt", {"P", "B010", "Artigo Novo", "G01", "", "", "5609999000010"})
+            Dim sArt = Ficheiro(p, "art.txt", {"P", "B010", "Tinta D'Ouro", "G01", "", "", "5609999000010"})
             Dim sCab = Ficheiro(p, "cab.txt", {"01100000101", "", "", "05-12-2026", "00000C010", "", "", "", "V1", "", "AA-00-00"},
                                               {"01200000102", "", "", "06-12-2026", "C001", "", "", "", "V1", "", ""})
-            Dim sLin = Ficheiro(p, "lin.txt", {"01100000101", "1", "B010", "Artigo Novo", "2", "UN", "10,5", "", "10", "", "", "", "", ""},
+            Dim sLin = Ficheiro(p, "lin.txt", {"01100000101", "1", "B010", "Tinta D'Ouro", "2", "UN", "10,5", "", "10", "", "", "", "", ""},
                                               {"01200000102", "1", "A001", "Parafuso M6x20", "-1", "UN", "0,3", "", "", "", "", "", "", ""})
             Integrar(p, "VendasToolStripMenuItem1", sCli, sArt, sCab, sLin)
 
             Assert.Contains("Operação terminada!", p.Mensagens)
-            Assert.Equal("Cliente Novo, Lda", p.Valor("SELECT Nome FROM Clientes WHERE Codigo='C010'"))
+            Assert.Equal("O'Neil & Filhos", p.Valor("SELECT Nome FROM Clientes WHERE Codigo='C010'"))
             Assert.Equal("509999990", p.Valor("SELECT NContrib FROM Clientes WHERE Codigo='C010'"))
             Assert.Equal("Rua Entrega, 2", p.Valor("SELECT Morada FROM Moradas WHERE TpTerc=2 AND Terceiro='C010' AND CdMorada='01'"))
-            Assert.Equal("Artigo Novo", p.Valor("SELECT Nome FROM Artigos WHERE Codigo='B010'"))
+            Assert.Equal("Tinta D'Ouro", p.Valor("SELECT Nome FROM Artigos WHERE Codigo='B010'"))
             Assert.Equal("B010", p.Valor("SELECT Artigo FROM CBarras WHERE Codigo='5609999000010'"))
             Dim dtCab As DataTable = p.Ler("SELECT TpDocExterno, Terceiro, Estado, TpDocERP, NoDocERP FROM isi_Imp_DocCab ORDER BY TpDocExterno")
             Assert.Equal(2, dtCab.Rows.Count)
@@ -48,6 +48,25 @@ Public Class ImportacaoTests
             Assert.Equal("C010", p.Valor("SELECT Terceiro FROM DocGcCab WHERE TpDoc='FT' AND NNumDoc=@p0", dtCab.Rows(0)("NoDocERP")))
             Assert.Equal("C001", p.Valor("SELECT Terceiro FROM DocGcCab WHERE TpDoc='NC' AND NNumDoc=@p0", dtCab.Rows(1)("NoDocERP")))
             Assert.Equal(9, CInt(p.Valor("SELECT MIN(Estado) FROM isi_Imp_DocLin")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Vendas_LinhaComArtigoInexistenteContinuarLancaAsOutras()
+        Using p As New Programa
+            p.EscreverIni()
+            p.Abrir()
+            p.GravarParametros()
+            Dim sCab = Ficheiro(p, "cab.txt", {"01100000101", "", "", "05-12-2026", "C001", "", "", "", "V1", "", ""})
+            Dim sLin = Ficheiro(p, "lin.txt", {"01100000101", "1", "A001", "Parafuso M6x20", "2", "UN", "0,3", "", "", "", "", "", "", ""},
+                                              {"01100000101", "2", "ZZ99", "Não existe", "1", "UN", "5", "", "", "", "", "", "", ""},
+                                              {"01100000101", "3", "A002", "Porca M6", "3", "UN", "0,1", "", "", "", "", "", "", ""})
+            Integrar(p, "VendasToolStripMenuItem1", "", "", sCab, sLin)
+
+            Assert.Contains("Operação terminada!", p.Mensagens)
+            Assert.Equal(1, CInt(p.Valor("SELECT Estado FROM isi_Imp_DocLin WHERE Artigo='ZZ99'")))
+            Dim dtLin As DataTable = p.Ler("SELECT l.Artigo FROM DocGcLin l JOIN isi_Imp_DocCab c ON l.NNumDoc=c.NoDocERP AND l.TpDocum=c.TpDocERP AND l.Ano=c.AnoERP WHERE c.Estado=9 ORDER BY l.NumLinha")
+            Assert.Equal({"A001", "A002"}, dtLin.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0))))
         End Using
     End Sub
 
