@@ -25,6 +25,7 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
         Private ReadOnly mControlosLigados As New HashSet(Of Control)
         Private mTextoInicial As String
         Private mTextoMudado As Boolean
+        Private mValidando As Boolean
         Private mAcoesNoEvento As Integer
         Private mBrowseOnly As Boolean
         ' A linha de registo novo (DataView.AddNew), fora da tabela até ser editada e deixada.
@@ -164,14 +165,14 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
             Dim st As GridStyleInfo = d.Appearance.AnyRecordFieldCell
             Dim col As DataGridViewColumn
             If d.TipoDados Is GetType(Boolean) Then
-                col = New DataGridViewCheckBoxColumn()
+                col = New DataGridViewCheckBoxColumn With {.CellTemplate = New CaixaDaGrelha}
             ElseIf st.CellType = GridCellTypeName.GridListControl AndAlso TypeOf st.DataSource Is DataTable Then
                 Dim dtLista As DataTable = DirectCast(st.DataSource, DataTable)
                 Dim sMembro As String = If(st.ValueMember <> "", st.ValueMember, dtLista.Columns(0).ColumnName)
-                col = New DataGridViewComboBoxColumn With {.DataSource = dtLista, .ValueMember = sMembro, .DisplayMember = sMembro,
+                col = New DataGridViewComboBoxColumn With {.CellTemplate = New ListaDaGrelha, .DataSource = dtLista, .ValueMember = sMembro, .DisplayMember = sMembro,
                     .DisplayStyle = DataGridViewComboBoxDisplayStyle.Nothing}
             Else
-                col = New DataGridViewTextBoxColumn()
+                col = New DataGridViewTextBoxColumn With {.CellTemplate = New TextoDaGrelha}
             End If
             col.Name = d.Name
             col.DataPropertyName = d.Name
@@ -662,19 +663,46 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
             mTextoMudado = True
         End Sub
 
-        Private Sub Rede_CellValidating(sender As Object, e As DataGridViewCellValidatingEventArgs) Handles Rede.CellValidating
-            If e.RowIndex < 0 Then Exit Sub
-            Dim bEditada As Boolean = Rede.IsCurrentCellDirty OrElse mTextoMudado OrElse
-                (Rede.EditingControl IsNot Nothing AndAlso Rede.EditingControl.Text <> mTextoInicial)
-            If Not bEditada Then Exit Sub
-            Dim a As New GridTableControlCancelEventArgs(TableControl, New CancelEventArgs())
-            RaiseEvent TableControlCurrentCellValidating(Me, a)
-            If a.Inner.Cancel Then
-                e.Cancel = True
-            Else
-                mTextoMudado = False
-                If Rede.EditingControl IsNot Nothing Then mTextoInicial = Rede.EditingControl.Text
+        ''' <summary>O DataGridView vai converter e guardar o valor editado da célula atual: antes, a forma
+        ''' valida-o (TableControlCurrentCellValidating) com o texto ainda no editor ou, numa caixa de
+        ''' verificação, com o novo valor já no registo. Fica o texto que o evento deixar no editor (a caixa:
+        ''' o valor que deixar no registo). Cancelar deixa o texto em edição; a caixa volta ao valor que tinha.</summary>
+        Friend Function ValidarEdicao(ByVal cel As DataGridViewCell, ByVal valor As Object) As Object
+            ' Uma caixa de mensagem do evento deixa correr a grelha (ex.: Religar), que fecha a mesma edição.
+            If mValidando Then Return valor
+            Dim caixa As DataGridViewCheckBoxCell = TryCast(cel, DataGridViewCheckBoxCell)
+            Dim drv As DataRowView = RegistoDaLinha(cel.RowIndex)
+            Dim sCampo As String = cel.OwningColumn.DataPropertyName
+            Dim antes As Object = Nothing
+            If caixa IsNot Nothing Then
+                If drv Is Nothing OrElse Not caixa.EditingCellValueChanged Then Return valor
+                antes = drv(sCampo)
+                drv(sCampo) = valor
+            ElseIf Not (Rede.IsCurrentCellDirty OrElse mTextoMudado OrElse (Rede.EditingControl IsNot Nothing AndAlso Rede.EditingControl.Text <> mTextoInicial)) Then
+                Return valor
             End If
+            Dim a As New GridTableControlCancelEventArgs(TableControl, New CancelEventArgs())
+            mValidando = True
+            Try
+                RaiseEvent TableControlCurrentCellValidating(Me, a)
+            Finally
+                mValidando = False
+            End Try
+            If caixa IsNot Nothing Then
+                If a.Inner.Cancel Then drv(sCampo) = antes
+                caixa.EditingCellFormattedValue = Equals(drv(sCampo), True)
+                Return caixa.EditingCellFormattedValue
+            End If
+            If a.Inner.Cancel Then Throw New OperationCanceledException()
+            mTextoMudado = False
+            If Rede.EditingControl Is Nothing Then Return valor
+            mTextoInicial = Rede.EditingControl.Text
+            Return mTextoInicial
+        End Function
+
+        Private Sub Rede_CellContentClick(sender As Object, e As DataGridViewCellEventArgs) Handles Rede.CellContentClick
+            ' Um clique (ou Espaço) numa caixa de verificação muda logo o registo.
+            If TypeOf Rede.CurrentCell Is DataGridViewCheckBoxCell AndAlso Rede.IsCurrentCellInEditMode Then Rede.EndEdit()
         End Sub
 
         Private Sub Rede_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles Rede.CellDoubleClick
@@ -706,12 +734,38 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
         End Sub
 
         Private Sub Rede_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles Rede.DataError
-            ' Um valor que não cabe na coluna (ou fora da lista) não fecha a edição nem mostra a caixa do DataGridView.
+            ' Uma validação cancelada ou um valor que não cabe na coluna (ou fora da lista) não fecha a edição nem mostra a caixa do DataGridView.
             e.ThrowException = False
         End Sub
 
 #End Region
 
+    End Class
+
+    ''' <summary>As células da grelha: o valor editado passa pela validação da forma (ValidarEdicao) antes de
+    ''' o DataGridView o converter.</summary>
+    Friend Class TextoDaGrelha
+        Inherits DataGridViewTextBoxCell
+
+        Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
+            Return MyBase.ParseFormattedValue(RedeInterna.Validar(Me, formattedValue), cellStyle, formattedValueTypeConverter, valueTypeConverter)
+        End Function
+    End Class
+
+    Friend Class CaixaDaGrelha
+        Inherits DataGridViewCheckBoxCell
+
+        Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
+            Return MyBase.ParseFormattedValue(RedeInterna.Validar(Me, formattedValue), cellStyle, formattedValueTypeConverter, valueTypeConverter)
+        End Function
+    End Class
+
+    Friend Class ListaDaGrelha
+        Inherits DataGridViewComboBoxCell
+
+        Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
+            Return MyBase.ParseFormattedValue(RedeInterna.Validar(Me, formattedValue), cellStyle, formattedValueTypeConverter, valueTypeConverter)
+        End Function
     End Class
 
     ''' <summary>O DataGridView da grelha: cada tecla premida na célula atual (no editor ou na própria
@@ -727,6 +781,11 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
         ''' chegar por mais de um caminho.</summary>
         Private mTecla As Keys = Keys.None
         Private mTratada As Boolean
+
+        Friend Shared Function Validar(ByVal cel As DataGridViewCell, ByVal valor As Object) As Object
+            Dim r As RedeInterna = TryCast(cel.DataGridView, RedeInterna)
+            Return If(r Is Nothing OrElse Not cel.IsInEditMode, valor, r.Dono.ValidarEdicao(cel, valor))
+        End Function
 
         Private Function Tecla(ByVal keyData As Keys) As Boolean
             If keyData <> mTecla Then

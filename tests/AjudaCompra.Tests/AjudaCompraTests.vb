@@ -191,6 +191,30 @@ Public Class AjudaCompraTests
     End Sub
 
     <Fact>
+    Public Sub EditarNaGrelha_QuantidadeEscritaFicaEmEmbalagens()
+        Using p As New Programa
+            StockMinimo(p)
+            p.Abrir()
+            p.Chamar("bt_Atual_Click")
+            ' A001 comes in packages of 50: 70 typed is ordered as 100.
+            Assert.True(Editar(p.Grelha, 0, "QtdEnc", "70"))
+            Assert.Equal(100D, CDec(p.Valor("A001", "QtdEnc")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditarNaGrelha_PrecoApagadoEObrigatorio()
+        Using p As New Programa
+            StockMinimo(p)
+            p.Abrir()
+            p.Chamar("bt_Atual_Click")
+            Assert.False(Editar(p.Grelha, 0, "PrUnit", ""))
+            Assert.Equal("Campo Obrigatório!", p.Mensagens.Last())
+            Assert.Equal(0.2565D, CDec(p.Valor("A001", "PrUnit")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Detalhe_VendasDoPeriodoELotesDaLinha()
         Using p As New Programa
             ' A003 (lot-controlled) has an empty CL01, which SQL Server reads as 0 in Coalesce(CL01,0)

@@ -140,6 +140,35 @@ Public Class GalnoTroTests
     End Sub
 
     <Fact>
+    Public Sub Orcamentos_LinhaJaEncomendadaNaoSeSeleciona()
+        Using p As New Programa
+            p.Preparar()
+            Dim n As Long = p.PedidoAprovado()
+            ' A001 is on a supplier order made from a quotation of this request
+            p.Executar("INSERT INTO isi_STP_PedidosOrc (NoPedido, IdDoc, Fornec) VALUES (@p0, 'ORF/2026/A/9', 'F001')", n)
+            p.Executar("INSERT INTO DocGcLin (TpDocum, Serie, NNumDoc, Ano, NumLinha, Artigo, OrDoc, OrAno, OrSerie, OrNum, LinAnu) VALUES ('ENF', 'A', 9, 2026, 1, 'A001', 'ORF', 2026, 'A', 9, 0)")
+            Dim f As FrmMovimentos = p.AbrirDoMenu(0, n)
+            p.Mensagens.Clear()
+            Editar(f.Grid, 0, "Cotada", Nothing)
+            Editar(f.Grid, 1, "Cotada", Nothing)
+            Assert.Equal({"Impossível selecionar!"}, p.Mensagens)
+            Assert.Equal({False, True}, f.Grid.Table.Records.Select(Function(r) CBool(r.GetValue("Cotada"))))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PedidoEncomenda_PrecoEscritoComPonto()
+        Using p As New Programa
+            p.Preparar()
+            Dim f As FrmMovimentos = p.AbrirPedidos(1)
+            p.Carregar(f, "")
+            Programa.Linha(f, "A001", 2)
+            Assert.True(Editar(f.Grid, 0, "PrUnit", "1.15"))
+            Assert.Equal(1.15D, CDec(f.Grid.Table.Records(0).GetValue("PrUnit")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Orcamentos_EscolhaDeFornecedoresCancelada_NadaGerado()
         Using p As New Programa
             p.Preparar()
