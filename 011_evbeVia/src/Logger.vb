@@ -167,13 +167,7 @@ Public Class Logger
             End Using
             result = New LogEntry With {.Id = -1}
             If dt.Rows.Count > 0 Then
-                result.Id = dt.Rows(0).Item("Id")
-                result.DataCriacao = dt.Rows(0).Item("DataCriacao")
-                result.Tipo = dt.Rows(0).Item("Tipo")
-                result.Message = dt.Rows(0).Item("Mensagem")
-                result.Identificador = dt.Rows(0).Item("Identificador")
-                result.Origem = dt.Rows(0).Item("Origem")
-                result.Utilizador = dt.Rows(0).Item("Utilizador")
+                Preenche(result, dt.Rows(0))
             End If
         Catch ex As Exception
 
@@ -181,6 +175,16 @@ Public Class Logger
 
         Return result
     End Function
+
+    Private Shared Sub Preenche(result As LogEntry, dr As DataRow)
+        result.Id = dr.Item("Id")
+        result.DataCriacao = dr.Item("DataCriacao")
+        result.Tipo = dr.Item("Tipo")
+        result.Message = dr.Item("Mensagem")
+        result.Identificador = dr.Item("Identificador")
+        result.Origem = dr.Item("Origem")
+        result.Utilizador = dr.Item("Utilizador")
+    End Sub
 
     ''' <summary>
     ''' An empty Origem or an identificador of -1 drops that filter. With both dropped, the newest
@@ -243,13 +247,7 @@ Public Class Logger
                 If dt.Rows.Count = 0 Then
                     result.Id = -1
                 Else
-                    result.Id = dt.Rows(0).Item("Id")
-                    result.DataCriacao = dt.Rows(0).Item("DataCriacao")
-                    result.Tipo = dt.Rows(0).Item("Tipo")
-                    result.Message = dt.Rows(0).Item("Mensagem")
-                    result.Identificador = dt.Rows(0).Item("Identificador")
-                    result.Origem = dt.Rows(0).Item("Origem")
-                    result.Utilizador = dt.Rows(0).Item("Utilizador")
+                    Preenche(result, dt.Rows(0))
                 End If
             End Using
         Catch ex As Exception
