@@ -763,6 +763,13 @@ Namespace Syncfusion.Windows.Forms.Grid.Grouping
     Friend Class ListaDaGrelha
         Inherits DataGridViewComboBoxCell
 
+        Public Overrides Sub InitializeEditingControl(rowIndex As Integer, initialFormattedValue As Object, dataGridViewCellStyle As DataGridViewCellStyle)
+            MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+            ' O editor do Mono abre no primeiro item da lista: abre no valor da célula.
+            Dim cb As ComboBox = CType(DataGridView.EditingControl, ComboBox)
+            cb.SelectedIndex = cb.FindStringExact(CStr(initialFormattedValue & ""))
+        End Sub
+
         Public Overrides Function ParseFormattedValue(formattedValue As Object, cellStyle As DataGridViewCellStyle, formattedValueTypeConverter As TypeConverter, valueTypeConverter As TypeConverter) As Object
             Return MyBase.ParseFormattedValue(RedeInterna.Validar(Me, formattedValue), cellStyle, formattedValueTypeConverter, valueTypeConverter)
         End Function

@@ -215,6 +215,20 @@ Public Class AjudaCompraTests
     End Sub
 
     <Fact>
+    Public Sub EditarNaGrelha_ListaDoFornecedorAbreNoDaLinha()
+        Using p As New Programa
+            StockMinimo(p)
+            p.Abrir()
+            p.Chamar("bt_Atual_Click")
+            ' Enter opens A005's supplier list (F001, F002, ...); leaving it unchanged keeps F002.
+            p.IrPara("A005", "Fornecedor")
+            p.Grelha.TableControl.CurrentCell.BeginEdit()
+            p.IrPara("A005", "QtdEnc")
+            Assert.Equal("F002", p.Valor("A005", "Fornecedor"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EditarNaGrelha_PrecoApagadoEObrigatorio()
         Using p As New Programa
             StockMinimo(p)
