@@ -162,17 +162,7 @@ Public Class Programa
     End Function
 
     Public Function LerEm(ByVal sBase As String, ByVal sSql As String, ParamArray ByVal aValores() As Object) As DataTable
-        Dim dt As New DataTable
-        Using cn As New SqlConnection(Sql.ConnectionString(sBase))
-            Dim cmd As New SqlCommand(sSql, cn)
-            For i As Integer = 0 To aValores.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, aValores(i))
-            Next
-            Using da As New SqlDataAdapter(cmd)
-                da.Fill(dt)
-            End Using
-        End Using
-        Return dt
+        Return Sql.Ler(sBase, sSql, aValores)
     End Function
 
     ''' <summary>Rows as text, fields joined by spaces (numbers and dates as pt-PT writes them).</summary>

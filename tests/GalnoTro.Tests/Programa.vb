@@ -285,17 +285,7 @@ Public Class Programa
 #Region "Dados"
 
     Public Function Ler(ByVal sSql As String, ParamArray ByVal aValores() As Object) As DataTable
-        Dim dt As New DataTable
-        Using cn As New SqlConnection(Sql.ConnectionString("DEMO"))
-            Dim cmd As New SqlCommand(sSql, cn)
-            For i As Integer = 0 To aValores.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, aValores(i))
-            Next
-            Using da As New SqlDataAdapter(cmd)
-                da.Fill(dt)
-            End Using
-        End Using
-        Return dt
+        Return Sql.Ler("DEMO", sSql, aValores)
     End Function
 
     ''' <summary>The rows as "a b c" lines (decimals without trailing zeros).</summary>
@@ -309,14 +299,7 @@ Public Class Programa
     End Function
 
     Public Sub Executar(ByVal sSql As String, ParamArray ByVal aValores() As Object)
-        Using cn As New SqlConnection(Sql.ConnectionString("DEMO"))
-            cn.Open()
-            Dim cmd As New SqlCommand(sSql, cn)
-            For i As Integer = 0 To aValores.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, aValores(i))
-            Next
-            cmd.ExecuteNonQuery()
-        End Using
+        Sql.Ler("DEMO", sSql, aValores)
     End Sub
 
 #End Region

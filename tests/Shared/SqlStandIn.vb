@@ -65,6 +65,22 @@ Public Class SqlStandIn
         Return b.ConnectionString
     End Function
 
+    ''' <summary>The rows a statement gives on one database, with its values as @p0, @p1... (a statement
+    ''' without rows gives an empty table).</summary>
+    Public Function Ler(sBaseDados As String, sSql As String, ParamArray valores() As Object) As DataTable
+        Dim dt As New DataTable
+        Using cn As New SqlConnection(ConnectionString(sBaseDados))
+            Dim cmd As New SqlCommand(sSql, cn)
+            For i As Integer = 0 To valores.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, valores(i))
+            Next
+            Using da As New SqlDataAdapter(cmd)
+                da.Fill(dt)
+            End Using
+        End Using
+        Return dt
+    End Function
+
     ''' <summary>Creates an empty database.</summary>
     Public Sub CriaBaseDados(sNome As String)
         Using c As New SqlConnection(ConnectionString(""))

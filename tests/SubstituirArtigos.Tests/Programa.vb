@@ -86,13 +86,7 @@ Public Class Programa
 #Region "Base de dados"
 
     Public Function Ler(ByVal sSql As String, ParamArray ByVal aValores() As Object) As DataTable
-        Dim dt As New DataTable
-        Using cn As New SqlConnection(Sql.ConnectionString("DEMO"))
-            Using da As New SqlDataAdapter(Comando(cn, sSql, aValores))
-                da.Fill(dt)
-            End Using
-        End Using
-        Return dt
+        Return Sql.Ler("DEMO", sSql, aValores)
     End Function
 
     Public Function Valor(ByVal sSql As String, ParamArray ByVal aValores() As Object) As Object
@@ -101,19 +95,8 @@ Public Class Programa
     End Function
 
     Public Sub Executar(ByVal sSql As String, ParamArray ByVal aValores() As Object)
-        Using cn As New SqlConnection(Sql.ConnectionString("DEMO"))
-            cn.Open()
-            Comando(cn, sSql, aValores).ExecuteNonQuery()
-        End Using
+        Sql.Ler("DEMO", sSql, aValores)
     End Sub
-
-    Private Function Comando(ByVal cn As SqlConnection, ByVal sSql As String, ByVal aValores() As Object) As SqlCommand
-        Dim cmd As New SqlCommand(sSql, cn)
-        For i As Integer = 0 To aValores.Length - 1
-            cmd.Parameters.AddWithValue("@p" & i, aValores(i))
-        Next
-        Return cmd
-    End Function
 
 #End Region
 

@@ -30,17 +30,7 @@ Public Class SessaoErp
     End Sub
 
     Public Function Consulta(ByVal sSql As String, ByVal ParamArray valores() As Object) As DataTable
-        Dim dt As New DataTable
-        Using cn As New SqlConnection(Servidor.ConnectionString("DEMO"))
-            cn.Open()
-            Using cmd As New SqlCommand(sSql, cn)
-                For i As Integer = 0 To valores.Length - 1
-                    cmd.Parameters.AddWithValue("@p" & i, valores(i))
-                Next
-                dt.Load(cmd.ExecuteReader())
-            End Using
-        End Using
-        Return dt
+        Return Servidor.Ler("DEMO", sSql, valores)
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
