@@ -492,13 +492,7 @@ Public Class FrmImportarVendas
                         dr(Column.ColumnName) = Mid(cc(4), 1, 50)
                     Case Else
                         ' All columns not listed above are copied from the default party.
-                        If Not IsDBNull(dtOrigem.Rows(0)(Column.ColumnName)) Then
-                            dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
-                        Else
-                            dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
-
-                        End If
-
+                        dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
                 End Select
             Next
 
@@ -536,11 +530,7 @@ Public Class FrmImportarVendas
                             dr(Column.ColumnName) = "-1"
                         End If
                     Case Else
-                        If Not IsDBNull(dtOrigem.Rows(0)(Column.ColumnName)) Then
-                            dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
-                        Else
-                            dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
-                        End If
+                        dr(Column.ColumnName) = dtOrigem.Rows(0)(Column.ColumnName)
                 End Select
             Next
 
