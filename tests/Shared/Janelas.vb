@@ -60,6 +60,9 @@ Public Class Janelas
 
     ''' <summary>Types the file's name into an open file dialog and presses Open.</summary>
     Public Shared Sub ResponderDialogo(ByVal f As Form, ByVal sFicheiro As String)
+        ' Mono's dialog opens on the desktop folder and, once its list is read, refuses Open while that
+        ' folder is missing ("... does not exist"), as it is on a new machine.
+        IO.Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.Desktop))
         Todos(f).OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown).Text = sFicheiro
         Todos(f).OfType(Of Button).First(Function(b) b.Text = "Open").PerformClick()
     End Sub
