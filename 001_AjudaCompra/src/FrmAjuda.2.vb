@@ -636,7 +636,8 @@ Partial Public Class FrmAjuda
             If Not myPosicaoSeparadorInicio = myPosicaoSeparadorFim Then
 
                 Dim myAntes As Integer = Tb_Ajust.SelectionStart - 1
-                Tb_Ajust.Text = Tb_Ajust.Text.Remove(Tb_Ajust.SelectionStart - 1, 1)
+                If myAntes < 0 OrElse Not Tb_Ajust.Text.Substring(myAntes, 1) = DecimalSeparator Then myAntes = myPosicaoSeparadorFim
+                Tb_Ajust.Text = Tb_Ajust.Text.Remove(myAntes, 1)
                 Tb_Ajust.SelectionStart = myAntes
 
             End If
