@@ -41,12 +41,14 @@ Partial Public Class FrmAjuda
                 ' the buyer's filters survive a rebind to a new DataTable.
                 .TableDescriptor.RecordFilters.Clear()
             End If
-            Dim cFilter As Syncfusion.GridHelperClasses.GridDynamicFilter
+            Static cFilter As Syncfusion.GridHelperClasses.GridDynamicFilter
             '
-            cFilter = New Syncfusion.GridHelperClasses.GridDynamicFilter
-            ' A new GridDynamicFilter is created and wired on every call. It supplies the
-            ' filter-bar behaviour that is switched on just below.
-            cFilter.WireGrid(Grid)
+            If cFilter Is Nothing Then
+                cFilter = New Syncfusion.GridHelperClasses.GridDynamicFilter
+                ' A single GridDynamicFilter is created and wired on the first call. It supplies the
+                ' filter-bar behaviour that is switched on just below.
+                cFilter.WireGrid(Grid)
+            End If
             ' Opção filtrar
             .TopLevelGroupOptions.ShowFilterBar = True
             '
@@ -298,8 +300,9 @@ Partial Public Class FrmAjuda
             '
         End With
         ' The count label changes only when the filter collection raises Changed. A rebind that
-        ' leaves the filters as they are does not refresh it. This handler is added on every call
-        ' to this method.
+        ' leaves the filters as they are does not refresh it. This handler is attached only once,
+        ' however often this method runs.
+        RemoveHandler Grid.TableDescriptor.RecordFilters.Changed, AddressOf RecordFilters_Changed
         AddHandler Grid.TableDescriptor.RecordFilters.Changed, AddressOf RecordFilters_Changed
 
     End Sub
