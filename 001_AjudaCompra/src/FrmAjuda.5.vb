@@ -56,11 +56,6 @@ Partial Public Class FrmAjuda
                                 GridCurrentCell.Renderer.ControlText = ""
                             End If
                         Case "QtdEnc"
-                            ValorDec = Math.Round(GridCurrentCell.Renderer.ControlText * Registo.GetValue("PrUnit"), 2)
-                            Registo.SetValue("Valor", ValorDec)
-                            Registo.SetValue("ValorEnc", ValorDec)
-                            ValorDec = Math.Round(CDbl(GridCurrentCell.Renderer.ControlText) * PesoLiq, 2)
-                            Registo.SetValue("Peso", ValorDec)
                             ValorDec = CDec(GridCurrentCell.Renderer.ControlText)
                             ' Rounds the quantity up to a multiple of QtdEmb, e.g. QtdEmb 12 and
                             ' 25 typed gives Mult 3 and QtdEnc 36.
@@ -72,6 +67,11 @@ Partial Public Class FrmAjuda
                             Else
                                 Registo.SetValue("QtdEnc", GridCurrentCell.Renderer.ControlText)
                             End If
+                            ValorDec = Math.Round(GridCurrentCell.Renderer.ControlText * Registo.GetValue("PrUnit"), 2)
+                            Registo.SetValue("Valor", ValorDec)
+                            Registo.SetValue("ValorEnc", ValorDec)
+                            ValorDec = Math.Round(CDbl(GridCurrentCell.Renderer.ControlText) * PesoLiq, 2)
+                            Registo.SetValue("Peso", ValorDec)
                             ' A positive quantity marks the line for ordering; zero leaves any
                             ' existing mark unchanged.
                             If TransformaEmDecimal(Registo.GetValue("QtdEnc").ToString) > 0 Then
@@ -225,10 +225,10 @@ Partial Public Class FrmAjuda
                 End If
                 ' Read-only cells are skipped so that editing resumes on the next editable cell.
                 While Grid.TableControl.GetViewStyleInfo(CurrentCell.RowIndex, CurrentCell.ColIndex).ReadOnly = True
-                    If CurrentCell.ColIndex + 1 < Grid.TableDescriptor.VisibleColumns.Count Then
+                    If CurrentCell.ColIndex + 1 <= Grid.TableDescriptor.VisibleColumns.Count Then
                         CurrentCell.MoveTo(CurrentCell.RowIndex, CurrentCell.ColIndex + 1)
                     Else
-                        CurrentCell.MoveTo(CurrentCell.RowIndex + 1, 1)
+                        If Not CurrentCell.MoveTo(CurrentCell.RowIndex + 1, 1) Then Exit While
                     End If
                 End While
                 ' The editor opens straight away, so typing replaces the value without an extra
@@ -301,7 +301,7 @@ Partial Public Class FrmAjuda
         PB.Minimum = 0
         ' Maximum is count minus one because Barra starts at -1 and is incremented before each
         ' assignment, so Value runs from 0 to count minus one.
-        PB.Maximum = CType(Grid.Table, Syncfusion.Grouping.Table).FilteredRecords.Count - 1
+        PB.Maximum = Math.Max(0, CType(Grid.Table, Syncfusion.Grouping.Table).FilteredRecords.Count - 1)
         PB.Visible = True
         For i = 0 To CType(Grid.Table, Syncfusion.Grouping.Table).FilteredRecords.Count - 1
             Registo = CType(Grid.Table, Syncfusion.Grouping.Table).FilteredRecords(i)
