@@ -93,7 +93,7 @@ Public Class FrmDetalhe
             ' article has no free-field row, the code falls back to the article itself.
             If inVersao = "D" Then
                 Dim dtLCArt As DataTable = oDados.LerCampoLivreArtigo(inArtigo)
-                If dtLCArt.Rows.Count > 0 Then
+                If dtLCArt.Rows.Count > 0 AndAlso Not IsDBNull(dtLCArt.Rows(0).Item("CL05")) Then
                     sv_ArtigoAlt = dtLCArt.Rows(0).Item("CL05")
                 Else
                     sv_ArtigoAlt = inArtigo
@@ -296,7 +296,7 @@ Public Class FrmDetalhe
         If e.Inner.KeyCode = Keys.F6 Then
             If bLotes = True Then
                 Dim inChave As String
-                Dim rg As Int16 = e.TableControl.CurrentCell.RowIndex
+                Dim rg As Integer = e.TableControl.CurrentCell.RowIndex
                 ' The key is the value in grid column 1 of the current row. Which field that is
                 ' depends on the column order of dtMov.
                 inChave = e.TableControl.Table.TableModel(rg, 1).CellValue.ToString()
