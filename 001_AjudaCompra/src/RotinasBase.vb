@@ -27,7 +27,7 @@ Module RotinasBase
 
         Dim lVal As Long = 0
         Try
-            lVal = Convert.ToInt64(anything)
+            lVal = CInt(Convert.ToInt64(anything))
         Catch ex As Exception
 
         End Try
@@ -92,7 +92,13 @@ Module RotinasBase
                 For iCounter1 = 0 To UBound(delta)
                     ' Empty parts, as in "10++5" or a trailing plus, count as zero.
                     If delta(iCounter1) = "" Then delta(iCounter1) = 0
+                    Err.Clear()
                     dValorDesconto = CDec(delta(iCounter1))
+                    If Err.Number <> 0 Then
+                        ' A part that does not convert makes the whole input invalid.
+                        dValorBase = 100
+                        Exit For
+                    End If
                     dValorDesconto = dValorDesconto / 100
                     ' Each discount applies to what remains, not to the original 100.
                     dValorDesconto = dValorBase * dValorDesconto
