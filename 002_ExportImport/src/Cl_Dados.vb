@@ -453,7 +453,7 @@ Public Class Cl_Dados
     End Function
 
     ''' <summary>
-    ''' The success of the DELETE is not passed on. The caller gets True even when no row matched.
+    ''' The success of the DELETE is passed on. The caller gets True even when no row matched.
     ''' </summary>
     Function ApagaDocImportado(sTpdoc As String, iAno As Short, sSerie As String, lNoDoc As Long) As Boolean
         Dim sSql As String = String.Empty
@@ -470,7 +470,7 @@ Public Class Cl_Dados
 
         db = Nothing
 
-        Return True
+        Return bResultado
     End Function
 
     ''' <summary>
