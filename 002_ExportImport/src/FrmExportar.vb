@@ -413,7 +413,7 @@ Public Class FrmExportar
             worksheet.ImportDataTable(TabelaImportar, True, 1, 1)
             '
             'Change Column Types
-            Dim lMax As Int16 = TabelaImportar.Rows.Count
+            Dim lMax As Integer = TabelaImportar.Rows.Count
 
             ' Row 1 holds the headers, so data runs from row 2 to Count + 1. For example, 50 rows
             ' gives "I2:I51". Columns I, J and M depend on the column order returned by
