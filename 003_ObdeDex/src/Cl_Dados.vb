@@ -565,7 +565,7 @@ Public Class Cl_Dados
         Dados.ConectionString = mySession.ConnectionString.ToString
         bRetorno = Dados.ExecutaSql(strSql)
         Dados = Nothing
-        Return True
+        Return bRetorno
     End Function
     Public Function ApagarContas() As Boolean
 
@@ -580,7 +580,7 @@ Public Class Cl_Dados
         Dados.ConectionString = mySession.ConnectionString.ToString
         bRetorno = Dados.ExecutaSql(strSql)
         Dados = Nothing
-        Return True
+        Return bRetorno
     End Function
     Public Function EscreverParametros(ByVal dtIn As DataTable, ByVal iNumero As Short) As Boolean
 
@@ -839,7 +839,7 @@ Public Class Cl_Dados
         bRetorno = Dados.ExecutaSql(strSql)
         Dados = Nothing
 
-        Return True
+        Return bRetorno
     End Function
     Public Function LerCabAnterior() As DataTable
         Dim dtRetorno As New DataTable
