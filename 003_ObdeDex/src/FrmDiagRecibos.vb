@@ -6,6 +6,7 @@ Public Class FrmDiagRecibos
     Dim oImportar As New Cl_Dados
     Dim bLimpaFiltros As Boolean = True
     Dim DtTemp As DataTable
+    Dim myFilter As Syncfusion.GridHelperClasses.GridDynamicFilter
 
     Private Sub FrmDiagRecibos_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Syncfusion.Windows.Forms.LocalizationProvider.Provider = New Global.ObdeDex.Localizer
@@ -104,8 +105,10 @@ Public Class FrmDiagRecibos
             .TableModel.Options.AlphaBlendSelectionColor = Color.BlueViolet
             .TopLevelGroupOptions.ShowCaption = False
             ' Configura colunas
-            Dim myFilter As New Syncfusion.GridHelperClasses.GridDynamicFilter
-            myFilter.WireGrid(Me.Grid)
+            If myFilter Is Nothing Then
+                myFilter = New Syncfusion.GridHelperClasses.GridDynamicFilter
+                myFilter.WireGrid(Me.Grid)
+            End If
             ' - Dynamic Filter
             If bLimpaFiltros Then .TableDescriptor.RecordFilters.Clear()
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -233,7 +236,7 @@ Public Class FrmDiagRecibos
                     workbook.SaveAs(FicEcel)
                     ' Opens the saved file with the program Windows has associated with its
                     ' extension.
-                    Process.Start(FicEcel, vbNormalFocus)
+                    Process.Start(New ProcessStartInfo(FicEcel) With {.UseShellExecute = True})
                 End Using
             End If
         Catch ex As Exception
