@@ -35,6 +35,7 @@ Public Class FrmImportarRecibos
 
     Sub Limpar()
         Tb_Fic_Ar.Text = ""
+        dtExcel = Nothing
     End Sub
 
     Sub LerDadosIni()
@@ -97,6 +98,7 @@ Public Class FrmImportarRecibos
         Catch ex As Exception
             MsgBox(ex.Message, vbCritical, "ObdeDex")
             Tb_Fic_Ar.Text = ""
+            dtExcel = Nothing
             Bt_Fic_Ar.Select()
         End Try
     End Sub
@@ -123,20 +125,28 @@ Public Class FrmImportarRecibos
 
     Sub AbrirExcel(sFile As String)
         Dim excelEngine As ExcelEngine = New ExcelEngine()
-        Dim application As IApplication = excelEngine.Excel
-        Dim workbook As IWorkbook = application.Workbooks.Open(sFile)
-        Dim sheet As IWorksheet = workbook.Worksheets(0)
-        ' Only the first sheet is read, and its first used row becomes the column names.
-        dtExcel = sheet.ExportDataTable(sheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
-        workbook.Close()
-        ' Prevents Dispose from throwing because the workbook was opened but not saved.
-        excelEngine.ThrowNotSavedOnDestroy = False
-        excelEngine.Dispose()
+        Try
+            Dim application As IApplication = excelEngine.Excel
+            Dim workbook As IWorkbook = application.Workbooks.Open(sFile)
+            Dim sheet As IWorksheet = workbook.Worksheets(0)
+            ' Only the first sheet is read, and its first used row becomes the column names.
+            dtExcel = sheet.ExportDataTable(sheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
+            workbook.Close()
+        Finally
+            ' Prevents Dispose from throwing because the workbook was opened but not saved.
+            excelEngine.ThrowNotSavedOnDestroy = False
+            excelEngine.Dispose()
+        End Try
     End Sub
 
     Private Sub Bt_Conf_Click(sender As Object, e As EventArgs) Handles Bt_Conf.Click
         ' Validation runs before the question, and receipts are created only if the user agrees or
         ' no error was flagged.
+        If dtExcel Is Nothing Then
+            Bt_Fic_Ar.Select()
+            Exit Sub
+        End If
+        bErros = False
         BuildDocRec()
         If bErros Then
             If MsgBox("Foram detetados erros nesta importação" & vbCrLf &
@@ -258,7 +268,7 @@ Public Class FrmImportarRecibos
                         Dim dr As DataRow
                         ' A discount cell starting with "Cobra" counts as zero. Any other text is
                         ' converted as a number after dots are turned into commas.
-                        If Mid(oRwExcel(7), 1, 5) = "Cobra" Then
+                        If IsDBNull(oRwExcel(7)) OrElse Mid(oRwExcel(7), 1, 5) = "Cobra" Then
                             dDesconto = 0
                         Else
                             sValorX = Replace(oRwExcel(7), ".", ",")
@@ -473,6 +483,10 @@ Public Class FrmImportarRecibos
                 bOk = False
             End If
         Catch ex As Exception
+            sTextoErroAPI = ex.Message
+            lNumFinal = 0
+            iAno = 0
+            bOk = False
         End Try
     End Sub
 
@@ -501,7 +515,7 @@ Public Class FrmImportarRecibos
         ' The process key is the type letter, a space and the external number. For example, "F
         ' 123".
         Dim sProc As String = sTpDocExt & " " & lNoDocExt
-        Dim dtProc As DataTable = oImportar.LerGcCab_Processo(sProc, sTpDocTemp, sSeFT)
+        Dim dtProc As DataTable = oImportar.LerGcCab_Processo(sProc, sTpDocTemp, If(sTpDocExt = "N", sSeNC, sSeFT))
         If dtProc.Rows.Count > 0 Then
             ' A series of "0" is treated the same as no match.
             If dtProc.Rows(0).Item("Serie") = "0" Then
