@@ -249,10 +249,12 @@ Public Class FrmParametros
                 MsgBox(rTs, MsgBoxStyle.Critical, "ObdeDex")
             End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, "ObdeDex")
+            Exit Sub
         End Try
 
-        ' Runs whether or not the save succeeded, because the Catch above discards any exception.
-        ' Confirmar therefore always closes the form.
+        ' Reached only when no exception was raised, because the Catch above reports it and leaves.
+        ' Confirmar then closes the form.
         bt_sair_Click(sender, e)
     End Sub
 
@@ -269,11 +271,11 @@ Public Class FrmParametros
         ' DefaultButton2 makes No the default, so pressing Enter does not wipe the parameters.
         If MsgBox(Msg, MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, "") = MsgBoxResult.Yes Then
 
-            ' This result is overwritten on the next line. Only the outcome of ApagarContas
-            ' decides whether the form closes.
+            ' This result is combined with the next line. The form closes only when both
+            ' ApagarParametros and ApagarContas succeed.
             ret = oDados.ApagarParametros(1)
 
-            ret = oDados.ApagarContas
+            ret = oDados.ApagarContas And ret
 
             If ret = True Then
                 bt_sair_Click(sender, e)
@@ -402,7 +404,7 @@ Public Class FrmParametros
         ReDim Preserve RegistosAApagar(myUP)
         ' A deleted row with an empty Conta still grows the array by one slot but leaves that slot
         ' unset.
-        If WorkRecord.GetValue("Conta") <> "" Then
+        If Not IsDBNull(WorkRecord.GetValue("Conta")) AndAlso CStr(WorkRecord.GetValue("Conta")) <> "" Then
             RegistosAApagar(myUP) = CStr(WorkRecord.GetValue("Conta"))
         End If
 
