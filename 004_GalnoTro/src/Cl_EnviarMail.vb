@@ -17,8 +17,8 @@ Public Class Cl_EnviarMail
         ' UsaTls is the INI text ("1" = TLS); Val reads an empty or other value as 0 (no TLS).
         If Val(UsaTls) = 1 Then
             EnviarTLS(sRemete, sPara, sAssunto, sTexto, sCC, sBCC, sErro, sEmailEmissorSMTP, sPasswordSMTP, sPortaSMTP, sServidorSMTP, sAttach)
-            ' True is returned whatever EnviarTLS did; a failure shows only as a non-empty sErro.
-            Return True
+            ' EnviarTLS leaves sErro as "" only after a send that raised no exception.
+            Return sErro = ""
         End If
 
         Try
@@ -83,6 +83,9 @@ Public Class Cl_EnviarMail
             sErro = Err.Description.ToString
 
             Enviar = False
+        Finally
+            If MyMailMessage IsNot Nothing Then MyMailMessage.Dispose()
+            If SmtpClient IsNot Nothing Then SmtpClient.Dispose()
         End Try
 
 
