@@ -24,7 +24,7 @@ Public Class Cl_Utilizadores
 
             sSql = "DELETE FROM isi_Utilizadores_EXT Where (CodUtil = '" & Replace(sCodigo, "'", "''") & "')"
 
-            Apagar = oDp.ExecutaSql(sSql)
+            Apagar = Apagar And oDp.ExecutaSql(sSql)
 
 
         Catch ex As Exception
@@ -53,7 +53,7 @@ Public Class Cl_Utilizadores
             sSql = "DELETE FROM isi_Utilizadores WHERE (CodUtil = '" & Replace(sCodigo, "'", "''") & "')"
             Escrever = oDp.ExecutaSql(sSql)
             sSql = " delete from isi_Utilizadores_EXT WHERE(CodUtil = '" & Replace(sCodigo, "'", "''") & "')"
-            Escrever = oDp.ExecutaSql(sSql)
+            Escrever = Escrever And oDp.ExecutaSql(sSql)
 
             sSql = "SELECT  CodUtil, Nome, Password,eMail FROM   isi_Utilizadores WHERE  (CodUtil = '" & Replace(sCodigo, "'", "''") & "')"
             dtTemp = oDp.DataTable_Get(sSql)
@@ -69,7 +69,7 @@ Public Class Cl_Utilizadores
                 oBase = Nothing
 
                 dtTemp.Rows.Add(drow)
-                Escrever = oDp.DataTable_Set(dtTemp, sSql)
+                Escrever = Escrever And oDp.DataTable_Set(dtTemp, sSql)
             End If
 
             sSql = "SELECT * FROM isi_Utilizadores_EXT WHERE  (CodUtil = '" & Replace(sCodigo, "'", "''") & "')"
@@ -87,7 +87,7 @@ Public Class Cl_Utilizadores
                 drow1("GerarEncomenda") = dtIn.Rows(0).Item("GerarEncomenda")
 
                 dtTemp.Rows.Add(drow1)
-                Escrever = oDp.DataTable_Set(dtTemp, sSql)
+                Escrever = Escrever And oDp.DataTable_Set(dtTemp, sSql)
             End If
 
 
