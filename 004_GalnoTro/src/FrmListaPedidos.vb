@@ -66,9 +66,10 @@ Public Class FrmListaPedidos
             sSerieORF = DtAplic.Rows(0).Item("SerieOrc")
         Else
             MsgBox("Os parâmetros de ligação ao ERP não estão preenchidos!", MsgBoxStyle.Critical, "Projetos STEP")
-            ' Close does not end this method; the button text and the grid load below still run
-            ' after it.
+            ' Close does not end this method, so it returns here to skip the button text and the
+            ' grid load below.
             bt_sair_Click(sender, e)
+            Return
         End If
 
         ' Keep this test in step with the states set above: 1 and 5 are the approval modes, 2 and
@@ -118,7 +119,9 @@ Public Class FrmListaPedidos
                 If hcurrentcell.ColIndex < Grid.TableDescriptor.VisibleColumns.Count Then
                     hcurrentcell.MoveTo(hcurrentcell.RowIndex, hcurrentcell.ColIndex + 1)
                 Else
-                    hcurrentcell.MoveTo(hcurrentcell.RowIndex + 1, 1)
+                    If Not hcurrentcell.MoveTo(hcurrentcell.RowIndex + 1, 1) Then
+                        Return
+                    End If
                 End If
 
             End While
@@ -279,6 +282,7 @@ Public Class FrmListaPedidos
                 Call CarregaGrelha()
             End If
 
+            frm.Dispose()
             frm = Nothing
         End If
 
