@@ -221,6 +221,7 @@ Public Class FrmLogin
 
             MsgBox(mensagem, MsgBoxStyle.Critical, "Projetos STEP")
             bt_Sair_Click(sender, e)
+            Exit Sub
 
         End If
 
