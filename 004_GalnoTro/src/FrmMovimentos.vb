@@ -247,8 +247,11 @@ Public Class FrmMovimentos
       .TableOptions.AllowSelection = GridSelectionFlags.Row Or GridSelectionFlags.AlphaBlend
       .TableModel.Options.AlphaBlendSelectionColor = Color.Violet
       .TopLevelGroupOptions.ShowCaption = False
-      Dim FltRow As New GridDynamicFilter
-      FltRow.WireGrid(Grid)
+      Static FltRow As GridDynamicFilter
+      If FltRow Is Nothing Then
+        FltRow = New GridDynamicFilter
+        FltRow.WireGrid(Grid)
+      End If
       .TopLevelGroupOptions.ShowFilterBar = True
       With .TableDescriptor
         Dim Grd As GridColumnDescriptor
@@ -1585,6 +1588,7 @@ Public Class FrmMovimentos
 
     Else
       MsgBox("Pedido sem linhas!", MsgBoxStyle.Information, "Projetos Orion")
+      bErro = True
     End If
   End Sub
   ''' <summary>
@@ -2088,7 +2092,7 @@ Public Class FrmMovimentos
           currentWorkbook.SaveAs(sFicheiro)
 
           ' Opens the saved file with the program associated with its extension.
-          Process.Start(sFicheiro, 1)
+          Process.Start(New ProcessStartInfo(sFicheiro) With {.UseShellExecute = True})
 
 
         End Using
