@@ -39,8 +39,14 @@ Public Class FrmParametros
     End Sub
 
     Public Sub LerParametros()
-        ' Only record 1 is read. When it is missing, the email fields stay blank too, since the
-        ' INI file is read only in this branch.
+        ' Only record 1 is read. The email fields are read from the INI file whether or not
+        ' the record exists.
+        Dim oINI As Geral.ini = New Geral.ini With {.FicheiroIni = Variaveis.mySession.FicheiroIni}
+        Me.Tb_Para.Text = oINI.Ler("EMAIL_Clientes", "Para", False)
+        Me.Tb_Assunto.Text = oINI.Ler("EMAIL_Clientes", "Assunto", False)
+        Me.Tb_CC.Text = oINI.Ler("EMAIL_Clientes", "CC", False)
+        Me.Tb_BCC.Text = oINI.Ler("EMAIL_Clientes", "BCC", False)
+        Me.Tb_Remete.Text = oINI.Ler("EMAIL_Clientes", "Remetente", False)
         myDt = oDados.LerParametros(1)
         If myDt.Rows.Count > 0 Then
             Me.Tb_Setor.Text = myDt.Rows(0)("Setor").ToString
@@ -49,18 +55,13 @@ Public Class FrmParametros
             Me.Tb_SeEnc.Text = myDt.Rows(0)("SerieEnc").ToString
             Me.Tb_TpOrc.Text = myDt.Rows(0)("TpDocOrc").ToString
             Me.Tb_SeOrc.Text = myDt.Rows(0)("SerieOrc").ToString
-            Dim oINI As Geral.ini = New Geral.ini With {.FicheiroIni = Variaveis.mySession.FicheiroIni}
-            Me.Tb_Para.Text = oINI.Ler("EMAIL_Clientes", "Para", False)
-            Me.Tb_Assunto.Text = oINI.Ler("EMAIL_Clientes", "Assunto", False)
-            Me.Tb_CC.Text = oINI.Ler("EMAIL_Clientes", "CC", False)
-            Me.Tb_BCC.Text = oINI.Ler("EMAIL_Clientes", "BCC", False)
-            Me.Tb_Remete.Text = oINI.Ler("EMAIL_Clientes", "Remetente", False)
             Me.rsMode = RsTipo.UpdateRecord
         Else
             Me.rsMode = RsTipo.NewRecord
         End If
     End Sub
     Private Sub Bt_Conf_Click(sender As Object, e As EventArgs) Handles Bt_Conf.Click
+        Dim bGravou As Boolean = False
         Try
 
             ' NewRecord is set only when no row was found; any other mode, including the default
@@ -77,6 +78,8 @@ Public Class FrmParametros
                 myRow("TpDocOrc") = Me.Tb_TpOrc.Text.ToString
                 myRow("SerieOrc") = Me.Tb_SeOrc.Text.ToString
                 myDt.Rows.Add(myRow)
+                ' A save that fails keeps the form open; saving again then changes this row.
+                Me.rsMode = RsTipo.UpdateRecord
             Else
                 ' Numero stays 1 so the row matches the record read and deleted as number 1.
                 myDt.Rows(0)("Numero") = 1
@@ -87,9 +90,9 @@ Public Class FrmParametros
                 myDt.Rows(0)("TpDocOrc") = Me.Tb_TpOrc.Text.ToString
                 myDt.Rows(0)("SerieOrc") = Me.Tb_SeOrc.Text.ToString
             End If
-            Call oDados.EscreverParametros(myDt, 1)
+            bGravou = oDados.EscreverParametros(myDt, 1)
         Catch ex As Exception
-
+            MsgBox("Erro ao gravar os Parâmetros: " & ex.Message, MsgBoxStyle.Critical, "")
         End Try
         ' The email settings are written after the database step, even when that step throws.
         Dim oINI As Geral.ini = New Geral.ini With {.FicheiroIni = Variaveis.mySession.FicheiroIni}
@@ -98,7 +101,9 @@ Public Class FrmParametros
         Call oINI.Escrever("EMAIL_Clientes", "Assunto", Me.Tb_Assunto.Text, False)
         Call oINI.Escrever("EMAIL_Clientes", "CC", Me.Tb_CC.Text, False)
         Call oINI.Escrever("EMAIL_Clientes", "BCC", Me.Tb_BCC.Text, False)
-        Call bt_sair_Click(sender, e)
+        If bGravou Then
+            Call bt_sair_Click(sender, e)
+        End If
     End Sub
     Private Sub bt_cancelar_Click(sender As Object, e As EventArgs) Handles bt_cancelar.Click
         myQueroSair = True
