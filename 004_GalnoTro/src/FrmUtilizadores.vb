@@ -50,6 +50,8 @@ Public Class FrmUtilizadores
         lb_nivel.BorderStyle = BorderStyle.None
         lb_password.BorderStyle = BorderStyle.None
         myQueroSair = False
+        dtUtil = Nothing
+        rsMode = RsTipo.NewRecord
     End Sub
     Private Sub Bt_lista_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bt_lista.Click
         Dim myList As New cl_Listas
@@ -114,6 +116,16 @@ Public Class FrmUtilizadores
             End If
         Else
             rsMode = RsTipo.NewRecord
+            tb_nome.Text = ""
+            tb_password.Text = ""
+            cb_Nivel.SelectedIndex = 0
+            Tb_Mail.Text = ""
+            cb_PedInternos.Checked = False
+            Cb_AprPedidos.Checked = False
+            Cb_GeraOrc.Checked = False
+            Cb_PedEncomenda.Checked = False
+            Cb_AprEncomendas.Checked = False
+            Cb_GerarEnc.Checked = False
         End If
 
     End Sub
@@ -197,8 +209,14 @@ Public Class FrmUtilizadores
                 End If
             End If
             Dim myCl As New Cl_Utilizadores
-            myCl.Escrever(dtUtil, Tb_codigo.Text)
+            If myCl.Escrever(dtUtil, Tb_codigo.Text) = False Then
+                ' The form keeps what was typed; saving again rewrites the same row.
+                rsMode = RsTipo.UpdateRecord
+                Exit Sub
+            End If
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Projetos STEP")
+            Exit Sub
         End Try
         LimpaForm()
         Tb_codigo.Select()
