@@ -196,9 +196,14 @@ Module RotinasBase
             If IsDBNull(oIn) Then
                 sValor = "NULL"
             Else
-                ' True gives "1" and False gives "0". Text such as "True" is not a number, so it
-                ' fails and falls to "0" below.
-                sValor = Convert.ToInt32(oIn)
+                ' True gives "1" and False gives "0". Text such as "True" is read as a boolean
+                ' first; anything else that cannot be converted falls to "0" below.
+                Dim bValor As Boolean
+                If TypeOf oIn Is String AndAlso Boolean.TryParse(CStr(oIn), bValor) Then
+                    sValor = Convert.ToInt32(bValor)
+                Else
+                    sValor = Convert.ToInt32(oIn)
+                End If
             End If
         Catch ex As Exception
             sValor = "0"
@@ -375,11 +380,15 @@ Module RotinasBase
             .FileName = ""
         End With
 
-        If oFile.ShowDialog = System.Windows.Forms.DialogResult.OK Then
-            Return oFile.FileName
-        End If
+        Try
+            If oFile.ShowDialog = System.Windows.Forms.DialogResult.OK Then
+                Return oFile.FileName
+            End If
 
-        Return Nothing
+            Return Nothing
+        Finally
+            oFile.Dispose()
+        End Try
     End Function
 
 
