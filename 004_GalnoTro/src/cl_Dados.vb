@@ -132,7 +132,7 @@ Public Class Cl_Dados
         blnOk = bd.ExecutaSql(sSql)
         bd = Nothing
 
-        Return True
+        Return blnOk
     End Function
     ''' <summary>
     ''' The SELECT passed with DtIn covers only the rows for this Numero.
