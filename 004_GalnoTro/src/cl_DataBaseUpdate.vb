@@ -7,7 +7,8 @@ Public Class cl_DataBaseUpdate
 
     ''' <summary>
     ''' Version 0 creates every table and version 1 only widens the user e-mail column; both then
-    ''' store iNovaVersao. Any other stored version changes nothing. The result is always True, so a
+    ''' store iNovaVersao, version 0 only once all its tables exist. Any other stored version
+    ''' changes nothing. The result is always True, so a
     ''' caller cannot tell from it whether a statement failed.
     ''' </summary>
     Public Function dbUpdate(ByVal iNovaVersao As Integer) As Boolean
@@ -24,9 +25,12 @@ Public Class cl_DataBaseUpdate
                 ' CriarTabelas already creates eMail as nvarchar(100), so a new database does not
                 ' need Compatibiliza01.
                 CriarTabelas()
-                ' The new version is written whatever ExecutaSql returned for the statements
-                ' above.
-                Updatecatalogo(iNovaVersao)
+                ' The new version is written only when every table created above exists.
+                Sql = "SELECT COUNT(*) AS Total FROM INFORMATION_SCHEMA.TABLES WHERE TABLE_SCHEMA = 'dbo' AND TABLE_NAME IN ('isi_Utilizadores','isi_Utilizadores_EXT','isi_STP_Parametros','isi_STP_Mov_Lin','isi_STP_Mov_Cab','isi_STP_PedidosOrc')"
+                Tabela = (New Geral.AcessoDados() With {.ConectionString = mySession.ConnectionString.ToString}).DataTable_Get(Sql)
+                If TransformaEmInteiro(Tabela.Rows(0)("Total")) = 6 Then
+                    Updatecatalogo(iNovaVersao)
+                End If
             Case 1
                 Compatibiliza01()
                 Updatecatalogo(iNovaVersao)
@@ -76,6 +80,7 @@ Public Class cl_DataBaseUpdate
                 ' Batches that already ran stay applied.
                 MsgBox(exc.Message.ToString)
                 bRet = False
+                FileClose(1)
             End Try
 
         End With
