@@ -1227,9 +1227,9 @@ Public Function ListaTpDocSai() As DataTable
             Return False
 
         Catch ex As Exception
-            ' Any exception returns False, the same answer given when the table is found.
+            ' Any exception is passed on to the caller.
             dtTmp = Nothing
-            Return False
+            Throw
         End Try
     End Function
     Public Function CriaTabela_Subst_Art() As Boolean
