@@ -1007,6 +1007,7 @@ Public Class FrmProcessar
                     ' still retired below.
                     lNoDocFinalEPR = 0
                     Call GravaDocumentos(dr("Codigo_A"), dr("Descr_A"), dr("Codigo_N"), dr("Descr_N"), sArm_A, dQuant_A, dPcm_A, NSerie_A, bControlaNSerie, NossoLote, VossoLote, DataValidade, bControlaLotes, lNoDocFinalEPR, lNoDocFinalCIN)
+                    If lNoDocFinalCIN = 0 Or lNoDocFinalEPR = 0 Then Continue For
                     ' The exit document's lines are revalued first, then the entry document's
                     ' lines, warehouses and article average for the new code.
                     If lNoDocFinalCIN > 0 Then
@@ -1911,8 +1912,8 @@ saida:
 
     ''' <summary>
     ''' Builds and inserts one stock document through the API. Lines run from index 1 to UBound, so
-    ''' slot 0 of every array is ignored. On failure the message is shown, lNumeroFinal keeps its
-    ''' value, and processing of the item continues.
+    ''' slot 0 of every array is ignored. On failure the message is shown and lNumeroFinal keeps its
+    ''' value, so the caller stops processing the item.
     ''' </summary>
     Public Sub CriaDOC(sQual As String, iTipoPreco As Int16, iTpterc As Int16, sForn As String, sSetor As String, sTpDoc As String, sSerie As String, ByRef lNumeroFinal As Long,
                        ByVal sArtigos() As String, ByVal sDescr() As String, ByVal dQtd() As Decimal, ByVal dPrUnit() As Decimal, ByVal sArm() As String,
@@ -1957,7 +1958,7 @@ saida:
         objDoc.Header.Processo = sProcesso
         objDoc.Header.VossoNoDocumento = ""        'Referência externa (Nosso Número)
         objDoc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")         'Data/Hora de carga do documento
-        objDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "hh:mm")      'Hora: 30 minutos depois para entrar à frente dos Docs serializados
+        objDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")      'Hora: 30 minutos depois para entrar à frente dos Docs serializados
 
 
         '----------------------------------
