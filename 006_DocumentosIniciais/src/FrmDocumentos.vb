@@ -281,6 +281,7 @@ Public Class FrmDocumentos
             ' series", and carry no series to match.
             myTiposDoc = Split(myini.Ler("PENDENTESFORN", "TiposDocs", False), Delimiter:=";")
             If myini.Ler("PENDENTESFORN", "TiposDocs", False) > "" Then
+                ReDim sDocDirectoDest(50), sDocDirectoOrig(50), sDocRedDest(50, 2)
                 For iNumDoc = 0 To UBound(myTiposDoc)
                     sDoc = Split(myTiposDoc(iNumDoc), Delimiter:=",")
                     sDocDirectoDest(iNumDoc + 1) = sDoc(0)
@@ -317,6 +318,7 @@ Public Class FrmDocumentos
             ' Uses the same three-field entry format as supplier balances.
             myTiposDoc = Split(myini.Ler("DOCINTERNO", "TiposDocs", False), Delimiter:=";")
             If myini.Ler("DOCINTERNO", "TiposDocs", False) > "" Then
+                ReDim sDocDirectoDest(50), sDocDirectoOrig(50), sDocRedDest(50, 2)
                 For iNumDoc = 0 To UBound(myTiposDoc)
                     sDoc = Split(myTiposDoc(iNumDoc), Delimiter:=",")
                     sDocDirectoDest(iNumDoc + 1) = sDoc(0)
@@ -338,6 +340,7 @@ Public Class FrmDocumentos
             ' Uses the same three-field entry format as supplier balances.
             myTiposDoc = Split(myini.Ler("DOCENF", "TiposDocs", False), Delimiter:=";")
             If myini.Ler("DOCENF", "TiposDocs", False) > "" Then
+                ReDim sDocDirectoDest(50), sDocDirectoOrig(50), sDocRedDest(50, 2)
                 For iNumDoc = 0 To UBound(myTiposDoc)
                     sDoc = Split(myTiposDoc(iNumDoc), Delimiter:=",")
                     sDocDirectoDest(iNumDoc + 1) = sDoc(0)
@@ -543,7 +546,7 @@ Public Class FrmDocumentos
         End If
         ' The load date is today and the load time is set 30 minutes ahead of now.
         myDoc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")
-        myDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "hh:mm")
+        myDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
 
         '*************
         '... LINHAS ...
@@ -943,12 +946,17 @@ Public Class FrmDocumentos
                         bRetif = False
                     End If
 
-                    CriaDOC(sTipo, iTpTerc, sTerceiro, sSetorDest, sTpdocDest, sSerieDest, lnumDoc, sArtigos, sDescr, dQtd, dPrUnit, sArmazem, iTipoLinhas, dDescontos, sDescontos, sVnumAnt, sTpDocAnt, dDataDest, iOrigem, lDocuExternoAnt, bRetif)
+                    Try
+                        CriaDOC(sTipo, iTpTerc, sTerceiro, sSetorDest, sTpdocDest, sSerieDest, lnumDoc, sArtigos, sDescr, dQtd, dPrUnit, sArmazem, iTipoLinhas, dDescontos, sDescontos, sVnumAnt, sTpDocAnt, dDataDest, iOrigem, lDocuExternoAnt, bRetif)
+                    Catch ex As Exception When iOrigem = 2
+                        myRegisto.DesMartelaCredito(sTerceiro, OldTpcredito, OldInactivo, myConnectionString)
+                        Throw
+                    End Try
 
                     If iOrigem = 2 Then
                         ' Runs even when CriaDOC reported a failure, because CriaDOC shows the
-                        ' message instead of throwing. An exception between MartelaCredito and
-                        ' here skips this restore.
+                        ' message instead of throwing. An exception from CriaDOC restores the
+                        ' credit settings before it propagates.
                         myRegisto.DesMartelaCredito(sTerceiro, OldTpcredito, OldInactivo, myConnectionString)
                         ' lnumDoc is the number CriaDOC returned through ByRef. The year comes
                         ' from the date of the document just sent.
@@ -1053,7 +1061,12 @@ Public Class FrmDocumentos
                     bRetif = False
                 End If
 
-                CriaDOC(sTipo, iTpTerc, sTerceiro, sSetorDest, sTpdocDest, sSerieDest, lnumDoc, sArtigos, sDescr, dQtd, dPrUnit, sArmazem, iTipoLinhas, dDescontos, sDescontos, sVnumAnt, sTpDocAnt, dDataDest, iOrigem, lDocuExternoAnt, bRetif)
+                Try
+                    CriaDOC(sTipo, iTpTerc, sTerceiro, sSetorDest, sTpdocDest, sSerieDest, lnumDoc, sArtigos, sDescr, dQtd, dPrUnit, sArmazem, iTipoLinhas, dDescontos, sDescontos, sVnumAnt, sTpDocAnt, dDataDest, iOrigem, lDocuExternoAnt, bRetif)
+                Catch ex As Exception When iOrigem = 2
+                    myRegisto.DesMartelaCredito(sTerceiro, OldTpcredito, OldInactivo, myConnectionString)
+                    Throw
+                End Try
 
                 If iOrigem = 2 Then
                     myRegisto.DesMartelaCredito(sTerceiro, OldTpcredito, OldInactivo, myConnectionString)
