@@ -163,7 +163,7 @@ Public Class Base
 
 
     Public Function Ligacaodados_Criar(ByVal sFicheiroIni As String) As Boolean
-        Dim ficheiroSQL As New frmSql
+        Using ficheiroSQL As New frmSql
         ficheiroSQL.ShowDialog()
         If ficheiroSQL.Saida = -1 Then Return False
 
@@ -177,11 +177,11 @@ Public Class Base
             ConfigSql.Escrever("SQL", "Username", ficheiroSQL.campo_username.Text.ToString)
             ConfigSql.Escrever("SQL", "Password", Encripta(ficheiroSQL.campo_password.Text.ToString))
             ConfigSql = Nothing
-            ficheiroSQL = Nothing
             Return True
         Catch ex As Exception
             Return False
         End Try
+        End Using
 
     End Function
 
