@@ -45,6 +45,7 @@ Public Class Cristal
         Then
             Return True
         End If
+        myMapa.Close()
         Return False
     End Function
 
@@ -70,8 +71,8 @@ Public Class Cristal
         Dim oCrDiskFileDestinationOptions As New CrystalDecisions.Shared.DiskFileDestinationOptions()
         Dim oCrFormatExcelOpt As New CrystalDecisions.Shared.ExcelFormatOptions()
         Dim oCrExportOptions As New CrystalDecisions.Shared.ExportOptions()
-        oCrExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.ExchangeFolder
-        oCrExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.ExchangeFolder
+        oCrExportOptions.ExportDestinationType = CrystalDecisions.Shared.ExportDestinationType.DiskFile
+        oCrExportOptions.ExportFormatType = CrystalDecisions.Shared.ExportFormatType.Excel
 
         oCrDiskFileDestinationOptions.DiskFileName = myNomeExcel
         oCrExportOptions.DestinationOptions = oCrDiskFileDestinationOptions

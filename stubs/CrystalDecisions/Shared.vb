@@ -40,6 +40,7 @@ Namespace [Shared]
     Public Enum ExportFormatType
         NoFormat
         PortableDocFormat
+        Excel
     End Enum
 
     Public Class DiskFileDestinationOptions
