@@ -42,6 +42,7 @@ Public Class cl_SqlConnection
         End Select
 
         cIni = Nothing
+        ficheiroSQL.Dispose()
         ficheiroSQL = Nothing
         cBase = Nothing
         Return True
