@@ -709,20 +709,22 @@ Partial Public Class FrmImportar
     Public Sub AbrirExcel(ByVal sFile As String)
         'Abrir EXCEL
         Dim excelEngine As New ExcelEngine
-        Dim application As IApplication = excelEngine.Excel
-        Dim workbooks As IWorkbook = application.Workbooks.Open(sFile)
-        Dim worksheet As IWorksheet = workbooks.Worksheets(0)
+        Try
+            Dim application As IApplication = excelEngine.Excel
+            Dim workbooks As IWorkbook = application.Workbooks.Open(sFile)
+            Dim worksheet As IWorksheet = workbooks.Worksheets(0)
 
-        ' Only the first worksheet is read. ColumnNames turns the first used row into the
-        ' DataTable column names.
-        dtExcel = worksheet.ExportDataTable(worksheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
+            ' Only the first worksheet is read. ColumnNames turns the first used row into the
+            ' DataTable column names.
+            dtExcel = worksheet.ExportDataTable(worksheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
 
-        workbooks.Close()
-
-        ' Set before Dispose so that destroying the unsaved, opened-only workbook does not raise
-        ' an exception.
-        excelEngine.ThrowNotSavedOnDestroy = False
-        excelEngine.Dispose()
+            workbooks.Close()
+        Finally
+            ' Set before Dispose so that destroying the unsaved, opened-only workbook does not raise
+            ' an exception.
+            excelEngine.ThrowNotSavedOnDestroy = False
+            excelEngine.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
