@@ -30,9 +30,12 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False
 
             'Apresenta lista de selecção
-            Dim filter As New GridDynamicFilter
-            ' Each call wires a new dynamic filter to the same grid.
-            filter.WireGrid(Me.Grid)
+            Static filter As GridDynamicFilter
+            ' The dynamic filter is wired to the grid on the first call only.
+            If filter Is Nothing Then
+                filter = New GridDynamicFilter
+                filter.WireGrid(Me.Grid)
+            End If
 
             'Apresenta filterbar
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -168,9 +171,12 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False
 
             'Apresenta lista de selecção
-            Dim filter As New GridDynamicFilter
-            ' Each call wires a new dynamic filter to the same grid.
-            filter.WireGrid(Me.Grid)
+            Static filter As GridDynamicFilter
+            ' The dynamic filter is wired to the grid on the first call only.
+            If filter Is Nothing Then
+                filter = New GridDynamicFilter
+                filter.WireGrid(Me.Grid)
+            End If
 
             'Apresenta filterbar
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -274,7 +280,7 @@ Partial Public Class FrmImportar
 
 
             .TableDescriptor.Columns("IVA").Width = 70
-            .TableDescriptor.Columns("IVA").HeaderText = "Pr.Unit."
+            .TableDescriptor.Columns("IVA").HeaderText = "IVA"
             .TableDescriptor.Columns("IVA").Appearance.AnyRecordFieldCell.HorizontalAlignment = GridHorizontalAlignment.Right
             .TableDescriptor.Columns("IVA").Appearance.AnyRecordFieldCell.VerticalAlignment = GridVerticalAlignment.Middle
             .TableDescriptor.Columns("IVA").Appearance.AnyRecordFieldCell.Format = "### ### ##0.00"
