@@ -30,11 +30,14 @@ Partial Public Class FrmImportar
             .TableModel.Options.AlphaBlendSelectionColor = Color.BlueViolet
             .TopLevelGroupOptions.ShowCaption = False
 
-            ' A new dynamic filter is created and wired on every call.
-            Dim gridDynamicFilter As GridDynamicFilter = New GridDynamicFilter()
+            ' The dynamic filter is created and wired on the first call only.
+            Static gridDynamicFilter As GridDynamicFilter
 
             ' Wires the grid with the dynamic filter.
-            gridDynamicFilter.WireGrid(Grid)
+            If gridDynamicFilter Is Nothing Then
+                gridDynamicFilter = New GridDynamicFilter()
+                gridDynamicFilter.WireGrid(Grid)
+            End If
 
             ' Show the filter bar.
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -152,7 +155,7 @@ Partial Public Class FrmImportar
             ' still stored truncated.
             myRow("Cliente") = Mid(Trim(oRow(0)), 1, 15)
             myRow("Artigo") = Mid(Trim(oRow(1)), 1, 15)
-            myRow("Descr") = Mid(Trim(oRow(2)), 1, 80)
+            myRow("Descr") = Mid(Trim(oRow(2).ToString), 1, 80)
 
             ' The dot is replaced with a comma before conversion, so "12.5" is passed as "12,5".
             ' IsNumeric is still tested on the raw cell value.
@@ -552,7 +555,7 @@ Partial Public Class FrmImportar
                     bTudoOk = False
                     iTp = 1
                     sErro = sErro & "Unidade não existente!"
-                    myRow("Unidade") = Mid(Trim(oRow(8)), 1, 3)
+                    myRow("Unidade") = Mid(Trim(oRow(8).ToString), 1, 3)
                 End If
             Else
                 myRow("Unidade") = ""
