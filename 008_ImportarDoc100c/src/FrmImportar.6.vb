@@ -6,6 +6,8 @@ Imports Syncfusion.Grouping
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
+    Private bGravaVAOk As Boolean
+
 #Region "Preenche Excel"
 
     Sub PreencheExcel_VD()
@@ -35,7 +37,7 @@ Partial Public Class FrmImportar
             ' iIndex starts at -1, so this test holds for every row and the first row of dtExcel
             ' is processed too, unlike PreencheExcel_VE.
             If iIndex >= 0 Then
-                If Not IsDBNull(dr.Item(0)) And dr.Item(0) > "" Then
+                If Not IsDBNull(dr.Item(0)) AndAlso dr.Item(0) > "" Then
 
                     ' Rows for which VerificaExclusao returns True on the NIF column are left out
                     ' of myExcel.
@@ -244,7 +246,7 @@ Partial Public Class FrmImportar
                     ' An article with no record in warehouse sArm_Or_E is treated as having
                     ' insufficient stock.
                     If dtAux.Rows.Count > 0 Then
-                        If RotinasBase.TransformaEmDecimal(dtAux.Rows(0)("Existenc")) < dr.Item(1) Then
+                        If IsNumeric(dr.Item(1)) AndAlso RotinasBase.TransformaEmDecimal(dtAux.Rows(0)("Existenc")) < dr.Item(1) Then
                             bTudoOk = False
                             sExiste = CStr(1)
                             sErro = sErro & "Qtd insuficiente no Armazém Origem,"
@@ -260,7 +262,7 @@ Partial Public Class FrmImportar
                     drNew("Artigo") = Mid(Trim(dr.Item(0)), 1, 15)
 
                     'Quantidade
-                    drNew("Qtd") = dr.Item(1)
+                    If IsNumeric(dr.Item(1)) Then drNew("Qtd") = dr.Item(1)
 
                     'mensagens de erro
                     drNew("Erro") = sErro
@@ -449,7 +451,7 @@ Partial Public Class FrmImportar
             End Select
 
             'CONFIRMAÇÃO FINAL
-            If sVersaoAPP = "A" Or sVersaoAPP = "C" Or sVersaoAPP = "E" Then
+            If (sVersaoAPP = "A" AndAlso bGravaVAOk) Or sVersaoAPP = "C" Or sVersaoAPP = "E" Then
                 MsgBox("Operação concluída!", vbInformation + vbOKOnly, "Importar Doc 100c")
 
                 btCancGerar_Click(sender, e)
@@ -515,6 +517,7 @@ Partial Public Class FrmImportar
         iNrLn = 0
 
         bPT = False
+        bGravaVAOk = False
 
         For i = 0 To iMaxRec
 
@@ -586,6 +589,7 @@ Partial Public Class FrmImportar
                 GravaExtensaoRAL(sTpDoc, sSerie, lNumdoc, aRals, aNrDim)
 
                 MsgBox("Operação concluída!" & vbNewLine & "Foi gerado o documento " & sTpDoc & "/" & sSerie & "/" & lNumdoc, vbInformation + vbOKOnly, "Importar Doc 100c")
+                bGravaVAOk = True
 
             Else
                 MsgBox("Operação abortada!", vbInformation + vbOKOnly, "Importar Doc 100c")
