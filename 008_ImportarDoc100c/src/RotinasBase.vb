@@ -28,7 +28,7 @@ Module RotinasBase
     Function TransformaEmLong(ByRef anything As Object) As Integer
         Dim iRetorno As Long = 0
         Try
-            iRetorno = Convert.ToInt64(anything)
+            iRetorno = CInt(Convert.ToInt64(anything))
         Catch ex As Exception
 
         End Try
