@@ -244,6 +244,10 @@ Public Class FrmImportar
             MsgBox("Falta definir a localização do ficheiro de Log!", MsgBoxStyle.Critical, "ImportarSAFT")
             Return
         End If
+        If Tb_Fic_Ar.Text = "" Then
+            MsgBox("Falta selecionar o ficheiro XML!", MsgBoxStyle.Critical, "ImportarSAFT")
+            Return
+        End If
         If sArmIni = "" Then
             MsgBox("Falta definir o Armazém!", MsgBoxStyle.Critical, "ImportarSAFT")
             Return
@@ -324,12 +328,12 @@ Public Class FrmImportar
         Dim sFicheiroLog As String = sErros & "Erros_" & Format(Now, "yyyyMMddHHmmss") & ".txt"
 
         ' The log file is created even when the import has no errors.
-        Dim oLogErros As New StreamWriter(sFicheiroLog, True)
+        Using oLogErros As New StreamWriter(sFicheiroLog, True)
 
         bErros = False
 
-        ' Wraps the configured lists in commas, e.g. "FT,FR" becomes ",FT,FR,". The prefix is then
-        ' found with InStr as a substring of this list.
+        ' Wraps the configured lists in commas, e.g. "FT,FR" becomes ",FT,FR,". The prefix, also
+        ' wrapped in commas, is then found with InStr as a whole item of this list.
         sTipoFT = "," & UCase(sFacIni) & ","
         sTipoNC = "," & UCase(sNcIni) & ","
         doc.Load(sOri)
@@ -341,9 +345,9 @@ Public Class FrmImportar
             ' The series prefix is the text before the first space, e.g. "FT A/12" gives "FT".
             ' With no space, InStr returns 0 and Mid gets a length of -1, which throws.
             sModo = Mid(sDoc, 1, InStr(sDoc, " ") - 1)
-            If InStr(sTipoFT, UCase(sModo)) > 0 Then
+            If InStr(sTipoFT, "," & UCase(sModo) & ",") > 0 Then
                 nTipo = 1
-            ElseIf InStr(sTipoNC, UCase(sModo)) > 0 Then
+            ElseIf InStr(sTipoNC, "," & UCase(sModo) & ",") > 0 Then
                 nTipo = 2
             Else
                 nTipo = 0
@@ -399,11 +403,10 @@ Public Class FrmImportar
                                 sArtigos(iContador) = elemento("ProductCode").InnerText
                                 sDescr(iContador) = elemento("Description").InnerText
 
-                                ' The dot is swapped for a comma before parsing with the current
-                                ' culture, e.g. "2.50" becomes "2,50". This gives 2.5 only where
-                                ' the culture uses a comma as the decimal separator.
-                                dQtd(iContador) = Decimal.Parse(Replace(elemento("Quantity").InnerText, ".", ","))
-                                dPreco(iContador) = Decimal.Parse(Replace(elemento("UnitPrice").InnerText, ".", ","))
+                                ' The XML values use a dot as the decimal separator and are parsed
+                                ' with the invariant culture, e.g. "2.50" gives 2.5.
+                                dQtd(iContador) = Decimal.Parse(elemento("Quantity").InnerText, System.Globalization.CultureInfo.InvariantCulture)
+                                dPreco(iContador) = Decimal.Parse(elemento("UnitPrice").InnerText, System.Globalization.CultureInfo.InvariantCulture)
                                 sUnid(iContador) = elemento("UnitOfMeasure").InnerText
                                 sArm(iContador) = sArmIni
                                 iTipoLin(iContador) = 1
@@ -469,7 +472,7 @@ Public Class FrmImportar
             End If
         Next
 
-        oLogErros.Close()
+        End Using
         If bErros = True Then
             MsgBox("Existem erros na Importação" & vbNewLine & "Deve consultar o ficheiro: " & vbNewLine & sFicheiroLog _
                , MsgBoxStyle.Critical, "ImportarSAFT")
