@@ -300,6 +300,12 @@ Public Class BaseXGCOApi
                 mNxtParAplicacao = GenericCreateApiObject("SageNGCOApi.ParametrosAplicacao")
 
                 If IsNothing(mNxtParAplicacao) = True Then
+                    Try
+                        mNxtApi.Terminar()
+                    Catch ex As Exception
+                    End Try
+                    ReleaseComObject(mNxtApi)
+                    mNxtApi = Nothing
                     res.Tipo = EnumResultType.Error
                     res.Mensagem = "BaseXGCOApi::Inicializar: Não foi possivel inicializar Parametros da Aplicãção da API."
                     mResult = res
@@ -351,6 +357,8 @@ Public Class BaseXGCOApi
 
             Dim iRet As Long = mNxtApi.Terminar()
 
+            ReleaseComObject(mNxtParAplicacao)
+            ReleaseComObject(mNxtApi)
             mNxtApi = Nothing
             mNxtParAplicacao = Nothing
             mInitialized = False
