@@ -155,7 +155,7 @@ Partial Public Class DocumentoComercial
 
                 If IsNothing(oDoc) Then
                     oResult = mXGCOApi.Estado
-                End If
+                Else
 
                 ' Remove(1) is called until the count reaches zero, so the first remaining item is
                 ' always the one removed.
@@ -173,6 +173,7 @@ Partial Public Class DocumentoComercial
                 While oDoc.NumerosSerie.Count > 0
                     oDoc.NumerosSerie.Remove(1)
                 End While
+                End If
 
             End If
 
@@ -208,6 +209,7 @@ Partial Public Class DocumentoComercial
 
                         End If
 
+                        If oResult.Tipo <> Library.Result.EnumResultType.Sucesso Then Exit For
                     Next
 
                     If Not IsNothing(mSysLog) Then mSysLog.WriteEntry(mSysLogId & " InsertFromIsiDoc Lines Simple FIM", Library.Logger.LogEntryType.Analise, mSysLogWrite)
@@ -303,7 +305,7 @@ Partial Public Class DocumentoComercial
                     oDoc.cab.DescontoCabecalho = oDoc.cab.DescontoCabecalho + ((isidoc.Header.Abatimentos * 100) / oDoc.TotalDocumentoComIVA)
                 End If
 
-                If isidoc.Header.SaftAjustaTotais Then
+                If isidoc.Header.SaftAjustaTotais AndAlso oResult.Tipo = Library.Result.EnumResultType.Sucesso Then
                     oResultAjustaTotal = DocNxtAjustaTotais(oDoc, isidoc)
                     ' The total-adjustment outcome replaces the current result, so a failure here
                     ' prevents finalisation.
