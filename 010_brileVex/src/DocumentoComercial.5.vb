@@ -79,6 +79,7 @@ Partial Public Class DocumentoComercial
                 iNxtNumLin = oNxtLin.NumeroDaLinha
 
                 mXGCOApi.GenericReleaseApiObject(oNxtLin)
+                oNxtLin = Nothing
             Else
                 oRes = mXGCOApi.Estado
             End If
@@ -100,7 +101,7 @@ Partial Public Class DocumentoComercial
 
     ''' <summary>
     ''' Adds one lot to line iNumLinDocCom. An empty sNossoLote adds nothing and returns success.
-    ''' There is no Try here, so exceptions reach the caller.
+    ''' Exceptions reach the caller; the lot object is released on every path.
     ''' </summary>
     Private Function DocNxtLinLotesAdd(ByVal oDoc As Object, _
                                        ByVal sNossoLote As String, _
@@ -121,6 +122,7 @@ Partial Public Class DocumentoComercial
             oNxtLote = mXGCOApi.DocComercialLinhaLotesAlocar
 
             If Not IsNothing(oNxtLote) Then
+                Try
                 oNxtLote.campos.CodigoLote = sNossoLote
                 oNxtLote.campos.Artigo = sArtigo
                 ' An empty supplier lot gets the fixed value "VL" in its place.
@@ -160,7 +162,9 @@ Partial Public Class DocumentoComercial
                 oNxtLote.NumeroLinhaDocComercial = iNumLinDocCom
 
                 iRet = oDoc.AdicionaLote(oNxtLote)
+                Finally
                 mXGCOApi.GenericReleaseApiObject(oNxtLote)
+                End Try
             Else
                 oRes = mXGCOApi.Estado
             End If
@@ -232,6 +236,7 @@ Partial Public Class DocumentoComercial
 
                         iRet = oDoc.AdicionaLote(oNxtLote)
                         mXGCOApi.GenericReleaseApiObject(oNxtLote)
+                        oNxtLote = Nothing
                     Else
                         ' Allocation failure stops the loop. Lots already added stay on the
                         ' document.
@@ -246,6 +251,10 @@ Partial Public Class DocumentoComercial
             oRes.Mensagem = "DocumentoComercial::DocNxtLinLotesLinearAdd Erro: " & ex.Message
             If Not IsNothing(ex.InnerException) Then
                 oRes.Mensagem = oRes.Mensagem & vbNewLine & ex.InnerException.Message
+            End If
+        Finally
+            If Not IsNothing(oNxtLote) Then
+                mXGCOApi.GenericReleaseApiObject(oNxtLote)
             End If
         End Try
 
