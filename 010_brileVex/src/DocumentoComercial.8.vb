@@ -45,6 +45,7 @@ Partial Public Class DocumentoComercial
                     pos = oDoc.AdicionaNumeroSerie(oLin)
                     ' GENERICO
                     mXGCOApi.GenericReleaseApiObject(oLin)
+                    oLin = Nothing
 
                 Else
                     ' Deu erro ao pedir o objeto
