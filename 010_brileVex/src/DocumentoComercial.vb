@@ -102,6 +102,13 @@ Partial Public Class DocumentoComercial
                 Dim res_Linhas = LinhasFromApiToVelvovo(qr, resDoc)
                 Dim res_Lotes = LotesFromApiToVelvovo(qr, resDoc)
                 Dim res_NumerosSerie = NumerosSerieFromApiToVelvovo(qr, resDoc)
+                For Each r As Result In {res_Cab, res_Linhas, res_Lotes, res_NumerosSerie}
+                    If r.Tipo <> Result.EnumResultType.Sucesso Then
+                        resDoc.Res.Tipo = r.Tipo
+                        resDoc.Res.Mensagem = r.Mensagem
+                        Exit For
+                    End If
+                Next
             End If
 
         Catch ex As Exception
