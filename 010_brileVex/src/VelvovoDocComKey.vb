@@ -38,7 +38,8 @@ Public Class VelvovoDocComKey
 
         ' Equality uses only type, series, number and year. Sector, date, direction and the flags
         ' are ignored, so two keys with different flags still compare equal.
-        Dim _obj As VelvovoDocComKey = DirectCast(obj, VelvovoDocComKey)
+        Dim _obj As VelvovoDocComKey = TryCast(obj, VelvovoDocComKey)
+        If _obj Is Nothing Then Return False
         If _obj.mTipoDocumento = mTipoDocumento _
             AndAlso _obj.mSerie = mSerie _
             AndAlso _obj.mNumero = mNumero _
