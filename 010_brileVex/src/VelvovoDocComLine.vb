@@ -61,7 +61,7 @@ Public Class IsiDocComLine
 
   Public Property QuantidadeSatisfeita As Double = 0
 
-  Public Property ArmazemSatisfacao As String = 0
+  Public Property ArmazemSatisfacao As String = String.Empty
 
   Public Property TaxaRetencao As Double = 0
 
