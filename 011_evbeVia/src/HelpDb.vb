@@ -613,12 +613,13 @@ Public Class HelpDb
         Try
             Dim Conn As String = Connstr
             Dim ConnString As String = String.Format(Conn, server, "", username, password)
-            Dim Sql_Connection As New SqlConnection(ConnString)
-            Dim Sql_Command As New SqlCommand("SELECT COUNT (*) FROM sys.sysdatabases where name=@name ", Sql_Connection)
-            Sql_Command.Parameters.AddWithValue("@name", If(Database, String.Empty))
-            Sql_Connection.Open()
-            Count = CByte(Sql_Command.ExecuteScalar)
-            Sql_Connection.Close()
+            Using Sql_Connection As New SqlConnection(ConnString)
+                Dim Sql_Command As New SqlCommand("SELECT COUNT (*) FROM sys.sysdatabases where name=@name ", Sql_Connection)
+                Sql_Command.Parameters.AddWithValue("@name", If(Database, String.Empty))
+                Sql_Connection.Open()
+                Count = CByte(Sql_Command.ExecuteScalar)
+                Sql_Connection.Close()
+            End Using
             If Count = 0 Then
                 Result = False
             Else
