@@ -113,7 +113,7 @@ Public Class Logger
         ' The date comes from the client clock, while the cleanup compares against the server's
         ' SYSDATETIME(). A clock difference between the two machines shifts the 30 and 90 day
         ' limits.
-        sSql += "          '" & Format(DateTime.Now, "yyyy-MM-dd HH:mm:ss") & "' " & vbCrLf
+        sSql += "          @DataCriacao " & vbCrLf
         sSql += "         ," & CStr(tipo) & "  " & vbCrLf
         sSql += "         ,@Mensagem  " & vbCrLf
         ' The column is int, so a value outside the int range makes the insert fail and the entry
@@ -128,6 +128,7 @@ Public Class Logger
             Using connection As New SqlConnection(mConnstr)
                 Using command As New SqlCommand(sSql)
                     command.Connection = connection
+                    command.Parameters.AddWithValue("@DataCriacao", DateTime.Now)
                     ' Single quotes are removed from the text, and a Nothing result becomes an
                     ' empty string because Mensagem is NOT NULL. Text over 4000 characters makes
                     ' the insert fail.
@@ -340,6 +341,7 @@ Public Class Logger
 
         Try
 
+            sSql += "SET XACT_ABORT ON;" & vbCrLf
             sSql += "INSERT INTO" & vbTab & "[isi_SysLogHist] " & vbCrLf
             ' SELECT * fills the history columns by position, so both tables must keep the same
             ' columns in the same order. Id is copied as it is, so a row already present in
@@ -403,20 +405,21 @@ Public Class Logger
         ' Assumo verdade
         MoveTopEntrysToHist = True
 
-        ' Copies the NumElements entries with the lowest Ids to history, then deletes NumElements
-        ' rows from the log.
+        ' Copies the NumElements entries with the lowest Ids to history, then deletes those
+        ' entries from the log.
         Dim sSql As String
         sSql = String.Empty
 
         Try
 
+            sSql += "SET XACT_ABORT ON;" & vbCrLf
             sSql += "INSERT INTO" & vbTab & "[isi_SysLogHist] " & vbCrLf
             sSql += "     SELECT      TOP ( " & CStr(NumElements) & ") *  " & vbCrLf
             sSql += "     FROM        [isi_SysLog]  " & vbCrLf
             sSql += "     ORDER BY    isi_SysLog.Id  " & vbCrLf
             sSql += ";" & vbCrLf
-            sSql += " DELETE  TOP ( " & CStr(NumElements) & ")  " & vbCrLf
-            sSql += "     FROM        [isi_SysLog]  " & vbCrLf
+            sSql += " DELETE  FROM [isi_SysLog] WHERE [Id] IN " & vbCrLf
+            sSql += "     (SELECT TOP ( " & CStr(NumElements) & ") [Id] FROM [isi_SysLog] ORDER BY [Id])  " & vbCrLf
 
             Using connection As New SqlConnection(mConnstr)
                 Using command As New SqlCommand(sSql)
@@ -767,7 +770,7 @@ Public Class Logger
 
             ' Any name other than the log table clears the history table.
             If tablename = mLogName Then
-                sSql = "DELETE FROM [isi_SysLog] " & vbCrLf
+                sSql = "DELETE FROM [isi_SysLog] WHERE [Id] IN (SELECT [Id] FROM [isi_SysLogHist]) " & vbCrLf
             Else
                 sSql = "DELETE FROM [isi_SysLogHist] " & vbCrLf
             End If
