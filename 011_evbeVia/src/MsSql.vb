@@ -62,7 +62,7 @@ Public Class MsSql
             sConnection &= "User Id=" & UserName & ";"
             sConnection &= "Password=" & Password & ";"
 
-            Dim objOLEDBConn As New System.Data.OleDb.OleDbConnection(sConnection)
+            Using objOLEDBConn As New System.Data.OleDb.OleDbConnection(sConnection)
 
             objOLEDBConn.Open()
 
@@ -84,6 +84,7 @@ Public Class MsSql
 
 
             objOLEDBConn.Close()
+            End Using
 
         Catch ex As Exception
 
@@ -157,7 +158,7 @@ Public Class MsSql
             sConnection &= "User Id=" & UserName & ";"
             sConnection &= "Password=" & Password & ";"
 
-            Dim objOLEDBConn As New System.Data.OleDb.OleDbConnection(sConnection)
+            Using objOLEDBConn As New System.Data.OleDb.OleDbConnection(sConnection)
 
 
             objOLEDBConn.Open()
@@ -191,6 +192,7 @@ Public Class MsSql
             End If
 
             objOLEDBConn.Close()
+            End Using
 
         Catch ex As Exception
 

@@ -16,6 +16,7 @@ Namespace Global.System.Data.OleDb
     End Class
 
     Friend Class OleDbConnection
+        Implements IDisposable
 
         Private ReadOnly mConnectionString As String
         Private mSql As SqlConnection
@@ -63,6 +64,10 @@ Namespace Global.System.Data.OleDb
             If mSql IsNot Nothing Then mSql.Close()
             If mLivro IsNot Nothing Then mLivro.Close()
             mLivro = Nothing
+        End Sub
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+            Close()
         End Sub
 
         ''' <summary>
