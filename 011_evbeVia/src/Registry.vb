@@ -13,6 +13,8 @@ Public Class Registry
 
             Result = Not IsNothing(Key)
 
+            If Key IsNot Nothing Then Key.Close()
+
         Catch ex As Exception
 
         Finally
@@ -34,7 +36,9 @@ Public Class Registry
             ' keyname is the value's path under HKEY_LOCAL_MACHINE (key path\value name). An absent
             ' value gives defaultvalue, and an exception (such as a missing key) gives "".
             Dim i As Integer = keyname.LastIndexOf("\")
-            Result = My.Computer.Registry.LocalMachine.OpenSubKey(keyname.Substring(0, Math.Max(i, 0))).GetValue(keyname.Substring(i + 1), defaultvalue)
+            Using Key As Microsoft.Win32.RegistryKey = My.Computer.Registry.LocalMachine.OpenSubKey(keyname.Substring(0, Math.Max(i, 0)))
+                Result = Key.GetValue(keyname.Substring(i + 1), defaultvalue)
+            End Using
 
         Catch ex As Exception
 
