@@ -9,7 +9,7 @@ Public Class SmtpMail
 
         Try
 
-            Dim Mensagem As New System.Net.Mail.MailMessage()
+            Using Mensagem As New System.Net.Mail.MailMessage()
             Mensagem.From = New MailAddress(msg.De)
 
             Dim destinatarios() As String = msg.Para.Split(";")
@@ -21,7 +21,7 @@ Public Class SmtpMail
             Next
 
 
-            Dim destinatarios_cc() As String = msg.CC.Split(";")
+            Dim destinatarios_cc() As String = If(msg.CC, "").Split(";")
 
             For Each destinatario_cc As String In destinatarios_cc
                 If destinatario_cc.Length > 0 Then
@@ -29,7 +29,7 @@ Public Class SmtpMail
                 End If
             Next
 
-            Dim destinatarios_bcc() As String = msg.Bcc.Split(";")
+            Dim destinatarios_bcc() As String = If(msg.Bcc, "").Split(";")
 
             For Each destinatario_bcc As String In destinatarios_bcc
                 If destinatario_bcc.Length > 0 Then
@@ -46,7 +46,7 @@ Public Class SmtpMail
 
 
             '-- anexos
-            Dim arquivos_anexar() As String = msg.Anexos.Split(";")
+            Dim arquivos_anexar() As String = If(msg.Anexos, "").Split(";")
 
 
             For Each arquivo_anexar In arquivos_anexar
@@ -61,7 +61,7 @@ Public Class SmtpMail
             Next
 
 
-            Dim Servidor As New SmtpClient(srv.Nome)
+            Using Servidor As New SmtpClient(srv.Nome)
             ' Must come before Credentials: setting it afterwards replaces the explicit
             ' credentials.
             Servidor.UseDefaultCredentials = False
@@ -78,6 +78,8 @@ Public Class SmtpMail
                 ' caller.
                 att.Dispose()
             Next
+            End Using
+            End Using
 
         Catch ex As Exception
 
