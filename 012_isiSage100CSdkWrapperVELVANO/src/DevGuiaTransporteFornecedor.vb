@@ -61,7 +61,7 @@ Public Class DevGuiaTransporteFornecedor
         mApiPercursoLog = oFicheiro.Read("perclog", "Api Next")
 
         mCpLivreSublimados = oFicheiro.Read("CpLivreSublimados", "Guias Transporte Fornecedor")
-        mCpLivreSublimados = mCpLivreSublimados.ToUpper().Trim
+        If Not IsNothing(mCpLivreSublimados) Then mCpLivreSublimados = mCpLivreSublimados.ToUpper().Trim
 
         mArmazemCentral = oFicheiro.Read("ArmazemCentral", "Guias Transporte Fornecedor")
 
@@ -124,6 +124,7 @@ Public Class DevGuiaTransporteFornecedor
                                                  HelpDb.NotNull(Of Int64)(dr("DTANO"), 0))
                         'sai do loop para poder emitir a mensagem de erro
                         wOut.Result.ResMensagem = wOut.Result.ResMensagem & vbNewLine & "Não foi possível eliminar o documento " & wDoc & "." & vbNewLine & resCriDoc.Mensagem
+                        wOut.Result.ResTipo = SdkResult.EnumResultType.error
                         ' Leaving on the first failure keeps later transfers and their tracking
                         ' rows untouched.
                         Exit For
@@ -248,6 +249,9 @@ Public Class DevGuiaTransporteFornecedor
 
                 If resCriDoc.Tipo = Result.EnumResultType.sucesso Then
                     wOut.Result.ResMensagem = "Foram removidos os documentos :" & vbNewLine & wOut.Result.ResMensagem
+                Else
+                    wOut.Result.ResTipo = SdkResult.EnumResultType.error
+                    Return wOut
                 End If
 
             End If
@@ -457,7 +461,7 @@ Public Class DevGuiaTransporteFornecedor
         Dim prodName As String = HelpDb.NotNull(Of String)(drArt("NOME"), String.Empty).Trim()
         ' The match is case-insensitive because the configured text was upper-cased and trimmed in
         ' the constructor. Any article whose name contains it is left out of the transfer.
-        If prodName.ToUpper.Contains(mCpLivreSublimados) Then result = True
+        If Not String.IsNullOrEmpty(mCpLivreSublimados) AndAlso prodName.ToUpper.Contains(mCpLivreSublimados) Then result = True
 
         Return result
 
