@@ -54,7 +54,7 @@ Public Class GuiaTransporteFornecedor
 
         mCpLivreSublimados = iniFile.Read("CpLivreSublimados", "Guias Transporte Fornecedor")
         ' Upper-cased once here, so ArtigoSublimado can compare against it directly.
-        mCpLivreSublimados = mCpLivreSublimados.ToUpper.Trim
+        If Not IsNothing(mCpLivreSublimados) Then mCpLivreSublimados = mCpLivreSublimados.ToUpper.Trim
         mArmazemCentral = iniFile.Read("ArmazemCentral", "Guias Transporte Fornecedor")
         Dim docConsumo As String = iniFile.Read("Consumos", "Guias Transporte Fornecedor")
         Dim docEntProd As String = iniFile.Read("EntProducao", "Guias Transporte Fornecedor")
@@ -130,6 +130,7 @@ Public Class GuiaTransporteFornecedor
                             "Não foi possível eliminar o documento " & docCriado & "." &
                             vbNewLine &
                             res02.Mensagem
+                        ret.Result.ResTipo = SdkResult.EnumResultType.error
                         ' Stops at the first document that cannot be deleted. Rows handled earlier
                         ' have already lost both their document and their registry entry. The
                         ' remaining rows keep their registry entries, so a later call tries them
@@ -271,6 +272,9 @@ Public Class GuiaTransporteFornecedor
                 If res02.Tipo = Result.EnumResultType.success Then
                     ret.Result.ResMensagem = "Foram removidos os documentos :" & vbNewLine &
                         ret.Result.ResMensagem
+                Else
+                    ret.Result.ResTipo = SdkResult.EnumResultType.error
+                    Return ret
                 End If
 
             End If
@@ -349,7 +353,7 @@ Public Class GuiaTransporteFornecedor
                                     ' unit times average cost. For example, 2 × 3.5 + 1 × 4 = 11.
                                     ' This total becomes the unit price of the production-entry
                                     ' line, so the entry is valued at what the components cost.
-                                    valTotalComponentes += HelpDb.NotNull(Of Double)(rowComp.Item("QUANTIDA"), 0) * article.PrecoUnitario
+                                    valTotalComponentes += HelpDb.NotNull(Of Double)(rowComp.Item("QUANTIDA"), 1) * article.PrecoUnitario
                                 End If
                             Next
                         Else
@@ -546,7 +550,7 @@ Public Class GuiaTransporteFornecedor
         Dim descricao As String = HelpDb.NotNull(Of String)(drArt.Item("NOME"), String.Empty).Trim
         ' Matching is case-insensitive, because both the article name and the configured text are
         ' upper-cased.
-        If descricao.ToUpper.Contains(mCpLivreSublimados) Then
+        If Not String.IsNullOrEmpty(mCpLivreSublimados) AndAlso descricao.ToUpper.Contains(mCpLivreSublimados) Then
             resultado = True
         End If
         Return resultado
