@@ -110,9 +110,8 @@ Public Class HelpDb
     ' ----------------------------------------------------------------------------------------------------
     Public Shared Function TableExists(tablename As String) As Boolean
 
-        ' Any failure is swallowed here, including an unreachable server or a bad connection
-        ' string, and the result is then False. Callers cannot tell "missing" from "could not
-        ' check".
+        ' Any failure, including an unreachable server or a bad connection string, reaches
+        ' the caller, so False only means the table was not found.
         Dim OutExists As Boolean = False
 
         Dim SchemaTable As DataTable = Nothing
@@ -151,7 +150,7 @@ Public Class HelpDb
             End Using
 
         Catch ex As Exception
-
+            Throw
         End Try
 
         Return OutExists
@@ -195,7 +194,7 @@ Public Class HelpDb
             End Using
 
         Catch ex As Exception
-            ' Errors reach the caller. Unlike TableExists, nothing is swallowed here.
+            ' Errors reach the caller. As in TableExists, nothing is swallowed here.
             Throw (ex)
         End Try
 
@@ -445,8 +444,7 @@ Public Class HelpDb
     ' ----------------------------------------------------------------------------------------------------
     Public Shared Sub DocsCriadosCriarTabelaSeNaoExistir()
 
-        ' If the check fails it reports False and creation is attempted. If the table is
-        ' actually present, CREATE TABLE throws and the error reaches the caller.
+        ' If the check fails, the error reaches the caller and no creation is attempted.
         If Not TableExists("isi_DOCSCRIADOS") Then
             DocsCriadosCreate()
         End If
