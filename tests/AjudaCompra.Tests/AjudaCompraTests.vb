@@ -115,6 +115,30 @@ Public Class AjudaCompraTests
     End Sub
 
     <Fact>
+    Public Sub Proposta_DescontoIlegivelNaoConta()
+        Using p As New Programa
+            StockMinimo(p)
+            ' A discount part with two decimal marks: the discount is not read, the price stays 0,30.
+            p.Ler("UPDATE AjudaCmp SET Desconto='10+5,5,5' WHERE Artigo='A001'")
+            p.Abrir()
+            p.Chamar("bt_Atual_Click")
+            Assert.Equal(0.3D, CDec(p.Valor("A001", "PrUnit")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Ajuste_ColadoComDoisSeparadoresFicaComUm()
+        Using p As New Programa
+            p.Abrir()
+            Dim tb As TextBox = p.Controlo(Of TextBox)("Tb_Ajust")
+            tb.Text = "1,2"
+            tb.SelectionStart = 3
+            tb.SelectedText = ",5"
+            Assert.Equal("1,25", tb.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Proposta_VersaoC_DuasEncomendas()
         Using p As New Programa
             StockMinimo(p)
@@ -211,6 +235,18 @@ Public Class AjudaCompraTests
             ' A001 comes in packages of 50: 70 typed is ordered as 100.
             Assert.True(Editar(p.Grelha, 0, "QtdEnc", "70"))
             Assert.Equal(100D, CDec(p.Valor("A001", "QtdEnc")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditarNaGrelha_ValorEPesoDaQuantidadeEmEmbalagens()
+        Using p As New Programa
+            StockMinimo(p)
+            p.Abrir()
+            p.Chamar("bt_Atual_Click")
+            ' 70 typed is ordered as 100: value 100 x 0,2565 and weight 100 x 0,01 kg.
+            Assert.True(Editar(p.Grelha, 0, "QtdEnc", "70"))
+            Assert.Equal({"100 25,65 25,65 1"}, Grelha(p, "QtdEnc", "Valor", "ValorEnc", "Peso").Take(1))
         End Using
     End Sub
 
