@@ -246,8 +246,11 @@ Partial Public Class FrmAjuda
             If bLimpaFiltros = True Then
                 .TableDescriptor.RecordFilters.Clear()
             End If
-            Dim cFilter As New Syncfusion.GridHelperClasses.GridDynamicFilter
-            cFilter.WireGrid(Grid)
+            Static cFilter As Syncfusion.GridHelperClasses.GridDynamicFilter
+            If cFilter Is Nothing Then
+                cFilter = New Syncfusion.GridHelperClasses.GridDynamicFilter
+                cFilter.WireGrid(Grid)
+            End If
             .TopLevelGroupOptions.ShowFilterBar = True
             For Each GridCols As GridColumnDescriptor In .TableDescriptor.Columns
                 GridCols.AllowFilter = True
@@ -299,6 +302,7 @@ Partial Public Class FrmAjuda
             .Columns("GeraENF").Appearance.AnyRecordFieldCell.CellType = GridCellTypeName.CheckBox
             .Columns("GeraENF").Appearance.AnyRecordFieldCell.ValueMember = "GeraENF"
         End With
+        RemoveHandler Grid.TableDescriptor.RecordFilters.Changed, AddressOf RecordFilters_Changed
         AddHandler Grid.TableDescriptor.RecordFilters.Changed, AddressOf RecordFilters_Changed
     End Sub
 
