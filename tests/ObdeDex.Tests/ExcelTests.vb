@@ -68,6 +68,32 @@ Public Class ExcelTests
     End Sub
 
     <Fact>
+    Public Sub Recebimentos_ConfirmarSemFicheiroNadaFazEDescontoVazioValeZero()
+        Using p As New Programa
+            p.EscreverIni()
+            p.Abrir()
+            p.GravarParametros()
+            p.Executar("INSERT INTO isi_Imp_Contas (Conta,ModoPgt,Banco,Balcao,ContaBanco,SerieRec) VALUES ('1201','TRF','0033','0001','PT50000101','A')")
+            Dim aCab As Object() = Enumerable.Range(0, 16).Select(Function(i) CObj("C" & i)).ToArray()
+            Dim aRecibo As Object() = {"", #12/5/2026#, "", "", "", "2111C001", "", Nothing, 1001, "1201", "", "", "", "", "", "11,07"}
+            Dim sFicheiro As String = Livro(p, {aCab, aRecibo})
+
+            Programa.EscolherFicheiro(sFicheiro)
+            Programa.AoAbrir(Of FrmImportarRecibos)(Sub(f)
+                                                        Programa.Carregar(f, "Bt_Conf")
+                                                        Programa.Carregar(f, "Bt_Fic_Ar")
+                                                        Programa.Carregar(f, "Bt_Conf")
+                                                        f.Close()
+                                                    End Sub)
+            p.Menu("MensagensToolStripMenuItem")
+            Assert.Empty(Programa.Erros)
+
+            Assert.Equal({"Operação terminada!"}, p.Mensagens.ToArray())
+            Assert.Equal(9, CInt(p.Valor("SELECT Estado FROM isi_Imp_DocRec WHERE TpDocExterno='F' AND NoDocExterno=1001 AND Desconto=0")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Inventario_DocumentosDeAte100Linhas()
         Using p As New Programa
             p.EscreverIni()
