@@ -114,6 +114,23 @@ Public Class SubstituirArtigosTests
     End Sub
 
     <Fact>
+    Public Sub Substituir_DocumentoDeEntradaRecusado_AntigoFicaPorSubstituir()
+        Using p As New Programa
+            p.EscreverIni(p.FicheiroIniLoja)
+            ' An entry type the company does not have: the API refuses the entry document.
+            Call New Geral.ini With {.FicheiroIni = p.FicheiroIniLoja}.Escrever("Docs", "Doc_Ent", "EXX")
+            p.Abrir(p.FicheiroIniLoja)
+            p.Executar("INSERT INTO isi_Subst_Art (Codigo_A, Descr_A, Codigo_N, Descr_N, Feito, Erro) VALUES ('A002', '', 'N002', 'Porca M6 nova', 0, '')")
+
+            Programa.Carregar(p.Principal, "Bt_Artigos")
+
+            Assert.Contains(p.Mensagens, Function(s) s.Contains("EXX"))
+            Assert.Equal(0, CInt(p.Valor("SELECT Inactivo FROM Artigos WHERE Codigo = 'A002'")))
+            Assert.Equal(0, CInt(p.Valor("SELECT Feito FROM isi_Subst_Art WHERE Codigo_A = 'A002'")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Substituir_LotesESeriesEmDoisArmazens_CadaLinhaAoCustoDoSeuArmazem()
         Using p As New Programa
             p.EscreverIni(p.FicheiroIniLoja)
