@@ -301,6 +301,32 @@ Public Class GalnoTroTests
     End Sub
 
     <Fact>
+    Public Sub Utilizadores_CodigoNovoDepoisDeOutro_NaoLevaOsDadosDoAnterior()
+        Using p As New Programa
+            p.Preparar()
+            Dim f As FrmUtilizadores = p.Mostrar(Of FrmUtilizadores)()
+            For Each s As String In {"RUI", "JOAO"}
+                f.Tb_codigo.Text = s
+                Programa.Chamar(f, "Tb_codigo_Validating", New CancelEventArgs)
+            Next
+            f.tb_nome.Text = "Joao Armazem"
+            Programa.Chamar(f, "Bt_Conf_Click")
+            Assert.Equal({"JOAO Joao Armazem  0 0"}, p.Linhas("SELECT u.CodUtil, u.Nome, u.Password, e.Nivel, e.AprovarPedInterno FROM isi_Utilizadores u INNER JOIN isi_Utilizadores_EXT e ON e.CodUtil = u.CodUtil WHERE u.CodUtil = 'JOAO'"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Parametros_SemRegisto_ConfirmarMantemOMailDoIni()
+        Using p As New Programa
+            p.Preparar(False)
+            Dim oIni As New Geral.ini With {.FicheiroIni = p.FicheiroIni}
+            oIni.Escrever("EMAIL_Clientes", "CC", "chefe@demo.pt")
+            Programa.Chamar(p.Mostrar(Of FrmParametros)(), "Bt_Conf_Click")
+            Assert.Equal("chefe@demo.pt", oIni.Ler("EMAIL_Clientes", "CC"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Parametros_EConfiguracaoSmtp_GravadosEUsadosNoMail()
         Using p As New Programa
             p.Preparar(False)
