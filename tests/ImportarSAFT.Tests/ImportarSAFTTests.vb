@@ -50,4 +50,31 @@ Public Class ImportarSAFTTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Importar_SemFicheiro_Avisa()
+        Using p As New Programa
+            p.Abrir()
+            p.Chamar("Bt_Conf_Click")
+            Assert.Equal({"Falta selecionar o ficheiro XML!"}, p.Mensagens)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Importar_CulturaComPontoDecimal_QuantidadesEPrecosDoFicheiro()
+        Using p As New Programa
+            p.Abrir()
+            p.Principal.Controls.Find("Tb_Fic_Ar", True).First().Text = sSaft
+            Dim oCultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                p.Chamar("Bt_Conf_Click")
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = oCultura
+            End Try
+
+            Dim lin As DataTable = p.Ler("SELECT Artigo, Quant, PrUnit FROM DocGcLin WHERE TpDocum='CPR' ORDER BY NumLinha")
+            Assert.Equal({"A001 2,5 0,3", "A002 10 0,1"}, lin.Rows.Cast(Of DataRow).Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+        End Using
+    End Sub
+
 End Class
