@@ -76,6 +76,16 @@ Public Class ImportarDoc100cTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub VA_Carregar_DescricaoVazia()
+        Using p As New Programa("A")
+            p.Abrir()
+            p.Carregar(FolhaA(p, {"C001", "A001", Nothing, 10, 0.5, "", 100, 50, 2, "", ""}))
+
+            Assert.Equal({"C001|A001||0|"}, p.Registos("Cliente", "Artigo", "Descr", "Existe", "Erro"))
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Versão B"
@@ -206,6 +216,16 @@ Public Class ImportarDoc100cTests
             p.Carregar(FolhaE(p, {"A001", 10}, {"A004", 5}, {"X999", 1}))
 
             Assert.Equal({"A001|0,3|0|", "A004|60|1|Qtd insuficiente no Armazém Origem,", "X999||1|Artigo não existente,Qtd insuficiente no Armazém Origem,"}, p.Registos("Artigo", "PrUnit", "Existe", "Erro"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VE_Carregar_QuantidadeNaoNumericaMarcada()
+        Using p As New Programa("E")
+            p.Abrir()
+            p.Carregar(FolhaE(p, {"A001", "dez"}))
+
+            Assert.Equal({"A001|1|Quantidade errada,"}, p.Registos("Artigo", "Existe", "Erro"))
         End Using
     End Sub
 
