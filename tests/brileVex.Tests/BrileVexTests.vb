@@ -151,6 +151,19 @@ Public Class BrileVexTests
     End Sub
 
     <Fact>
+    Public Sub InsertFromIsiDoc_ReabrirDocumentoInexistente_DevolveOErroDaLeitura()
+        Dim d As IsiDocComercial = NovoDoc("FT", 2, "C001")
+        d.Header.NossoNoDocumento = 999
+        d.Header.Data = "2026-12-15"
+        d.Lines.Add(Linha("A001", 1, 1))
+
+        Dim r As Result = mDoc.InsertFromIsiDoc(d, Nothing)
+
+        Assert.Equal(Result.EnumResultType.Erro, r.Tipo)
+        Assert.Contains("FT A/999/2026 não existe", r.Mensagem)
+    End Sub
+
+    <Fact>
     Public Sub InsertFromIsiDoc_EntradaComLoteENumeroSerie()
         Dim d As IsiDocComercial = NovoDoc("VGR", 1, "F001")
         Dim lLote As IsiDocComLine = Linha("A003", 5, 9.5)
