@@ -54,4 +54,15 @@ Public Class LibraryTests
         Assert.False(oReg.LocalMachineKeyDelete(sChave))
     End Sub
 
+    <Fact>
+    Public Sub SmtpMail_EnviaSemCcBccNemAnexos()
+        Using oSink As New SmtpSink
+            Dim oMsg As New evbeVia.MensagemMail With {.De = "app@teste.pt", .Para = "cliente@teste.pt", .Assunto = "Aviso", .Mensagem = "Texto"}
+            Dim oSrv As New evbeVia.ServidorSmtp With {.Nome = "127.0.0.1", .Port = oSink.Porta, .Utilizador = "app", .Password = "segredo"}
+            Dim oRes As evbeVia.Result = New evbeVia.SmtpMail().SendMail(oMsg, oSrv)
+            Assert.True(oRes.Tipo = evbeVia.Result.EnumResultType.success, oRes.Mensagem)
+            Assert.Equal({"cliente@teste.pt"}, oSink.Mensagens.Single().Para)
+        End Using
+    End Sub
+
 End Class
