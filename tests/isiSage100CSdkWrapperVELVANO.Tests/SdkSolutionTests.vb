@@ -191,4 +191,50 @@ Public Class SdkSolutionTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Guia_PutSemTextoDeSublimadosCriaDocumentos()
+        Dim sIni As String = File.ReadAllText(mAmb.FichConf)
+        File.WriteAllText(mAmb.FichConf, sIni.Replace("CpLivreSublimados=Sublimado", ""))
+        Try
+            Dim oSolucao As SdkSolution = mAmb.Solucao()
+            Dim oOut As SdkOutGuiaTransporteFornecedor = oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Put, 1))
+            Assert.True(oOut.Result.ResTipo = SdkResult.EnumResultType.success, oOut.Result.ResMensagem)
+            ' Sem texto nenhum artigo é sublimado: os dois compostos entram no armazém do fornecedor.
+            Assert.Equal({"A005 F002 2 1.6", "A006 F002 3 1"}, Linhas(oOut.EntProducao))
+            Assert.Equal(SdkResult.EnumResultType.success, oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Delete, 1)).Result.ResTipo)
+        Finally
+            File.WriteAllText(mAmb.FichConf, sIni)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Devolucao_PutComTextoDeSublimadosVazioCriaTransferencia()
+        Dim sIni As String = File.ReadAllText(mAmb.FichConf)
+        File.WriteAllText(mAmb.FichConf, sIni.Replace("CpLivreSublimados=Sublimado", "CpLivreSublimados="))
+        Try
+            Dim oSolucao As SdkSolution = mAmb.Solucao()
+            Dim oOut As SdkOutDevGuiaTransporteFornecedor = oSolucao.AppOnDevolucaoGuiaTransporteFornecedor(Devolucao(EnumOperacao.Put))
+            Assert.True(oOut.Result.ResTipo = SdkResult.EnumResultType.success, oOut.Result.ResMensagem)
+            Assert.Equal({"A005 F002 1 2"}, Linhas(oOut.Transf))
+            Assert.Equal(SdkResult.EnumResultType.success, oSolucao.AppOnDevolucaoGuiaTransporteFornecedor(Devolucao(EnumOperacao.Delete)).Result.ResTipo)
+        Finally
+            File.WriteAllText(mAmb.FichConf, sIni)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Guia_PutComDocumentoAnteriorQueNaoSeApagaNaoCriaNovos()
+        Dim oSolucao As SdkSolution = mAmb.Solucao()
+        oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Delete, 99))
+        mAmb.Consulta("INSERT INTO isi_DOCSCRIADOS (ORDOC, ORSERIE, ORNUM, ORANO, DTDOC, DTSERIE, DTNUM, DTANO) VALUES ('GTF', 'A', 1, 2026, 'CPR', 'A', 999, 2026)")
+        Try
+            Dim oOut As SdkOutGuiaTransporteFornecedor = oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Put, 1))
+            Assert.Equal(SdkResult.EnumResultType.error, oOut.Result.ResTipo)
+            Assert.Contains("Não foi possível eliminar o documento CPR-A-999-2026.", oOut.Result.ResMensagem)
+            Assert.Equal({"CPR-999"}, Registados("GTF", 1))
+        Finally
+            mAmb.Consulta("DELETE FROM isi_DOCSCRIADOS WHERE ORDOC='GTF' AND ORNUM=1")
+        End Try
+    End Sub
+
 End Class
