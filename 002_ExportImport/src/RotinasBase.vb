@@ -32,7 +32,7 @@ Module RotinasBase
         Dim iRetorno As Long = 0
 
         Try
-            iRetorno = Convert.ToInt64(anything)
+            iRetorno = CInt(Convert.ToInt64(anything))
         Catch ex As Exception
 
         End Try
