@@ -31,10 +31,12 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False 'dont show group captions
 
             ' add dynamic filter support
-            Dim listWiringObject As GridDynamicFilter
+            Static listWiringObject As GridDynamicFilter
 
-            listWiringObject = New GridDynamicFilter()
-            listWiringObject.WireGrid(Grid)  'wire the grid to the object
+            If listWiringObject Is Nothing Then
+                listWiringObject = New GridDynamicFilter()
+                listWiringObject.WireGrid(Grid)  'wire the grid to the object
+            End If
 
 
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -159,10 +161,12 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False 'dont show group captions
 
             ' add dynamic filter support
-            Dim listWiringObject As GridDynamicFilter
+            Static listWiringObject As GridDynamicFilter
 
-            listWiringObject = New GridDynamicFilter()
-            listWiringObject.WireGrid(Grid)  'wire the grid to the object
+            If listWiringObject Is Nothing Then
+                listWiringObject = New GridDynamicFilter()
+                listWiringObject.WireGrid(Grid)  'wire the grid to the object
+            End If
 
 
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -315,10 +319,12 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False 'dont show group captions
 
             ' add dynamic filter support
-            Dim listWiringObject As GridDynamicFilter
+            Static listWiringObject As GridDynamicFilter
 
-            listWiringObject = New GridDynamicFilter()
-            listWiringObject.WireGrid(Grid)  'wire the grid to the object
+            If listWiringObject Is Nothing Then
+                listWiringObject = New GridDynamicFilter()
+                listWiringObject.WireGrid(Grid)  'wire the grid to the object
+            End If
 
 
             .TopLevelGroupOptions.ShowFilterBar = True
