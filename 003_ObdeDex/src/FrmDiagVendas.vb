@@ -164,8 +164,11 @@ Public Class FrmDiagVendas
             .TableOptions.AllowSelection = GridSelectionFlags.Row Or GridSelectionFlags.AlphaBlend
             .TableModel.Options.AlphaBlendSelectionColor = Color.BlueViolet
             .TopLevelGroupOptions.ShowCaption = False
-            Dim filter As GridDynamicFilter = New GridDynamicFilter
-            filter.WireGrid(Grid)
+            Static filter As GridDynamicFilter
+            If filter Is Nothing Then
+                filter = New GridDynamicFilter
+                filter.WireGrid(Grid)
+            End If
             ' Saved filters are cleared only on the first load after Limpar. Pressing Atualizar
             ' again keeps whatever filters the user set, while Cancelar clears them on the next
             ' load.
