@@ -97,7 +97,7 @@ Partial Public Class FrmAjuda
                     ' Save the excel file.
                     Workbok.SaveAs(sNomeFicheiro)
                     ' Runs after SaveAs so the header is in the opened file.
-                    System.Diagnostics.Process.Start(sNomeFicheiro, 1)
+                    System.Diagnostics.Process.Start(New ProcessStartInfo(sNomeFicheiro) With {.UseShellExecute = True})
 
 
                 End Using
