@@ -973,7 +973,7 @@ Public Class FrmImportar
 
 		MyDoc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")
 		' Load time is now plus 30 minutes, in 12-hour form: at 14:50 it becomes "03:20".
-		MyDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "hh:mm")
+		MyDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
 
 		' LINHAS DOCUMENTO
 		For i As Short = 1 To UBound(sArtigos)
@@ -1017,12 +1017,11 @@ Public Class FrmImportar
 	End Sub
 
 	''' <summary>
-	''' Returns True only when every record has Existe 2. The Short index limits the grid to 32,767
-	''' records, here and in TrataDocumentos.
+	''' Returns True only when every record has Existe 2.
 	''' </summary>
 	Public Function VerificaAnomalias() As Boolean
 
-		Dim iLinha As Short
+		Dim iLinha As Integer
 		Dim myRec As Syncfusion.Grouping.Record
 		VerificaAnomalias = True
 
@@ -1043,8 +1042,8 @@ Public Class FrmImportar
 	''' </summary>
 	Public Sub TrataDocumentos(ByRef sDocsCriados As String)
 
-		Dim iTotal As Short
-		Dim iLinha As Short
+		Dim iTotal As Integer
+		Dim iLinha As Integer
 		Dim tlinhas As Short
 		Dim bExisteLin As Boolean
 		Dim lNum As Long = 0
