@@ -1255,7 +1255,7 @@ Public Class FrmImportarVendas
 
         mDc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")
         ' The load hour is 30 minutes from now in 12-hour form: at 14:50 it is "03:20".
-        mDc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "hh:mm")
+        mDc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
         'indicar o motivo de credito tipo "Devolucao"
         If bRetif Then
             ' Credit notes get fixed reason and reference texts.
@@ -1333,7 +1333,13 @@ Public Class FrmImportarVendas
                 For iPos = 0 To UBound(sArr)
                     ' An empty part counts as 0, so "+5" and "0+5" both give 5.
                     If sArr(iPos) = "" Then sArr(iPos) = 0
+                    Err.Clear()
                     dDesconto = CDec(sArr(iPos))
+                    If Err.Number <> 0 Then
+                        ' A part that does not convert makes the whole input invalid.
+                        dValor = 100
+                        Exit For
+                    End If
                     dDesconto = dDesconto / 100
                     dDesconto = dValor * dDesconto   'com a % Aplicada
                     dValor = dValor - dDesconto
