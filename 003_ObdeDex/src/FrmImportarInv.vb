@@ -141,18 +141,21 @@ Public Class FrmImportarInv
     Sub AbrirExcel(ByVal sFile As String)
 
         Dim xlsP As ExcelEngine = New ExcelEngine()
-        Dim xlP As IApplication = xlsP.Excel
-        Dim workbook As IWorkbook = xlP.Workbooks.Open(sFile)
-        Dim sheet As IWorksheet = workbook.Worksheets(0)
+        Try
+            Dim xlP As IApplication = xlsP.Excel
+            Dim workbook As IWorkbook = xlP.Workbooks.Open(sFile)
+            Dim sheet As IWorksheet = workbook.Worksheets(0)
 
-        ' With ColumnNames, the first used row becomes the header, so data starts on the next row.
-        ' Columns are read by position: 0 is the code, 1 the quantity and 2 the cost.
-        Me.dtExcel = sheet.ExportDataTable(sheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
-        workbook.Close()
-        ' Without this, disposing the engine can throw because the opened workbook was never
-        ' saved.
-        xlsP.ThrowNotSavedOnDestroy = False
-        xlsP.Dispose()
+            ' With ColumnNames, the first used row becomes the header, so data starts on the next row.
+            ' Columns are read by position: 0 is the code, 1 the quantity and 2 the cost.
+            Me.dtExcel = sheet.ExportDataTable(sheet.UsedRange, ExcelExportDataTableOptions.ColumnNames)
+            workbook.Close()
+        Finally
+            ' Without this, disposing the engine can throw because the opened workbook was never
+            ' saved.
+            xlsP.ThrowNotSavedOnDestroy = False
+            xlsP.Dispose()
+        End Try
 
 
     End Sub
@@ -337,7 +340,7 @@ ByRef bOk As Boolean, ByRef sTextoErroAPI As String, ByVal bCTB As Boolean, ByVa
         oDocCom.Header.DataCarga = DateTime.Now.ToString("dd-MM-yyyy")
         ' The load time is now plus 30 minutes, and "hh" gives a 12-hour clock. For example, 14:50
         ' becomes "03:20".
-        oDocCom.Header.HoraCarga = Format(DateAdd("n", 30, Now), "hh:mm")
+        oDocCom.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
 
         If bRetif Then
             oDocCom.Header.Reason = "Indicar o motivo de crédito."
