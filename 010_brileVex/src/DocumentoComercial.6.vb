@@ -19,6 +19,7 @@ Partial Public Class DocumentoComercial
         Dim oNumSerie As Object = mXGCOApi.DocComercialLinhaNumSeriesAlocar()
 
         If Not (IsNothing(oNumSerie)) Then
+            Try
             oNumSerie.NumeroLinhaDocComercial = iNumLinDocCom
             oNumSerie.campos.Artigo = sArtigo
             oNumSerie.campos.Armazem = sArmazem
@@ -27,8 +28,10 @@ Partial Public Class DocumentoComercial
 
 
             iLD = oDoc.AdicionaNumeroSerie(oNumSerie)
-            ' Each allocated serial object is released once it has been added.
+            Finally
+            ' Each allocated serial object is released once it has been added, or when adding it fails.
             mXGCOApi.GenericReleaseApiObject(oNumSerie)
+            End Try
         Else
             res = mXGCOApi.Estado()
 
@@ -59,6 +62,7 @@ Partial Public Class DocumentoComercial
                     oNumSerie = mXGCOApi.DocComercialLinhaNumSeriesAlocar()
 
                     If Not (IsNothing(oNumSerie)) Then
+                        Try
                         oNumSerie.NumeroLinhaDocComercial = iNumLinDocCom
                         oNumSerie.campos.Artigo = ln.Artigo
                         oNumSerie.campos.Armazem = ln.Armazem
@@ -66,7 +70,9 @@ Partial Public Class DocumentoComercial
                         oNumSerie.TipoDeLinha = 1
 
                         iLD = oDoc.AdicionaNumeroSerie(oNumSerie)
+                        Finally
                         mXGCOApi.GenericReleaseApiObject(oNumSerie)
+                        End Try
                     Else
                         res = mXGCOApi.Estado()
                         ' Stops at the first allocation failure. Serials added before it stay on
