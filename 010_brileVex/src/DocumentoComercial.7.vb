@@ -262,6 +262,7 @@ Partial Public Class DocumentoComercial
                     id = oDoc.AdicionaLote(oLinLot)
 
                     mXGCOApi.GenericReleaseApiObject(oLinLot)
+                    oLinLot = Nothing
                 Else
                     ' When the API cannot allocate a batch object, the API state becomes the
                     ' result and the loop moves on to the next batch.
