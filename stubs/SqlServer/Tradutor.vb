@@ -195,6 +195,14 @@ Friend Class Tradutor
         Return "'" & s.Replace("'", "''") & "'"
     End Function
 
+    ''' <summary>'yyyyMMdd[ HH:mm:ss]', the date literal that SQL Server reads alike under every language, as
+    ''' 'yyyy-MM-dd[ HH:mm:ss]': a date column of SQLite would keep the bare digits as a number.</summary>
+    Private Shared Function DataSeparada(s As String) As String
+        Dim d As DateTime
+        If Not DateTime.TryParseExact(s, {"yyyyMMdd", "yyyyMMdd HH:mm:ss"}, CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return s
+        Return d.ToString(If(s.Length = 8, "yyyy-MM-dd", "yyyy-MM-dd HH:mm:ss"), CultureInfo.InvariantCulture)
+    End Function
+
 #End Region
 
 #Region "Names, hints and catalog views"
@@ -508,7 +516,7 @@ Friend Class Tradutor
                     End If
                     sb.Append(" " & Aspas(k.Valor))
                 Case TipoTok.Texto
-                    sb.Append(" " & Literal(k.Valor))
+                    sb.Append(" " & Literal(DataSeparada(k.Valor)))
                 Case TipoTok.Numero
                     sb.Append(" " & k.Valor)
                 Case TipoTok.Cru
