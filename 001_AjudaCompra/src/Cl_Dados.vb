@@ -103,8 +103,8 @@ Public Class Cl_Dados
                 sSql = sSql & " Set Artigo = '" & SqlTexto(dtReg("Artigo")) & "' ,"
                 sSql = sSql & " Moeda = '" & SqlTexto(dtReg("Moeda")) & "' ,"
                 sSql = sSql & " LinPrc = " & dtReg("LinPrc") & " ,"
-                ' Dates are written as yyyy-MM-dd text.
-                sSql = sSql & " DatInic = '" & Format(dtReg("DatInic"), "yyyy-MM-dd") & "' ,"
+                ' Dates are written as yyyyMMdd text.
+                sSql = sSql & " DatInic = '" & Format(dtReg("DatInic"), "yyyyMMdd") & "' ,"
                 ' PVP and PVPIVA are converted to text in the current culture, and the comma is
                 ' replaced so SQL reads them as decimals.
                 sSql = sSql & " PVP = " & Replace(dtReg("PVP"), ",", ".") & " ,"
@@ -116,7 +116,7 @@ Public Class Cl_Dados
                 sSql = " INSERT INTO Precos "
                 sSql = sSql & " (DatInic,Artigo ,Moeda,LinPrc,PVP, PVPIVA) "
                 sSql = sSql & " VALUES "
-                sSql = sSql & "('" & Format(dtReg("DatInic"), "yyyy-MM-dd") & "' ,"
+                sSql = sSql & "('" & Format(dtReg("DatInic"), "yyyyMMdd") & "' ,"
                 sSql = sSql & "'" & SqlTexto(dtReg("Artigo")) & "' ,"
                 sSql = sSql & "'" & SqlTexto(dtReg("Moeda")) & "' ,"
                 sSql = sSql & "'" & SqlTexto(dtReg("LinPrc")) & "' ,"
@@ -1139,7 +1139,7 @@ Public Class Cl_Dados
         Dim sSqlList As New List(Of String)
 
         sSql = " UPDATE DocGcLin "
-        sSql = sSql & " Set Data ='" & Format(dDataEntrega, "yyyy-MM-dd") & "' "
+        sSql = sSql & " Set Data ='" & Format(dDataEntrega, "yyyyMMdd") & "' "
         ' No line number is in the filter, so every line of the document gets the same date. The
         ' period sums filter on l.DATA, so this date also decides which period the lines count in.
         sSql = sSql & " WHERE TpDocum='" & SqlTexto(sTpDoc) & "' and Ano=" & iAno & " and Serie='" & SqlTexto(sSerie) & "' and NNumDoc=" & lNumero & ""
