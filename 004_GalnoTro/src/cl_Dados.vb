@@ -393,19 +393,19 @@ Public Class Cl_Dados
             sSql = sSql & " (Numero,Tipo,Data,Estado,Fornecedor,Ref,Anulado,OpNovo,DataNovo,OpUpdate,DataUpdate,Id_Doc,Doc_Seg,DataAprovPI,DataAprovPE,QuemAprovPI,QuemAprovPE,Moeda,AbertoParaOrc)"
             sSql = sSql & " VALUES "
             sSql = sSql & " ( "
-            sSql = sSql & " " & row("Numero") & "," & row("Tipo") & ",'" & Format(row("Data"), "yyyy-MM-dd") & "'," & row("Estado") & ",'" & SqlTexto(row("Fornecedor")) & "','" & SqlTexto(row("Ref")) & "'," & row("Anulado") & ", "
-            sSql = sSql & " '" & SqlTexto(row("OpNovo")) & "' ,'" & Format(row("DataNovo"), "yyyy-MM-dd HH:mm:ss") & "','" & SqlTexto(row("OpUpdate")) & "','" & Format(row("DataUpdate"), "yyyy-MM-dd HH:mm:ss") & "','" & SqlTexto(row("Id_Doc")) & "','" & SqlTexto(row("Doc_Seg")) & "', "
+            sSql = sSql & " " & row("Numero") & "," & row("Tipo") & ",'" & Format(row("Data"), "yyyyMMdd") & "'," & row("Estado") & ",'" & SqlTexto(row("Fornecedor")) & "','" & SqlTexto(row("Ref")) & "'," & row("Anulado") & ", "
+            sSql = sSql & " '" & SqlTexto(row("OpNovo")) & "' ,'" & Format(row("DataNovo"), "yyyyMMdd HH:mm:ss") & "','" & SqlTexto(row("OpUpdate")) & "','" & Format(row("DataUpdate"), "yyyyMMdd HH:mm:ss") & "','" & SqlTexto(row("Id_Doc")) & "','" & SqlTexto(row("Doc_Seg")) & "', "
             ' A missing approval date goes in as SQL Null. An empty approver name goes in as ''
             ' through SqlTexto.
             If IsDBNull(row("DataAprovPI")) Then
                 sSql = sSql & " Null,"
             Else
-                sSql = sSql & " '" & Format(row("DataAprovPI"), "yyyy-MM-dd") & "',"
+                sSql = sSql & " '" & Format(row("DataAprovPI"), "yyyyMMdd") & "',"
             End If
             If IsDBNull(row("DataAprovPE")) Then
                 sSql = sSql & " Null,"
             Else
-                sSql = sSql & " '" & Format(row("DataAprovPE"), "yyyy-MM-dd") & "',"
+                sSql = sSql & " '" & Format(row("DataAprovPE"), "yyyyMMdd") & "',"
             End If
             ' AbertoParaOrc is always inserted as 0, and PreparaPedidoCab_Update never changes it.
             sSql = sSql & " '" & SqlTexto(row("QuemAprovPI")) & "','" & SqlTexto(row("QuemAprovPE")) & "','" & SqlTexto(row("Moeda")) & "',0"
@@ -419,20 +419,20 @@ Public Class Cl_Dados
         Dim sSql As String = String.Empty
         For Each row As DataRow In dtin.Rows
             sSql = " Update isi_STP_Mov_Cab "
-            sSql = sSql & " Set Tipo=" & row("Tipo") & ",Data= '" & Format(row("Data"), "yyyy-MM-dd") & "', Estado=" & row("Estado") & ",Fornecedor='" & SqlTexto(row("Fornecedor")) & "',Ref='" & SqlTexto(row("Ref")) & "',Anulado=" & row("Anulado") & ",  "
+            sSql = sSql & " Set Tipo=" & row("Tipo") & ",Data= '" & Format(row("Data"), "yyyyMMdd") & "', Estado=" & row("Estado") & ",Fornecedor='" & SqlTexto(row("Fornecedor")) & "',Ref='" & SqlTexto(row("Ref")) & "',Anulado=" & row("Anulado") & ",  "
             ' DataRow column lookup falls back to a case-insensitive match, so DataUpDate reads
             ' the DataUpdate column.
-            sSql = sSql & " OpUpdate='" & SqlTexto(row("OpUpdate")) & "',DataUpdate='" & Format(row("DataUpDate"), "yyyy-MM-dd HH:mm:ss") & "', Id_Doc='" & SqlTexto(row("Id_Doc")) & "',Doc_Seg='" & SqlTexto(row("Doc_Seg")) & "' ,"
+            sSql = sSql & " OpUpdate='" & SqlTexto(row("OpUpdate")) & "',DataUpdate='" & Format(row("DataUpDate"), "yyyyMMdd HH:mm:ss") & "', Id_Doc='" & SqlTexto(row("Id_Doc")) & "',Doc_Seg='" & SqlTexto(row("Doc_Seg")) & "' ,"
 
             If IsDBNull(row("DataAprovPI")) Then
                 sSql = sSql & " DataAprovPI=Null,"
             Else
-                sSql = sSql & "DataAprovPI= '" & Format(row("DataAprovPI"), "yyyy-MM-dd") & "',"
+                sSql = sSql & "DataAprovPI= '" & Format(row("DataAprovPI"), "yyyyMMdd") & "',"
             End If
             If IsDBNull(row("DataAprovPE")) Then
                 sSql = sSql & " DataAprovPE=Null,"
             Else
-                sSql = sSql & " DataAprovPE='" & Format(row("DataAprovPE"), "yyyy-MM-dd") & "',"
+                sSql = sSql & " DataAprovPE='" & Format(row("DataAprovPE"), "yyyyMMdd") & "',"
             End If
             sSql = sSql & " QuemAprovPI='" & SqlTexto(row("QuemAprovPI")) & "',QuemAprovPE='" & SqlTexto(row("QuemAprovPE")) & "',Moeda='" & SqlTexto(row("Moeda")) & "'"
             ' The target header comes from lPedido and iTipo, not from the row. The row's Tipo is
@@ -496,7 +496,7 @@ Public Class Cl_Dados
             If IsDBNull(row("DataEntrega")) Then
                 sSql = sSql & " Null,"
             Else
-                sSql = sSql & " '" & Format(row("DataEntrega"), "yyyy-MM-dd") & "',"
+                sSql = sSql & " '" & Format(row("DataEntrega"), "yyyyMMdd") & "',"
             End If
             ' Cotada is stored as -1 for true and 0 otherwise. This is the same -1/0 flag
             ' convention the queries use for ArtouDes and Inactivo.
@@ -525,7 +525,7 @@ Public Class Cl_Dados
             If IsDBNull(row("DataEntrega")) Then
                 sSql = sSql & " DataEntrega= Null,"
             Else
-                sSql = sSql & " DataEntrega= '" & Format(row("DataEntrega"), "yyyy-MM-dd") & "',"
+                sSql = sSql & " DataEntrega= '" & Format(row("DataEntrega"), "yyyyMMdd") & "',"
             End If
             If row("Cotada") = True Then
                 sSql = sSql & " Cotada=-1"
