@@ -4,7 +4,7 @@ Imports Geral
 ''' Database access for retiring item codes and moving their data to replacement codes. Each method
 ''' opens its own AcessoDados on the session connection string and builds its statement as text.
 ''' Values go in as literals: text through Aspas, numbers with the comma turned into a dot, and
-''' dates as yyyy-MM-dd.
+''' dates as yyyyMMdd.
 ''' </summary>
 Public Class Cl_Dados_Geral
 
@@ -207,7 +207,7 @@ Public Function ListaTpDocSai() As DataTable
         ' Any non-empty text in Erro keeps this row out of LerArtigos_A_Substituir. Feito is left
         ' as it was. Erro holds at most 200 characters, and Data_Sub comes from this machine's
         ' clock.
-        TmpStr = TmpStr & " Set Erro='" & Aspas(sErro) & "' , Data_Sub= '" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "' "
+        TmpStr = TmpStr & " Set Erro='" & Aspas(sErro) & "' , Data_Sub= '" & Format(Now, "yyyyMMdd HH:mm:ss") & "' "
         TmpStr = TmpStr & " where Id=" & lId & " "
         ListaQuerys.Add(TmpStr)
         'Executa a query
@@ -405,7 +405,7 @@ Public Function ListaTpDocSai() As DataTable
             Else
                 ' Only the date part is written; any time of day is dropped. The other date
                 ' columns in this class follow the same rule.
-                TmpSql = TmpSql & " '" & Format(Row("Data"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("Data"), "yyyyMMdd") & "' ,"
             End If
             ' Numbers are turned into text in the current culture and any comma becomes a dot, so
             ' 12,5 is written as '12.5'. The default number format adds no thousands separator, so
@@ -420,7 +420,7 @@ Public Function ListaTpDocSai() As DataTable
             If IsDBNull(Row("DATAPART")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DATAPART"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DATAPART"), "yyyyMMdd") & "' ,"
             End If
             ' PRPROX goes through ToString, so a null is written as an empty literal '' instead of
             ' failing the conversion.
@@ -537,7 +537,7 @@ Public Function ListaTpDocSai() As DataTable
             If IsDBNull(Row("DATINIC")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DATINIC"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DATINIC"), "yyyyMMdd") & "' ,"
             End If
             TmpSql = TmpSql & " '" & Replace(Row("PVP"), ",", ".") & "' ,"
             TmpSql = TmpSql & " '" & Replace(Row("PVPIVA"), ",", ".") & "' ,"
@@ -550,7 +550,7 @@ Public Function ListaTpDocSai() As DataTable
             If IsDBNull(Row("DATACT")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DATACT"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DATACT"), "yyyyMMdd") & "' ,"
             End If
 
             TmpSql = TmpSql & " '" & Aspas(Row("BASECALC")) & "' ,"
@@ -643,12 +643,12 @@ Public Function ListaTpDocSai() As DataTable
             If IsDBNull(Row("DTFIM")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DTFIM"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DTFIM"), "yyyyMMdd") & "' ,"
             End If
             If IsDBNull(Row("DTINICIO")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DTINICIO"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DTINICIO"), "yyyyMMdd") & "' ,"
             End If
 
             TmpSql = TmpSql & " '" & Aspas(Row("GrpCli")) & "','" & Aspas(Row("Cliente")) & "','" & Aspas(Row("DescCab")) & "','" & Aspas(Row("Descr")) & "','" & Aspas(Row("Activo")) & "', "
@@ -687,12 +687,12 @@ Public Function ListaTpDocSai() As DataTable
             If IsDBNull(Row("DATAFIM")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DATAFIM"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DATAFIM"), "yyyyMMdd") & "' ,"
             End If
             If IsDBNull(Row("DATAINI")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DATAINI"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DATAINI"), "yyyyMMdd") & "' ,"
             End If
 
             TmpSql = TmpSql & " '" & Aspas(Row("USAC")) & "' "
@@ -724,12 +724,12 @@ Public Function ListaTpDocSai() As DataTable
             If IsDBNull(Row("DATAINI")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DATAINI"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DATAINI"), "yyyyMMdd") & "' ,"
             End If
             If IsDBNull(Row("DATAFIN")) Then
                 TmpSql = TmpSql & " null ,"
             Else
-                TmpSql = TmpSql & " '" & Format(Row("DATAFIN"), "yyyy-MM-dd") & "' ,"
+                TmpSql = TmpSql & " '" & Format(Row("DATAFIN"), "yyyyMMdd") & "' ,"
             End If
             TmpSql = TmpSql & " '" & Aspas(Row("Classe")) & "'  "
 
@@ -1010,7 +1010,7 @@ Public Function ListaTpDocSai() As DataTable
         ' through getdate().
         If Format(dDataEntr, "yyyy-MM-dd") = "2001-01-01" Then
         Else
-            TmpStr = TmpStr & " , DtEntr='" & Format(dDataEntr, "yyyy-MM-dd") & "', DtSaid=getdate() "
+            TmpStr = TmpStr & " , DtEntr='" & Format(dDataEntr, "yyyyMMdd") & "', DtSaid=getdate() "
         End If
         TmpStr = TmpStr & " where Codigo='" & Aspas(sArt_A) & "' "
         ListaQuerys.Add(TmpStr)
@@ -1118,7 +1118,7 @@ Public Function ListaTpDocSai() As DataTable
         TmpStr = " Update isi_Subst_Art"
         ' Feito = -1 takes the row out of LerArtigos_A_Substituir. Erro is emptied, so a success
         ' after an earlier failure leaves no old message behind.
-        TmpStr = TmpStr & " Set Feito=-1 , Data_Sub= '" & Format(Now, "yyyy-MM-dd HH:mm:ss") & "',Erro='' "
+        TmpStr = TmpStr & " Set Feito=-1 , Data_Sub= '" & Format(Now, "yyyyMMdd HH:mm:ss") & "',Erro='' "
         TmpStr = TmpStr & " where Id=" & lId & " "
         ListaQuerys.Add(TmpStr)
         'Executa a query
@@ -1316,10 +1316,10 @@ Public Function ListaTpDocSai() As DataTable
 
         TmpStr = " Update ArtArm"
         TmpStr = TmpStr & " Set "
-        TmpStr = TmpStr & " DtEntr='" & Format(dDtEntr, "yyyy-MM-dd") & "' ,  "
+        TmpStr = TmpStr & " DtEntr='" & Format(dDtEntr, "yyyyMMdd") & "' ,  "
         ' DtSaid comes from this machine's clock, while AtualizaArtAntigo uses the server's
         ' getdate().
-        TmpStr = TmpStr & " DtSaid='" & Format(Now, "yyyy-MM-dd") & "'   "
+        TmpStr = TmpStr & " DtSaid='" & Format(Now, "yyyyMMdd") & "'   "
         TmpStr = TmpStr & " where Artigo='" & Aspas(sArt) & "' and Armazem='" & Aspas(sArma) & "' "
         ListaQuerys.Add(TmpStr)
 
@@ -1336,16 +1336,16 @@ Public Function ListaTpDocSai() As DataTable
 
         TmpStr = " Update ArtLot"
         TmpStr = TmpStr & " Set "
-        TmpStr = TmpStr & " DtaEntra='" & Format(dDtEntr, "yyyy-MM-dd") & "' ,  "
+        TmpStr = TmpStr & " DtaEntra='" & Format(dDtEntr, "yyyyMMdd") & "' ,  "
         ' DtaUltS is stamped with today's date from this machine's clock.
-        TmpStr = TmpStr & " DtaUltS='" & Format(Now, "yyyy-MM-dd") & "' ,  "
+        TmpStr = TmpStr & " DtaUltS='" & Format(Now, "yyyyMMdd") & "' ,  "
 
         ' A Date variable that was never set holds 01-01-0001 (Date.MinValue). That value clears
         ' DtaValPr to NULL instead of writing year 1.
         If Format(dDataval, "dd-MM-yyyy") = "01-01-0001" Then
             TmpStr = TmpStr & " DtaValPr=Null ,  "
         Else
-            TmpStr = TmpStr & " DtaValPr='" & Format(dDataval, "yyyy-MM-dd") & "' ,  "
+            TmpStr = TmpStr & " DtaValPr='" & Format(dDataval, "yyyyMMdd") & "' ,  "
         End If
 
         TmpStr = TmpStr & " Forneced='" & Aspas(sForn) & "' "
@@ -1378,7 +1378,7 @@ Public Function ListaTpDocSai() As DataTable
         If Format(dDataVal, "dd-MM-yyyy") = "01-01-0001" Then
             TmpStr = TmpStr & " DtaValPr=Null   "
         Else
-            TmpStr = TmpStr & " DtaValPr='" & Format(dDataVal, "yyyy-MM-dd") & "'   "
+            TmpStr = TmpStr & " DtaValPr='" & Format(dDataVal, "yyyyMMdd") & "'   "
         End If
 
         TmpStr = TmpStr & " where Artigo='" & Aspas(sArt) & "' and Armazem='" & Aspas(sArma) & "' and CodLote='" & Aspas(NLote) & "' and VossLote='" & Aspas(VLote) & "'  "
