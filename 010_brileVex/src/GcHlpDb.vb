@@ -480,7 +480,7 @@ Public Class GcHlpDb
 
                     'Estes campos podem ser alterados mas tém que ser inicializados. 
                 Case "DATACRI"
-                    sDATAINI = Now.ToString("yyyy-MM-dd")
+                    sDATAINI = Now.ToString("yyyyMMdd")
                     sVALUES += "'" + sDATAINI + "'" + vbCrLf + ", "
                     Continue For
 
@@ -502,7 +502,7 @@ Public Class GcHlpDb
                     If IsNothing(drTerc(dataTab.ColumnName)) OrElse IsDBNull(drTerc(dataTab.ColumnName)) Then
                         sVALUES += "NULL" + vbCrLf + ", "
                     ElseIf TypeOf drTerc(dataTab.ColumnName) Is Date Then
-                        sVALUES += "'" + Format(drTerc(dataTab.ColumnName), "yyyy-MM-dd HH:mm:ss") + "'" + vbCrLf + ", "
+                        sVALUES += "'" + Format(drTerc(dataTab.ColumnName), "yyyyMMdd HH:mm:ss") + "'" + vbCrLf + ", "
                     Else
                         dsValor = drTerc(dataTab.ColumnName).ToString
                         dsValor = dsValor.Replace(",", ".")
@@ -641,7 +641,7 @@ Public Class GcHlpDb
 
                     'Estes campos podem ser alterados mas tém que ser inicializados. 
                 Case "DATACRI"
-                    sDATAINI = Now.ToString("yyyy-MM-dd")
+                    sDATAINI = Now.ToString("yyyyMMdd")
                     sVALUES += "'" + sDATAINI + "'" + vbCrLf + ", "
                     Continue For
 
