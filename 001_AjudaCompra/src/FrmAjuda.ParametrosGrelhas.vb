@@ -2,8 +2,7 @@ Imports Syncfusion.Windows.Forms.Grid
 Imports Syncfusion.Windows.Forms.Grid.Grouping
 
 ''' <summary>
-''' What FrmAjuda's other files call and the repository did not hold, written from those callers:
-''' the parameters read on load, the grid layout of the standard and C results, the supplier order
+''' The parameters read on load, the grid layout of the standard and C results, the supplier order
 ''' through the ERP API, and the handlers of Parâmetros, Confirmar and the three decisions.
 ''' </summary>
 Partial Public Class FrmAjuda
