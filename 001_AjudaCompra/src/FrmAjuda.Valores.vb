@@ -175,7 +175,7 @@ Partial Public Class FrmAjuda
                 If Cb_ENF.Checked Then
                     If Registo("QtdEnc") > 0 Then
 
-                        Registo("PrUnit") = DeterminaPreco(Registo("Fornecedor"), CStr(Registo("Codigo").ToString))
+                        Registo("PrUnit") = DeterminaPreco(Registo("Fornecedor"), Registo("Codigo").ToString)
                         Registo("Valor") = Math.Round(Registo("PrUnit") * Registo("QtdEnc"), 2)
                         Registo("ValorEnc") = Math.Round(Registo("PrUnit") * Registo("QtdEnc"), 2)
                         ' Peso becomes the total weight for QtdEnc, replacing the unit weight. It
@@ -186,7 +186,7 @@ Partial Public Class FrmAjuda
                 ElseIf Cb_Stk.Checked Then
                     If Registo("Media") > 0 Then
 
-                        Registo("PrUnit") = DeterminaPreco(Registo("Fornecedor"), CStr(Registo("Codigo").ToString))
+                        Registo("PrUnit") = DeterminaPreco(Registo("Fornecedor"), Registo("Codigo").ToString)
                         Registo("Valor") = Math.Round(Registo("PrUnit") * Registo("QtdEnc"), 2)
                         Registo("ValorEnc") = Math.Round(Registo("PrUnit") * Registo("QtdEnc"), 2)
                         Registo("Peso") = Math.Round(Registo("Peso") * Registo("QtdEnc"), 2)
