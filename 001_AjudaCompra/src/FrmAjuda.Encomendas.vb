@@ -41,7 +41,7 @@ Partial Public Class FrmAjuda
         Dim iCondE() As Short
         Dim lDocumento As Long
 
-        Dim _ponta As String = ""
+        Dim sSerieFinal As String = ""
 
         Dim sEncomendas(0) As String
         Dim sTexto As String
@@ -105,21 +105,21 @@ Partial Public Class FrmAjuda
             ' then becomes item 1 of the next batch. The sentinel test keeps the first row from
             ' writing an empty order.
             If r.Item("Fornec") <> sFornec And sFornec <> "&&$$" Then
-                Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, _ponta, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, sDescValor, 2, 0, Dtp_DataEnc.Value)
+                Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, sSerieFinal, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, sDescValor, 2, 0, Dtp_DataEnc.Value)
                 If lDocumento > 0 Then
 
                     ReDim Preserve sEncomendas(UBound(sEncomendas) + 1)
-                    ' Reference is document type, order year, _ponta and number. The year comes
+                    ' Reference is document type, order year, sSerieFinal and number. The year comes
                     ' from the order date, not the delivery date.
-                    sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & _ponta & "/" & lDocumento
+                    sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & sSerieFinal & "/" & lDocumento
 
                     ' The delivery date is set on the order after CriaDOC returns a document
                     ' number above 0.
-                    oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), _ponta, lDocumento, Dtp_DataPrev.Value)
+                    oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, Dtp_DataPrev.Value)
 
                     If sVersaoAPP = "D" Then
 
-                        Call AtualizaExtensao(sTpdocENF, Year(Dtp_DataEnc.Value), _ponta, lDocumento)
+                        Call AtualizaExtensao(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento)
                     End If
 
                 End If
@@ -186,16 +186,16 @@ Partial Public Class FrmAjuda
         ' Writes the order for the last supplier, which the change test never reaches. iArt is 0
         ' only when no grid row qualified, so nothing is written then.
         If iArt > 0 Then
-            Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, _ponta, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, sDescValor, 2, 0, Dtp_DataEnc.Value)
+            Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, sSerieFinal, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, sDescValor, 2, 0, Dtp_DataEnc.Value)
             If lDocumento > 0 Then
 
                 ReDim Preserve sEncomendas(UBound(sEncomendas) + 1)
-                sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & _ponta & "/" & lDocumento
+                sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & sSerieFinal & "/" & lDocumento
 
-                oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), _ponta, lDocumento, Dtp_DataPrev.Value)
+                oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, Dtp_DataPrev.Value)
 
                 If sVersaoAPP = "D" Then
-                    Call AtualizaExtensao(sTpdocENF, Year(Dtp_DataEnc.Value), _ponta, lDocumento)
+                    Call AtualizaExtensao(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento)
                 End If
             End If
 
@@ -237,7 +237,7 @@ Partial Public Class FrmAjuda
         Dim dDescon() As Decimal
         Dim lDocumento As Long
 
-        Dim _ponta As String = ""
+        Dim sSerieFinal As String = ""
 
         Dim sTexto As String
         sTexto = "Foram gerados os seguintes documentos:" + vbCrLf
@@ -335,13 +335,13 @@ Partial Public Class FrmAjuda
                 If r.Item("Fornec") <> sFornec And sFornec <> "&&$$" Then
                     ' Both rounds use Dtp_DataEnc as the order date and for the year in the
                     ' reference. Only the delivery date differs between rounds.
-                    Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, _ponta, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, dDescon, 2, 0, Dtp_DataEnc.Value)
+                    Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, sSerieFinal, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, dDescon, 2, 0, Dtp_DataEnc.Value)
                     If lDocumento > 0 Then
 
                         ReDim Preserve sEncomendas(UBound(sEncomendas) + 1)
-                        sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & _ponta & "/" & lDocumento
+                        sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & sSerieFinal & "/" & lDocumento
 
-                        oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), _ponta, lDocumento, dataponta)
+                        oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, dataponta)
 
                     End If
                     ReDim sArtigos(0)
@@ -403,13 +403,13 @@ Partial Public Class FrmAjuda
             Next
 
             If iArt > 0 Then
-                Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, _ponta, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, dDescon, 2, 0, Dtp_DataEnc.Value)
+                Call CriaDOC("E", 1, sFornec, sSetorENF, "", sTpdocENF, sSerieENF, lDocumento, sSerieFinal, sArtigos, sDesc, dQuant, dPreco, sArms, iCondE, dDescon, 2, 0, Dtp_DataEnc.Value)
                 If lDocumento > 0 Then
 
                     ReDim Preserve sEncomendas(UBound(sEncomendas) + 1)
-                    sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & _ponta & "/" & lDocumento
+                    sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & sSerieFinal & "/" & lDocumento
 
-                    oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), _ponta, lDocumento, dataponta)
+                    oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, dataponta)
 
                 End If
             End If
