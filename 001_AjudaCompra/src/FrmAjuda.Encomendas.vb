@@ -259,7 +259,7 @@ Partial Public Class FrmAjuda
 
         Dim d1 As Decimal
 
-        Dim dataponta As Date
+        Dim dDataEntrega As Date
 
 
         ' Runs two rounds. Round 0 orders QtdCalc_1 for delivery on dtp_Enc_1, and round 1 orders
@@ -310,9 +310,9 @@ Partial Public Class FrmAjuda
             Next
 
             If _duracao = 0 Then
-                dataponta = dtp_Enc_1.Value
+                dDataEntrega = dtp_Enc_1.Value
             Else
-                dataponta = Dtp_Enc_2.Value
+                dDataEntrega = Dtp_Enc_2.Value
             End If
 
             Dim dataView As New DataView(mydt)
@@ -341,7 +341,7 @@ Partial Public Class FrmAjuda
                         ReDim Preserve sEncomendas(UBound(sEncomendas) + 1)
                         sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & sSerieFinal & "/" & lDocumento
 
-                        oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, dataponta)
+                        oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, dDataEntrega)
 
                     End If
                     ReDim sArtigos(0)
@@ -409,7 +409,7 @@ Partial Public Class FrmAjuda
                     ReDim Preserve sEncomendas(UBound(sEncomendas) + 1)
                     sEncomendas(UBound(sEncomendas)) = sTpdocENF & "/" & Year(Dtp_DataEnc.Value) & "/" & sSerieFinal & "/" & lDocumento
 
-                    oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, dataponta)
+                    oDados.MartelaDataEntrega(sTpdocENF, Year(Dtp_DataEnc.Value), sSerieFinal, lDocumento, dDataEntrega)
 
                 End If
             End If
