@@ -255,7 +255,7 @@ Partial Public Class FrmAjuda
 
         Dim _cont As Long = -1
 
-        Dim _duracao As Short = 0
+        Dim iRonda As Short = 0
 
         Dim d1 As Decimal
 
@@ -265,7 +265,7 @@ Partial Public Class FrmAjuda
         ' Runs two rounds. Round 0 orders QtdCalc_1 for delivery on dtp_Enc_1, and round 1 orders
         ' QtdCalc_2 for delivery on Dtp_Enc_2. Each round gives its own orders, so a supplier can
         ' get two orders.
-        Do While _duracao <= 1
+        Do While iRonda <= 1
 
             ' Resetting the arrays and the sentinel at the start of each round stops round 1 from
             ' carrying on the last supplier of round 0.
@@ -288,7 +288,7 @@ Partial Public Class FrmAjuda
             For iLoop = 0 To Grid.Table.FilteredRecords.Count - 1
                 objRecord = Grid.Table.FilteredRecords(iLoop)
 
-                If _duracao = 0 Then
+                If iRonda = 0 Then
                     d1 = objRecord.GetValue("QtdCalc_1")
                 Else
                     d1 = objRecord.GetValue("QtdCalc_2")
@@ -309,7 +309,7 @@ Partial Public Class FrmAjuda
 
             Next
 
-            If _duracao = 0 Then
+            If iRonda = 0 Then
                 dDataEntrega = dtp_Enc_1.Value
             Else
                 dDataEntrega = Dtp_Enc_2.Value
@@ -416,7 +416,7 @@ Partial Public Class FrmAjuda
 
             PB.Visible = False
 
-            _duracao += 1
+            iRonda += 1
         Loop
 
         If UBound(sEncomendas) > 0 Then
