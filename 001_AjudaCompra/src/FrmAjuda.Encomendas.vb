@@ -257,7 +257,7 @@ Partial Public Class FrmAjuda
 
         Dim iRonda As Short = 0
 
-        Dim d1 As Decimal
+        Dim dQtdCalc As Decimal
 
         Dim dDataEntrega As Date
 
@@ -289,18 +289,18 @@ Partial Public Class FrmAjuda
                 objRecord = Grid.Table.FilteredRecords(iLoop)
 
                 If iRonda = 0 Then
-                    d1 = objRecord.GetValue("QtdCalc_1")
+                    dQtdCalc = objRecord.GetValue("QtdCalc_1")
                 Else
-                    d1 = objRecord.GetValue("QtdCalc_2")
+                    dQtdCalc = objRecord.GetValue("QtdCalc_2")
                 End If
 
 
-                If objRecord.GetValue("GeraENF") = True And objRecord.GetValue("Fornecedor") > "" And d1 > 0 Then
+                If objRecord.GetValue("GeraENF") = True And objRecord.GetValue("Fornecedor") > "" And dQtdCalc > 0 Then
                     Dim sNewRow As DataRow = mydt.NewRow
                     sNewRow("Fornec") = objRecord.GetValue("Fornecedor")
                     sNewRow("Artigo") = objRecord.GetValue("Codigo")
                     sNewRow("Descr") = objRecord.GetValue("Nome")
-                    sNewRow("Quant") = d1
+                    sNewRow("Quant") = dQtdCalc
                     sNewRow("PrUnit") = objRecord.GetValue("PrUnit")
                     sNewRow("Desconto") = objRecord.GetValue("Desconto")
 
