@@ -1,5 +1,4 @@
 Imports AjudaCompra.Cl_Dados
-Imports CABELHO = System.Data
 Imports iPlatAPI = evbeVia.GcpBEPlatAPI
 Imports isi = brileVex
 Imports EvbeVia
