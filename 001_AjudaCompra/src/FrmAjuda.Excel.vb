@@ -55,9 +55,9 @@ Partial Public Class FrmAjuda
 
                     Dim xlApp As Syncfusion.XlsIO.IApplication = excelEngine.Excel
                     ' Reopens the file the converter just wrote so the header can be added.
-                    Dim Workbok As Syncfusion.XlsIO.IWorkbook = xlApp.Workbooks.Open(sNomeFicheiro)
+                    Dim Workbook As Syncfusion.XlsIO.IWorkbook = xlApp.Workbooks.Open(sNomeFicheiro)
 
-                    Dim XlSheet As Syncfusion.XlsIO.IWorksheet = Workbok.Worksheets(0)
+                    Dim XlSheet As Syncfusion.XlsIO.IWorksheet = Workbook.Worksheets(0)
 
                     XlSheet.Name = "Ajuda Compra"
 
@@ -95,7 +95,7 @@ Partial Public Class FrmAjuda
                     XlSheet.Range("A6:A6").Value = "Data Emissão: " & Format(Now, "dd-MM-yyyy HH:mm:ss")
 
                     ' Save the excel file.
-                    Workbok.SaveAs(sNomeFicheiro)
+                    Workbook.SaveAs(sNomeFicheiro)
                     ' Runs after SaveAs so the header is in the opened file.
                     System.Diagnostics.Process.Start(New ProcessStartInfo(sNomeFicheiro) With {.UseShellExecute = True})
 
