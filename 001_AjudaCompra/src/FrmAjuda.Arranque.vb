@@ -230,12 +230,12 @@ Partial Public Class FrmAjuda
             .Ler()
 
             If .PercursoSage = "" Or .Password = "" Or .PercursoLog = "" Or .Empresa = "" Or .User = "" Then
-                Dim myrs2 As New Geral.Sage100C
-                With myrs2
+                Dim frmSage As New Geral.Sage100C
+                With frmSage
                     .FicheiroIni = mySession.FicheiroIni
                     .ShowDialog()
                 End With
-                myrs2 = Nothing
+                frmSage = Nothing
             Else
             End If
         End With
