@@ -48,7 +48,7 @@ Partial Public Class FrmAjuda
                                 Registo.SetValue("Valor", ValorDec)
                                 Registo.SetValue("ValorEnc", ValorDec)
                             Else
-                                IgnoraKeydows = True
+                                IgnoraKeyDown = True
                                 ' Cancelling keeps the editor on this cell until a value is
                                 ' entered.
                                 e.Inner.Cancel = True
@@ -147,7 +147,7 @@ Partial Public Class FrmAjuda
                                 ValorDec = Math.Round(GridCurrentCell.Renderer.ControlText * Registo.GetValue("QtdCalc_2") * ((100 - Registo.GetValue("Desconto")) / 100), 2)
                                 Registo.SetValue("Valor_2", ValorDec)
                             Else
-                                IgnoraKeydows = True
+                                IgnoraKeyDown = True
                                 e.Inner.Cancel = True
                                 MsgBox("Campo Obrigatório!", MsgBoxStyle.Information, "Ajuda à Compra")
                                 GridCurrentCell.Renderer.ControlText = ""
@@ -180,7 +180,7 @@ Partial Public Class FrmAjuda
                                     Registo.SetValue("QtdCalc_2", MultiploEncome)
                                 End If
                             Else
-                                IgnoraKeydows = True
+                                IgnoraKeyDown = True
                                 e.Inner.Cancel = True
                                 MsgBox("Campo Obrigatório!", MsgBoxStyle.Information, "Ajuda à Compra")
                                 GridCurrentCell.Renderer.ControlText = ""
@@ -212,8 +212,8 @@ Partial Public Class FrmAjuda
 
 
         ' The flag is consumed here, so only the one keystroke after a rejection is ignored.
-        If IgnoraKeydows = True Then
-            IgnoraKeydows = False
+        If IgnoraKeyDown = True Then
+            IgnoraKeyDown = False
         Else
             If e.Inner.KeyCode = Keys.Enter Then
                 ' Enter moves one column right and wraps to the first column of the next row after

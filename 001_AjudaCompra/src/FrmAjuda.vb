@@ -83,7 +83,7 @@ Partial Public Class FrmAjuda
     ''' </summary>
     Dim sTpdocENF, sSerieENF, sSetorENF, sArmazem As String
 
-    Private IgnoraKeydows As Boolean = False
+    Private IgnoraKeyDown As Boolean = False
 
     Dim dtFornecGrelha As DataTable
     ''' <summary>

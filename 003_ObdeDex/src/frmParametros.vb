@@ -20,7 +20,7 @@ Public Class FrmParametros
     Private myDt As System.Data.DataTable
     Private oDados As New Cl_Dados
 
-    Private IgnoraKeydows As Boolean = False
+    Private IgnoraKeyDown As Boolean = False
 
     Private RegistosAApagar As String()
 
@@ -367,8 +367,8 @@ Public Class FrmParametros
     Private Sub Grid_TableControlCurrentCellKeyDown(sender As Object, e As GridTableControlKeyEventArgs) Handles Grid.TableControlCurrentCellKeyDown
         Dim cell As GridCurrentCell = Grid.TableControl.CurrentCell
         ' One-shot flag: it swallows exactly one keystroke and then clears itself.
-        If IgnoraKeydows Then
-            IgnoraKeydows = False
+        If IgnoraKeyDown Then
+            IgnoraKeyDown = False
             Exit Sub
         End If
 

@@ -15,7 +15,7 @@ Public Class FrmListaPedidos
     Dim sArm As String
     Dim DtAplic As DataTable
     Dim oDados As New Cl_Dados
-    Dim IgnoraKeydows As Boolean = False
+    Dim IgnoraKeyDown As Boolean = False
     Dim iEstado As Short
     Dim sTextoAviso As String = ""
     Dim dtFinal As DataTable 'tabela final
@@ -94,8 +94,8 @@ Public Class FrmListaPedidos
     Private Sub Grid_TableControlCurrentCellKeyDown(ByVal sender As Object, ByVal e As Syncfusion.Windows.Forms.Grid.Grouping.GridTableControlKeyEventArgs) Handles Grid.TableControlCurrentCellKeyDown
         Dim hcurrentcell As Syncfusion.Windows.Forms.Grid.GridCurrentCell = Grid.TableControl.CurrentCell
 
-        If IgnoraKeydows = True Then
-            IgnoraKeydows = False
+        If IgnoraKeyDown = True Then
+            IgnoraKeyDown = False
             Return
         End If
 

@@ -23,7 +23,7 @@ Public Class FrmMovimentos
   Dim dtUnidades As DataTable
   Dim dtCCusto As DataTable
   Dim DecimalSeparator As String = Application.CurrentCulture.NumberFormat.NumberDecimalSeparator
-  Dim IgnoraKeydows As Boolean = False
+  Dim IgnoraKeyDown As Boolean = False
   ''' <summary>
   ''' Slot 0 is never used. Line Ids to delete are stored from index 1, and Bt_Conf_Click reads them
   ''' from index 1. CarregaGrelha resets the array to a single empty slot.
@@ -434,8 +434,8 @@ Public Class FrmMovimentos
     Dim currentCell As GridCurrentCell = Grid.TableControl.CurrentCell
     ' After a validation message, the key that triggered validation is swallowed once, so the
     ' rejected cell keeps focus.
-    If IgnoraKeydows = True Then
-      IgnoraKeydows = False
+    If IgnoraKeyDown = True Then
+      IgnoraKeyDown = False
       Exit Sub
     End If
     If e.Inner.KeyCode = Keys.Enter Or (currentCell.ColIndex = Grid.TableDescriptor.GetLastColumnIndex() And e.Inner.KeyCode = Keys.Tab) Then
@@ -524,9 +524,9 @@ Public Class FrmMovimentos
                 End If
               End If
             Else
-              ' Cancelling keeps the cell in edit. IgnoraKeydows stops the pending Enter/Tab from
+              ' Cancelling keeps the cell in edit. IgnoraKeyDown stops the pending Enter/Tab from
               ' moving past it.
-              IgnoraKeydows = True
+              IgnoraKeyDown = True
               e.Inner.Cancel = True
               MsgBox("O Artigo indicado não existe!", MsgBoxStyle.Information, "Projetos Orion")
               currentCell.Renderer.ControlText = ""
@@ -539,7 +539,7 @@ Public Class FrmMovimentos
             If dtTmp.Rows.Count > 0 Then
 
             Else
-              IgnoraKeydows = True
+              IgnoraKeyDown = True
               e.Inner.Cancel = True
               MsgBox("A Unidade indicada não existe!", MsgBoxStyle.Information, "Projetos Orion")
               currentCell.Renderer.ControlText = ""
@@ -563,7 +563,7 @@ Public Class FrmMovimentos
           If (IsNumeric(currentCell.Renderer.ControlText) = True) Then
 
           Else
-            IgnoraKeydows = True
+            IgnoraKeyDown = True
             e.Inner.Cancel = True
             MsgBox("Valor inválido!", MsgBoxStyle.Information, "Projetos Orion")
             currentCell.Renderer.ControlText = ""
@@ -584,7 +584,7 @@ Public Class FrmMovimentos
           If (IsNumeric(currentCell.Renderer.ControlText) = True) Then
             rec.SetValue("PrUnit", currentCell.Renderer.ControlText)
           Else
-            IgnoraKeydows = True
+            IgnoraKeyDown = True
             e.Inner.Cancel = True
             MsgBox("Valor inválido!", MsgBoxStyle.Information, "Projetos Orion")
             currentCell.Renderer.ControlText = ""
@@ -605,7 +605,7 @@ Public Class FrmMovimentos
           If (IsNumeric(currentCell.Renderer.ControlText) = True) Then
             rec.SetValue("Desconto", currentCell.Renderer.ControlText)
           Else
-            IgnoraKeydows = True
+            IgnoraKeyDown = True
             e.Inner.Cancel = True
             MsgBox("Valor inválido!", MsgBoxStyle.Information, "Projetos Orion")
             currentCell.Renderer.ControlText = ""

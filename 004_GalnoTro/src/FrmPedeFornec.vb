@@ -8,7 +8,7 @@ Public Class FrmPedeFornec
     Public inMoedas As String
     Public inSelForn As Boolean
     Private oDados As Cl_Dados = New Cl_Dados
-    Private IgnoraKeydows As Boolean = False
+    Private IgnoraKeyDown As Boolean = False
     Private dtMoedas As DataTable
     Private Sub FrmPedeFornec_Load(sender As Object, e As EventArgs) Handles Me.Load
         Dim TabAux As DataTable = New DataTable
@@ -111,8 +111,8 @@ Public Class FrmPedeFornec
 
         ' A rejected cell sets this flag, so the key that triggered the rejection is skipped once
         ' and the cursor stays on that cell.
-        If IgnoraKeydows Then
-            IgnoraKeydows = False
+        If IgnoraKeyDown Then
+            IgnoraKeyDown = False
             Exit Sub
         End If
 
@@ -205,7 +205,7 @@ Public Class FrmPedeFornec
                     Else
                         ' An unknown code cancels the move, warns the user and clears the text. An
                         ' empty code is accepted without a lookup.
-                        IgnoraKeydows = True
+                        IgnoraKeyDown = True
                         e.Inner.Cancel = True
                         MsgBox("O Fornecedor indicado não existe!", MsgBoxStyle.Information, "Projetos STEP")
                         ptCurrentCell.Renderer.ControlText = ""
@@ -217,7 +217,7 @@ Public Class FrmPedeFornec
                     If TabAux.Rows.Count > 0 Then
                     Else
                         ' An unknown currency is rejected the same way as an unknown supplier.
-                        IgnoraKeydows = True
+                        IgnoraKeyDown = True
                         e.Inner.Cancel = True
                         MsgBox("A Moeda indicada não existe!", MsgBoxStyle.Information, "Projetos STEP")
                         ptCurrentCell.Renderer.ControlText = ""
