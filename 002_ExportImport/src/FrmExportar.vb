@@ -150,7 +150,7 @@ Public Class FrmExportar
     End Function
 
     Private Function ApiFinalizar() As Result
-        Dim rst As New Result(0, "")
+        Dim rst As New Result(Result.EnumResultType.OK, "")
 
         Variaveis.mApiXGCO.Terminar()
 
