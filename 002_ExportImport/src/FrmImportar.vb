@@ -20,7 +20,7 @@ Public Class FrmImportar
 	' ESTADO DO FORMULÁRIO / EDIÇÃO
 	' ------------------------------------------------------------------------------------
 
-	Private Sub FrmImporar_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+	Private Sub FrmImportar_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
 		sFicheiroisi = Application.ProductName
 
@@ -57,7 +57,7 @@ Public Class FrmImportar
 
 		Dim sFicheiroConfig As String = String.Empty
 
-		' Needed so FrmImporar_KeyDown sees Enter and Escape before the focused control does.
+		' Needed so FrmImportar_KeyDown sees Enter and Escape before the focused control does.
 		Me.KeyPreview = True
 
 		' DETERMINAR O FICHEIRO DE CONFIGURAÇÃO INI
@@ -262,7 +262,7 @@ Public Class FrmImportar
 
 	' ------------------------------------------------------------------------------------
 
-	Private Sub FrmImporar_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
+	Private Sub FrmImportar_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 
 		If e.KeyData = Keys.Enter Then
 
@@ -291,7 +291,7 @@ Public Class FrmImportar
 		Me.Grid.Visible = False
 	End Sub
 
-	Private Sub FrmImporar_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
+	Private Sub FrmImportar_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 		myQueroSair = True
 		e.Cancel = False
 
