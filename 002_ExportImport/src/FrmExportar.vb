@@ -74,8 +74,8 @@ Public Class FrmExportar
         Dim SqlPassword As String = String.Empty
         Dim NomeBase As String = String.Empty
         '
-        Dim Ficheioini As New Geral.ini
-        Ficheioini.FicheiroIni = sPasta
+        Dim FicheiroIni As New Geral.ini
+        FicheiroIni.FicheiroIni = sPasta
         '
         Dim oEmpresaSQL As Geral.Base
         ' If the .isi file is missing or any SQL key is empty, the connection setup is created
@@ -88,7 +88,7 @@ Public Class FrmExportar
                 End
             End If
         Else
-            If Ficheioini.Ler("SQL", "Servidor") = "" Or Ficheioini.Ler("Sql", "Username") = "" Or Ficheioini.Ler("Sql", "Password") = "" Or Ficheioini.Ler("Sql", "Empresa") = "" Then
+            If FicheiroIni.Ler("SQL", "Servidor") = "" Or FicheiroIni.Ler("Sql", "Username") = "" Or FicheiroIni.Ler("Sql", "Password") = "" Or FicheiroIni.Ler("Sql", "Empresa") = "" Then
                 Dim Ficheiro1 As New Geral.Base
                 '
                 If Not Ficheiro1.Ligacaodados_Criar(Variaveis.mySession.FicheiroIni.ToString) Then
@@ -115,9 +115,9 @@ Public Class FrmExportar
         Sistema = Nothing
         oEmpresaSQL = Nothing
         '
-        Tb_Cli.Text = Ficheioini.Ler("Exportar", "Cliente")
-        Tb_TpDoc.Text = Ficheioini.Ler("Exportar", "TpDoc")
-        Tb_Serie.Text = Ficheioini.Ler("Exportar", "Serie")
+        Tb_Cli.Text = FicheiroIni.Ler("Exportar", "Cliente")
+        Tb_TpDoc.Text = FicheiroIni.Ler("Exportar", "TpDoc")
+        Tb_Serie.Text = FicheiroIni.Ler("Exportar", "Serie")
     End Sub
 
     Private Function ApiInicializar() As Result
@@ -487,12 +487,12 @@ Public Class FrmExportar
         Dim sPasta As String
         sPasta = System.Environment.GetEnvironmentVariable("PUBLIC") & "\LORVENO\" & Aplicacao & ".isi"
         '
-        Dim Ficheioini As New Geral.ini
-        Ficheioini.FicheiroIni = sPasta
+        Dim FicheiroIni As New Geral.ini
+        FicheiroIni.FicheiroIni = sPasta
         '
-        Ficheioini.Escrever("Exportar", "Cliente", Tb_Cli.Text)
-        Ficheioini.Escrever("Exportar", "TpDoc", Tb_TpDoc.Text)
-        Ficheioini.Escrever("Exportar", "Serie", Tb_Serie.Text)
+        FicheiroIni.Escrever("Exportar", "Cliente", Tb_Cli.Text)
+        FicheiroIni.Escrever("Exportar", "TpDoc", Tb_TpDoc.Text)
+        FicheiroIni.Escrever("Exportar", "Serie", Tb_Serie.Text)
     End Sub
 
 End Class
