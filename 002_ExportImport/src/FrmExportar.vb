@@ -121,7 +121,6 @@ Public Class FrmExportar
     End Sub
 
     Private Function ApiInicializar() As Result
-        Dim rst As Result = Nothing
         Dim NomeEmp As String
         Dim PercRootSage As String
         Dim PercLog As String
@@ -145,8 +144,7 @@ Public Class FrmExportar
             Variaveis.mApiXGCO.VersaoGestaoEmpresarial = BaseXGCOApi.VersoesGestaoEmpresarial.Motor00
         End If
         '
-        rst = Variaveis.mApiXGCO.Inicializar(PercRootSage, PercLog, NomeEmp, UserSage, PasswordSage, UserSage, PasswordSage)
-        Return rst
+        Return Variaveis.mApiXGCO.Inicializar(PercRootSage, PercLog, NomeEmp, UserSage, PasswordSage, UserSage, PasswordSage)
     End Function
 
     Private Function ApiFinalizar() As Result
