@@ -168,7 +168,6 @@ Public Class FrmMain
     End Sub
 
     Private Function ApiInicializar() As Result
-        Dim oResultado As Result = Nothing
         Dim sEmpresa As String
         Dim sophPath As String
         Dim sophLog As String
@@ -198,8 +197,7 @@ Public Class FrmMain
         End If
 
         ' The same user and password are passed for both credential pairs.
-        oResultado = mApiXGCO.Inicializar(sophPath, sophLog, sEmpresa, sUser, sPassword, sUser, sPassword)
-        Return oResultado
+        Return mApiXGCO.Inicializar(sophPath, sophLog, sEmpresa, sUser, sPassword, sUser, sPassword)
 
     End Function
     Private Sub SairToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SairToolStripMenuItem.Click
