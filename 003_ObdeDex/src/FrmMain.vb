@@ -211,7 +211,7 @@ Public Class FrmMain
     ''' </summary>
     Private Sub FrmMain_Closing(sender As Object, e As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 
-        Dim oRes = ApiFinalizar()
+        ApiFinalizar()
 
     End Sub
 
