@@ -169,8 +169,8 @@ Public Class FrmMain
 
     Private Function ApiInicializar() As Result
         Dim sEmpresa As String
-        Dim sophPath As String
-        Dim sophLog As String
+        Dim sPercursoSage As String
+        Dim sPercursoLog As String
         Dim sUser As String
         Dim sPassword As String
 
@@ -179,8 +179,8 @@ Public Class FrmMain
         With ogSg100c
             .FicheiroIni = mySession.FicheiroIni
             .Ler()
-            sophPath = .PercursoSage
-            sophLog = .PercursoLog
+            sPercursoSage = .PercursoSage
+            sPercursoLog = .PercursoLog
             sEmpresa = .Empresa
             sUser = .User
             sPassword = .Password
@@ -197,7 +197,7 @@ Public Class FrmMain
         End If
 
         ' The same user and password are passed for both credential pairs.
-        Return mApiXGCO.Inicializar(sophPath, sophLog, sEmpresa, sUser, sPassword, sUser, sPassword)
+        Return mApiXGCO.Inicializar(sPercursoSage, sPercursoLog, sEmpresa, sUser, sPassword, sUser, sPassword)
 
     End Function
     Private Sub SairToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SairToolStripMenuItem.Click
