@@ -1216,17 +1216,17 @@ Public Class FrmImportarVendas
             mDc.Header.Finaliza = False
             mDc.Header.NumeracaoExterna = True
             mDc.Header.NossoNoDocumento = lDocExterno
-            mDc.Header.Origem = CType(2, BaseXGCOApi.NextOrigemDocumento)
+            mDc.Header.Origem = BaseXGCOApi.NextOrigemDocumento.EXTERNA
         ElseIf iModo = 0 Then
             mDc.Header.Finaliza = False
             mDc.Header.NumeracaoExterna = False
             mDc.Header.NossoNoDocumento = 0
-            mDc.Header.Origem = CType(3, BaseXGCOApi.NextOrigemDocumento)
+            mDc.Header.Origem = BaseXGCOApi.NextOrigemDocumento.Preparacao
         Else
             mDc.Header.Finaliza = False
             mDc.Header.NumeracaoExterna = False
             mDc.Header.NossoNoDocumento = 0
-            mDc.Header.Origem = CType(1, BaseXGCOApi.NextOrigemDocumento)
+            mDc.Header.Origem = BaseXGCOApi.NextOrigemDocumento.NaoAplicavel
             mDc.Header.TipoPreco = 4
         End If
         mDc.Header.IVAIncluido = 0
