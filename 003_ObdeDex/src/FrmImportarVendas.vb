@@ -1425,16 +1425,16 @@ Public Class FrmImportarVendas
                                         'GERAR ANOMALIA NA LINHA E NO CABEÇALHO
                                         sMsg = "( " & dtDocs.Rows(0)("Quant").ToString & "<" & LinhaDoc("Quant").ToString & " )"
 
-                                        GravaErroCab(sTpDocExt, CType(lNoDocExt, String), CType(Linha("Terceiro"), String))
-                                        GravaErroLin(sTpDocExt, CStr(lNoDocExt), CShort(LinhaDoc("NoLinhaExterno")), sMsg, CStr(LinhaDoc("Terceiro")))
+                                        GravaErroCab(sTpDocExt, lNoDocExt, CType(Linha("Terceiro"), String))
+                                        GravaErroLin(sTpDocExt, lNoDocExt, CShort(LinhaDoc("NoLinhaExterno")), sMsg, CStr(LinhaDoc("Terceiro")))
                                         bErros = True
                                     Else
                                         bExiste = True
                                     End If
                                 Else  'Nao existe stock
                                     sMsg = "( 0<" & LinhaDoc("Quant").ToString & " )"
-                                    GravaErroCab(sTpDocExt, CStr(lNoDocExt), CStr(Linha("Terceiro")))
-                                    GravaErroLin(sTpDocExt, CStr(lNoDocExt), CShort(LinhaDoc("NoLinhaExterno")), sMsg, CStr(LinhaDoc("Terceiro")))
+                                    GravaErroCab(sTpDocExt, lNoDocExt, CStr(Linha("Terceiro")))
+                                    GravaErroLin(sTpDocExt, lNoDocExt, CShort(LinhaDoc("NoLinhaExterno")), sMsg, CStr(LinhaDoc("Terceiro")))
                                     bErros = True
                                 End If
                             End If
