@@ -436,8 +436,8 @@ Public Class FrmImportarVendas
             lPrx = 0
         End If
         'LER Artigo defeito
-        dtDef = oImportar.LerArtigo(CType(sArtDef, String))
-        dtCrg = oImportar.LerArtigo(CType(cc(1), String))
+        dtDef = oImportar.LerArtigo(sArtDef)
+        dtCrg = oImportar.LerArtigo(cc(1))
 
         ' The article is numbered the same way: NumeroAtual + 1, or 1 when nothing is stored.
         lPrx = lPrx + 1
@@ -536,7 +536,7 @@ Public Class FrmImportarVendas
 
             dtDestino.Rows.Add(dr)
             'ESCREVER O ARTIGO
-            oImportar.EscreverArtigo(dtDestino, CType(cc(1), String))
+            oImportar.EscreverArtigo(dtDestino, cc(1))
         End If
     End Sub
 
