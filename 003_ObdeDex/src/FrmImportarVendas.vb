@@ -983,14 +983,14 @@ Public Class FrmImportarVendas
             If sDesconto = "" Then
                 drCc("Desc1") = ""
             Else
-                drCc("Desc1") = CStr(sDesconto)   '15/05/2014 retirado "%"
+                drCc("Desc1") = sDesconto   '15/05/2014 retirado "%"
             End If
 
             sDesconto = TransformaDesconto(cc(9))
             If sDesconto = "" Then
                 drCc("Desc2") = ""
             Else
-                drCc("Desc2") = CStr(sDesconto)
+                drCc("Desc2") = sDesconto
             End If
 
 
@@ -1033,11 +1033,11 @@ Public Class FrmImportarVendas
                 dtDocs.Rows(0)("PrUnit") = RotinasBase.TransformaEmDouble(cc(6))
                 '--- TRATAR OS DESCONTOS
                 sDesconto = TransformaDesconto(cc(8))
-                dtDocs.Rows(0)("Desc1") = CStr(sDesconto)
+                dtDocs.Rows(0)("Desc1") = sDesconto
 
 
                 sDesconto = TransformaDesconto(cc(9))
-                dtDocs.Rows(0)("Desc2") = CStr(sDesconto)
+                dtDocs.Rows(0)("Desc2") = sDesconto
 
                 If dtDocs.Rows(0)("Estado") = 9 Then
                     bErros = True
