@@ -1204,7 +1204,7 @@ Public Class FrmImportarVendas
         Dim mDc As New IsiDocComercial
         'ADD ARTIGOS
         mDc.Header.TipoMovimento = sQual
-        mDc.Header.TipoTerceiro = CType(iTpterc, Integer)
+        mDc.Header.TipoTerceiro = iTpterc
         mDc.Header.Terceiro = sTerc
         mDc.Header.DescontoCabecalho = 0
         mDc.Header.TipoDocumento = sTpDoc
