@@ -198,7 +198,7 @@ Public Class FrmParametros
             ' Count - 1 is -1 for an empty grid, so the loop does not run. The count must fit in a
             ' Short (at most 32,767 records) or the conversion throws.
             myNL = CType(Grid.Table.Records.Count - 1, Short)
-            For i = 0 To CType(myNL, Short)
+            For i = 0 To myNL
                 WorkRecord = Grid.Table.Records(i)
                 'Registo existe, grava
                 If IsDBNull(WorkRecord.GetValue("Conta")) = False Then
