@@ -482,7 +482,7 @@ Public Class Cl_Dados
 
     End Function
 
-    Public Function ExisteTabela(ByVal sTab As String) As Boolean
+    Public Function FaltaTabela(ByVal sTab As String) As Boolean
         Dim bRetorno As Boolean
         Dim dt As DataTable
         Dim strSql As String = String.Empty

@@ -17,7 +17,7 @@ Public Class FrmMain
         ' sFicheiroisi must be set before LigaBD, because the ini path is built from it.
         sFicheiroisi = Application.ProductName
         LigaBD()
-        If oDados.ExisteTabela("isi_Imp_DocCab") Then
+        If oDados.FaltaTabela("isi_Imp_DocCab") Then
             CriarTabelas()
         End If
         ' Compatibiliza01 runs only when isi_Imp_Parametros has no FornDef column.
