@@ -231,7 +231,7 @@ Public Class FrmLogin
         lb_Progresso.Text = "Verificar a Versão"
 
         Dim mySistema As New Geral.Sistema
-        mySistema.sistema(77, My.Application.Info.Version.ToString, mySession.ConnectionString.ToString)
+        mySistema.sistema(iNumeroAplicacao, My.Application.Info.Version.ToString, mySession.ConnectionString.ToString)
         mySistema = Nothing
 
 #End Region

@@ -15,7 +15,7 @@ Public Class cl_DataBaseUpdate
         Dim Sql As String = String.Empty
         Dim Tabela As DataTable
         Dim iVersao As Integer
-        Sql = "SELECT VersaoCatalogo FROM  isi_sistema WHERE  (Numero = " & 77 & ")"
+        Sql = "SELECT VersaoCatalogo FROM  isi_sistema WHERE  (Numero = " & iNumeroAplicacao & ")"
         Tabela = (New Geral.AcessoDados() With {.ConectionString = mySession.ConnectionString.ToString}).DataTable_Get(Sql)
         ' Rows(0) needs the Numero 77 row to exist. Without it this line throws before any table
         ' is touched, and nothing here catches the exception.
@@ -93,7 +93,7 @@ Public Class cl_DataBaseUpdate
         Dim bRet As Boolean = False
 
         ' Same row as the SELECT in dbUpdate.
-        Sql = "UPDATE  isi_sistema SET VersaoCatalogo =" & iVersao & " WHERE  (Numero = " & 77 & ")"
+        Sql = "UPDATE  isi_sistema SET VersaoCatalogo =" & iVersao & " WHERE  (Numero = " & iNumeroAplicacao & ")"
 
         With New Geral.AcessoDados() : .ConectionString = mySession.ConnectionString.ToString()
             bRet = (.ExecutaSql(Sql))
