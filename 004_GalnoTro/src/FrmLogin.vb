@@ -243,17 +243,17 @@ Public Class FrmLogin
         pa_Painel.Visible = True
 
         Dim myUpdate As New cl_DataBaseUpdate
-        Dim Myira As Integer = 2
-        myUpdate.dbUpdate(Myira)
+        Dim iNovaVersao As Integer = 2
+        myUpdate.dbUpdate(iNovaVersao)
 
         ' Verificar se está gravado no Inifile o User.
         Dim myIniLogin As New Geral.ini
         With myIniLogin
             .FicheiroIni = mySession.FicheiroIni
-            Dim mysret As String = .Ler("Diversos", "Login", False)
+            Dim sLogin As String = .Ler("Diversos", "Login", False)
 
-            If mysret <> "" Then        'SE ESTIVER POSICIONADO NO PASSWORD
-                tb_Utilizador.Text = mysret
+            If sLogin <> "" Then        'SE ESTIVER POSICIONADO NO PASSWORD
+                tb_Utilizador.Text = sLogin
                 tb_password.Select()
             Else
                 tb_Utilizador.Select()  'SE ESTIVER POSICIONADO NO NOME...
