@@ -203,10 +203,10 @@ Public Class FrmLogin
             .Ler()
 
             If .PercursoSage = "" Or .Password = "" Or .PercursoLog = "" Or .Empresa = "" Or .User = "" Then
-                Dim myfrmSatge As New Geral.Sage100C
-                myfrmSatge.FicheiroIni = mySession.FicheiroIni
-                myfrmSatge.ShowDialog()
-                myfrmSatge = Nothing
+                Dim myfrmSage As New Geral.Sage100C
+                myfrmSage.FicheiroIni = mySession.FicheiroIni
+                myfrmSage.ShowDialog()
+                myfrmSage = Nothing
             Else
             End If
         End With
