@@ -314,8 +314,6 @@ Public Class FrmLogin
     Private Function ApiInicializar() As evbeVia.Result
 
 
-        Dim result As evbeVia.Result = Nothing
-
         Dim myPercursoSage, myPercursoLog, myEmpresa, myUser, myPassword As String
 
         Dim Mysvr As String = String.Empty
@@ -360,9 +358,7 @@ Public Class FrmLogin
         End If
 
         ' Inicializar a ligação à API pelo nome da Empresa
-        result = mApiXGCO.Inicializar(myPercursoSage, myPercursoLog, myEmpresa, myUser, myPassword, myUser, myPassword)
-
-        Return result
+        Return mApiXGCO.Inicializar(myPercursoSage, myPercursoLog, myEmpresa, myUser, myPassword, myUser, myPassword)
     End Function
 
     Private Function FileExists(ByVal FileFullPath As String) As Boolean
