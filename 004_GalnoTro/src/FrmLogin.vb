@@ -362,16 +362,16 @@ Public Class FrmLogin
     End Function
 
     Private Function FileExists(ByVal FileFullPath As String) As Boolean
-        Dim sRet As Boolean
+        Dim bExiste As Boolean
         Dim oFile As FileInfo
 
         If (Trim(FileFullPath) = "") Then
-            sRet = False
+            bExiste = False
         Else
             oFile = New FileInfo(FileFullPath)
-            sRet = oFile.Exists
+            bExiste = oFile.Exists
         End If
-        Return sRet
+        Return bExiste
     End Function
     Private Function ApiFinalizar() As evbeVia.Result
         Dim result As evbeVia.Result
