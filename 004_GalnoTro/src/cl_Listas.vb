@@ -9,7 +9,7 @@ Public Class cl_Listas
 
         Dim admUtil As New Cl_Utilizadores
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -29,26 +29,26 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
                 ' The name must match a column of the returned table exactly, accent included.
-                iSel = dg.GetValue("Código").ToString
+                sSel = dg.GetValue("Código").ToString
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admUtil = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     Public Function ListaClientes() As String
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -67,25 +67,25 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
-                iSel = dg.GetValue("Código").ToString
+                sSel = dg.GetValue("Código").ToString
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     Public Function CPostais() As String
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -103,18 +103,18 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
-                iSel = dg.GetValue("Código").ToString
+                sSel = dg.GetValue("Código").ToString
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
 
@@ -122,7 +122,7 @@ Public Class cl_Listas
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -141,26 +141,26 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
                 ' Here the returned column is Artigo, not Código as in most lists.
-                iSel = dg.GetValue("Artigo").ToString
+                sSel = dg.GetValue("Artigo").ToString
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     Public Function ListaDescritores() As String
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -177,25 +177,25 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
-                iSel = dg.GetValue("Descritor").ToString
+                sSel = dg.GetValue("Descritor").ToString
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     Public Function ListaBarras() As String
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -213,26 +213,26 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
                 ' Returns the barcode itself, from column Barras.
-                iSel = dg.GetValue("Barras").ToString
+                sSel = dg.GetValue("Barras").ToString
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     Public Function ListaFornecedores() As String
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -250,26 +250,26 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
-                iSel = dg.GetValue("Código").ToString
+                sSel = dg.GetValue("Código").ToString
             End If
 
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     Public Function ListaPedidos(ByVal iTipo As Int16) As String
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -294,18 +294,18 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
-                iSel = dg.GetValue("Número").ToString
+                sSel = dg.GetValue("Número").ToString
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     ''' <summary>
@@ -316,7 +316,7 @@ Public Class cl_Listas
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -337,11 +337,11 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
-                iSel = dg.GetValue("Pedido").ToString
+                sSel = dg.GetValue("Pedido").ToString
                 ' If sOutraInf is too short, the exception is caught and "" is returned, even
-                ' though iSel was already set.
+                ' though sSel was already set.
                 sOutraInf(1) = dg.GetValue("Pedido").ToString
                 sOutraInf(2) = dg.GetValue("Fornecedor").ToString
                 ' A null "Orç ERP" cannot be converted to String and throws. Elements 1 and 2 stay
@@ -350,12 +350,12 @@ Public Class cl_Listas
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 
     ''' <summary>
@@ -365,7 +365,7 @@ Public Class cl_Listas
 
         Dim admDados As New Cl_Dados
         Dim Tabela As New DataTable
-        Dim iSel As String = String.Empty
+        Dim sSel As String = String.Empty
         Dim sPos As String = String.Empty
         Dim dg As Syncfusion.Grouping.Record
         Dim NewLista As Geral.Lista = New Geral.Lista()
@@ -385,17 +385,17 @@ Public Class cl_Listas
             dg = NewLista.Lista_Mostra()
 
             If IsNothing(dg) Then
-                iSel = ""
+                sSel = ""
             Else
-                iSel = ""
+                sSel = ""
             End If
 
         Catch ex As Exception
-            iSel = ""
+            sSel = ""
         End Try
 
         NewLista = Nothing
         admDados = Nothing
-        Return iSel
+        Return sSel
     End Function
 End Class
