@@ -1202,7 +1202,7 @@ Public Function ListaTpDocSai() As DataTable
         Return dt
 
     End Function
-    Public Function ExisteTabela(sTabela As String) As Boolean
+    Public Function FaltaTabela(sTabela As String) As Boolean
         Dim TmpSql As String = String.Empty
         Dim dtTmp As DataTable
         Try

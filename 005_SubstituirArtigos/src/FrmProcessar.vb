@@ -2042,7 +2042,7 @@ saida:
         '-----------------------------------------------------------
         '   Verifica Tabela [isi_SUBST_ART]
         '-----------------------------------------------------------
-        If oImportar.ExisteTabela("isi_SUBST_ART") Then
+        If oImportar.FaltaTabela("isi_SUBST_ART") Then
             Call oImportar.CriaTabela_Subst_Art()
         End If
 
