@@ -396,9 +396,8 @@ Public Class FrmProcessar
         myQueroSair = True
         e.Cancel = False
 
-        Dim resul2 As evbeVia.Result
         ' The API is finalized on every close.
-        resul2 = ApiFinalizar()
+        ApiFinalizar()
 
 
     End Sub
