@@ -147,12 +147,12 @@ Public Class FrmProcessar
         ' KeyPreview lets the form's KeyDown see Enter and Escape before the focused control does.
         KeyPreview = True
 
-        Dim so3 As New Geral.Base
+        Dim oBase As New Geral.Base
 
         If sCmdLineStr = "" Then
 
-            so3.Directoria_Criar(Environment.GetEnvironmentVariable("PUBLIC") & "\" & "LORVENO")
-            so3 = Nothing
+            oBase.Directoria_Criar(Environment.GetEnvironmentVariable("PUBLIC") & "\" & "LORVENO")
+            oBase = Nothing
 
             sPercurso1 = Environment.GetEnvironmentVariable("PUBLIC") & "\" & "LORVENO" & "\" & sFicheiroisi & ".isi"
 
