@@ -223,8 +223,8 @@ Public Class FrmProcessar
 
         so = Nothing
 
-        Dim so2 As New Geral.Sistema
-        so2 = Nothing
+        Dim oSistema As New Geral.Sistema
+        oSistema = Nothing
         so = Nothing
 
         sPercurso = sPercurso1
@@ -273,7 +273,7 @@ Public Class FrmProcessar
         End If
 
 
-        so2 = Nothing
+        oSistema = Nothing
         so = Nothing
 
     End Sub
