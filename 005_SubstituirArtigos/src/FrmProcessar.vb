@@ -280,8 +280,6 @@ Public Class FrmProcessar
 
     Private Function ApiInicializar() As evbeVia.Result
 
-        Dim isiResult As evbeVia.Result = Nothing
-
         Dim sSage100cPath As String
         Dim sSage100cPathLog As String
         Dim sSage100cEntidade As String
@@ -316,10 +314,7 @@ Public Class FrmProcessar
 
 
         ' The same user and password are passed for both credential pairs.
-        isiResult = mApiXGCO.Inicializar(sSage100cPath, sSage100cPathLog, sSage100cEntidade, sSage100cUser, sSage100cPass, sSage100cUser, sSage100cPass)
-
-
-        Return isiResult
+        Return mApiXGCO.Inicializar(sSage100cPath, sSage100cPathLog, sSage100cEntidade, sSage100cUser, sSage100cPass, sSage100cUser, sSage100cPass)
 
     End Function
 
