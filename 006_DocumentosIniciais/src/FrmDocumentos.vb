@@ -747,7 +747,7 @@ Public Class FrmDocumentos
     ''' Builds opening-stock documents from LerExistencias, one per run of rows in the same
     ''' warehouse. Every line is of type 1 and every document shares one date, type and series.
     ''' </summary>
-    Sub ProcessaInventario(ByVal sTipo As String, ByVal iTpTerc As Short, ByVal sDataDest As Date, ByVal iModo As Short, ByVal sOpera As String)
+    Sub ProcessaInventario(ByVal sTipo As String, ByVal iTpTerc As Short, ByVal dDataDest As Date, ByVal iModo As Short, ByVal sOpera As String)
         Dim myRegisto As New Cl_Dados
         Dim TabelaDados As New DataTable
         Dim iNumLinhasDoc As Int16
@@ -778,8 +778,8 @@ Public Class FrmDocumentos
             ' lines. So a document has at most 151 lines: 400 rows of one warehouse give 151, 151
             ' and 98.
             If UCase(sArmazemAnt) <> UCase(dr("Armazem").ToString) And sArmazemAnt <> "" Or iNumLinhasDoc > 150 Then
-                ' Type, series, sector and date come from the class fields that BtGerar set from
-                ' the INVENTARIO section.
+                ' Type, series and sector come from the class fields that BtGerar set from the
+                ' INVENTARIO section; the date is the dDataDest that BtGerar read from there and passed.
                 CriaDOC(sTipo, iTpTerc, sTerceiro, sSetorDest, sTpdocDest, sSerieDest, lnumDoc, sArtigos, sDescr, dQtd, dPrUnit, sArmazem, iTipoLinhas, dDescontos, sDescontos, "", "", dDataDest, 1, 0, False)
 
                 iNumLinhasDoc = 1
