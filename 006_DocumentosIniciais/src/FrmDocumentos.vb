@@ -404,13 +404,13 @@ Public Class FrmDocumentos
 
         For Each dr As DataRow In TabelaDados.Rows
 
-            Dim iDocA As String = UCase(sVnumAnt)
+            Dim sDocA As String = UCase(sVnumAnt)
             ' Rows are grouped into documents by the key type/number/series/year. A change of key
             ' sends the lines gathered so far, and the current row then starts the next document.
             ' Only consecutive rows with the same key share a document, so rows must arrive
             ' ordered by that key. Example: keys FA/7/A/1, FA/7/A/1, FA/8/A/1 give one document of
             ' two lines, then one of one line.
-            If iDocA <> UCase(dr("TpDocum").ToString) & "/" & dr("NNumdoc") & "/" & UCase(dr("Serie")) & "/" & dr("Ano") And sVnumAnt <> "" Then
+            If sDocA <> UCase(dr("TpDocum").ToString) & "/" & dr("NNumdoc") & "/" & UCase(dr("Serie")) & "/" & dr("Ano") And sVnumAnt <> "" Then
                 iNumDirecto = 0
                 ' vValor, sTerceiro, dDataDest, sVnumAnt and sTpDocAnt still hold the previous
                 ' row's values here. They are overwritten only after the send, and that order must
@@ -893,10 +893,10 @@ Public Class FrmDocumentos
 
         For Each dr As DataRow In TabelaDados.Rows
 
-            Dim iTpdoc As String = UCase(sVnumAnt)
+            Dim sDocA As String = UCase(sVnumAnt)
             ' Same grouping as in ProcessaDocs, so rows must come ordered by
             ' type/number/series/year.
-            If iTpdoc <> UCase(dr("TpDoc").ToString) & "/" & dr("NNumdoc") & "/" & UCase(dr("Serie")) & "/" & dr("Ano") And sVnumAnt <> "" Then
+            If sDocA <> UCase(dr("TpDoc").ToString) & "/" & dr("NNumdoc") & "/" & UCase(dr("Serie")) & "/" & dr("Ano") And sVnumAnt <> "" Then
                 iNumDirecto = 0
                 If iOrigem = 1 Then
                     DescobreDestino(sDocOrig, sTpDocanterior, iNumDirecto)
