@@ -674,8 +674,6 @@ Public Class FrmDocumentos
     ''' PersistSecurityInfo keeps the password in the connection string after opening.
     ''' </summary>
     Private Function ConstruirConnectionString(ByVal sServidor As String, ByVal sUser As String, ByVal sPassword As String, ByVal sEmpresa As String) As String
-        Dim sTmp As String = String.Empty
-
         Dim csb As New SqlConnectionStringBuilder
         csb.DataSource = sServidor.Trim
         csb.InitialCatalog = sEmpresa.Trim
@@ -683,9 +681,7 @@ Public Class FrmDocumentos
         csb.ApplicationName = My.Application.Info.ProductName
         csb.UserID = sUser.Trim
         csb.Password = sPassword.Trim
-        sTmp = csb.ConnectionString
-
-        Return sTmp
+        Return csb.ConnectionString
     End Function
 
 #End Region
