@@ -174,15 +174,12 @@ Public Class FrmDocumentos
     Private Function ApiInicializar_Especial(ApiEmpresa As String, ApiPercursoLog As String, ApiPercursoApp As String, ApiUser As String, ApiPass As String) As Result
         ' The API object is created once and kept. Each call initialises it again with the given
         ' settings, passing the same login and password for both credential pairs.
-        Dim mresut As Result = Nothing
         If IsNothing(mApiXGCO) Then
             mApiXGCO = New BaseXGCOApi
             mApiXGCO.VersaoGestaoEmpresarial = BaseXGCOApi.VersoesGestaoEmpresarial.XGestaoComercialSql2022S
         End If
 
-        mresut = mApiXGCO.Inicializar(ApiPercursoApp, ApiPercursoLog, ApiEmpresa, ApiUser, ApiPass, ApiUser, ApiPass)
-
-        Return mresut
+        Return mApiXGCO.Inicializar(ApiPercursoApp, ApiPercursoLog, ApiEmpresa, ApiUser, ApiPass, ApiUser, ApiPass)
     End Function
 
     ''' <summary>
