@@ -186,10 +186,10 @@ Public Class FrmDocumentos
     ''' Always returns Success. mApiXGCO must already exist.
     ''' </summary>
     Private Function ApiFinalizar() As Result
-        Dim mretu As New Result(Result.EnumResultType.Success, "")
+        Dim oResultado As New Result(Result.EnumResultType.Success, "")
 
         mApiXGCO.Terminar()
-        ApiFinalizar = mretu
+        ApiFinalizar = oResultado
     End Function
 
     Private Sub FrmDocumentos_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
