@@ -103,14 +103,14 @@ Public Class Cristal
 
 
     Private Function LigarMapa() As Boolean
-        Dim metdata As CrystalDecisions.Shared.IConnectionInfo
+        Dim oLigacao As CrystalDecisions.Shared.IConnectionInfo
         Dim subs As CrystalDecisions.CrystalReports.Engine.ReportDocument
         Try
 
-            For Each metdata In myMapa.DataSourceConnections
-                Dim strServidor As String = metdata.ServerName
+            For Each oLigacao In myMapa.DataSourceConnections
+                Dim strServidor As String = oLigacao.ServerName
                 If strServidor = mySqlServidor Then
-                    metdata.SetLogon(mySqlUser, mySqlPassword)
+                    oLigacao.SetLogon(mySqlUser, mySqlPassword)
 
                 End If
 
@@ -119,10 +119,10 @@ Public Class Cristal
 
             For Each subs In myMapa.Subreports
 
-                For Each metdata In subs.DataSourceConnections
-                    Dim strServidor As String = metdata.ServerName
+                For Each oLigacao In subs.DataSourceConnections
+                    Dim strServidor As String = oLigacao.ServerName
                     If strServidor = mySqlServidor Then
-                        metdata.SetLogon(mySqlUser, mySqlPassword)
+                        oLigacao.SetLogon(mySqlUser, mySqlPassword)
 
                     End If
 
