@@ -176,8 +176,6 @@ Partial Public Class FrmImportar
     ''' sEmpresa, when given, replaces the INI company: edition D's choice of database (cb_BD).
     ''' </summary>
     Private Function ApiInicializar(Optional ByVal sEmpresa As String = "") As evbeVia.Result
-        Dim R As evbeVia.Result = Nothing
-
         'UTILIZA API SEMPRE
         'ESCREVER O Ini path aqui: Para o Código
 
@@ -211,9 +209,7 @@ Partial Public Class FrmImportar
         End If
 
         ' The same user and password are passed for both credential pairs.
-        R = mApiXGCO.Inicializar(sDadosSage, sDadosLogs, sComp, sUser, sPass, sUser, sPass) 'LOGIN Sage
-
-        Return R
+        Return mApiXGCO.Inicializar(sDadosSage, sDadosLogs, sComp, sUser, sPass, sUser, sPass) 'LOGIN Sage
 
     End Function
 
