@@ -67,7 +67,7 @@ Partial Public Class FrmImportar
         Dim Existe As Short = 1
         Dim sVnumero As String = ""
         Dim sErro As String = ""
-        Dim iTp As String
+        Dim sExiste As String
 
         Dim iLinha As Long = -1
 
@@ -93,13 +93,13 @@ Partial Public Class FrmImportar
                 Continue For
             End If
 
-            iTp = 0
+            sExiste = 0
             sErro = ""
 
             dtReader = oDados.LerCliente(oRow(0).ToString)
 
             If dtReader.Rows.Count > 0 Then
-                iTp = 0
+                sExiste = 0
                 ' These form fields keep the values from the last client found. A row whose client
                 ' is missing leaves the previous row's delivery data in place.
                 scdPostalDescarga = dtReader.Rows(0).Item("CdPostal")
@@ -108,7 +108,7 @@ Partial Public Class FrmImportar
                 sPaisDescarga = dtReader.Rows(0).Item("Pais")
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 ' Messages are appended without a separator. Every failed check adds its text, and
                 ' EXISTE is 1 when any check fails.
                 sErro = sErro & "Cliente não existente!"
@@ -116,21 +116,21 @@ Partial Public Class FrmImportar
 
             If Len(Trim(oRow(0).ToString)) > 15 Then
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Cliente errado!"
             End If
 
             If IsNumeric(oRow(3)) And IsNumeric(oRow(4)) Then
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Quant/Preço errado!"
             End If
 
             If IsNumeric(oRow(6)) And IsNumeric(oRow(7)) And IsNumeric(oRow(8)) Then
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Alguma das dimensões errada!"
             End If
 
@@ -140,13 +140,13 @@ Partial Public Class FrmImportar
 
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Artigo não existente!"
             End If
 
             If Len(Trim(oRow(1).ToString)) > 15 Then
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Artigo errado!"
             End If
 
@@ -169,7 +169,7 @@ Partial Public Class FrmImportar
             myRow("Prof") = TransformaEmDecimal(Replace(oRow(8).ToString, ".", ","))
 
             myRow("Erro") = sErro
-            myRow("EXISTE") = iTp
+            myRow("EXISTE") = sExiste
 
             myRow("VNumero") = Mid(Trim(oRow(9).ToString), 1, 32)
             myRow("Obs") = (oRow(10).ToString)
@@ -189,7 +189,7 @@ Partial Public Class FrmImportar
         Dim Existe As Short = 1
         Dim sVnumero As String = ""
         Dim sErro As String = ""
-        Dim iTp As String
+        Dim sExiste As String
 
         Dim iLinha As Long = -1
 
@@ -213,7 +213,7 @@ Partial Public Class FrmImportar
                 Continue For
             End If
 
-            iTp = 0
+            sExiste = 0
             sErro = ""
 
             ' The date is read by position as dd/mm/yyyy. For example, "05/03/2021" gives day 5,
@@ -227,7 +227,7 @@ Partial Public Class FrmImportar
                 myRow("Data") = Mid(oRow(0), 1, 10)
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Formato da Data errado!"
                 myRow("Data") = oRow(0)
             End If
@@ -238,7 +238,7 @@ Partial Public Class FrmImportar
                 myRow("Data") = Mid(oRow(0), 1, 10)
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Data errada!"
                 myRow("Data") = oRow(0)
             End If
@@ -253,7 +253,7 @@ Partial Public Class FrmImportar
                 myRow("NomeForn") = dtReader.Rows(0).Item("Nome")
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Fornecedor não existente!"
                 myRow("Forn") = oRow(1)
                 myRow("NomeForn") = ""
@@ -261,7 +261,7 @@ Partial Public Class FrmImportar
 
             If Len(Trim(oRow(1).ToString)) > 15 Then
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Fornecedor errado!"
             End If
 
@@ -273,7 +273,7 @@ Partial Public Class FrmImportar
                 myRow("NomeDescr") = dtReader.Rows(0).Item("Nome")
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Descritor não existente!"
                 myRow("Descritor") = oRow(2)
                 myRow("NomeDescr") = ""
@@ -281,7 +281,7 @@ Partial Public Class FrmImportar
 
             If Len(Trim(oRow(2).ToString)) > 15 Then
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Descritor errado!"
                 myRow("Descritor") = oRow(2)
                 myRow("NomeDescr") = ""
@@ -293,12 +293,12 @@ Partial Public Class FrmImportar
                     myRow("PrUnit") = TransformaEmDecimal(Replace(oRow(3).ToString, ".", ","))
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Preço errado!"
                 End If
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Preço não preenchido!"
             End If
 
@@ -313,7 +313,7 @@ Partial Public Class FrmImportar
                     dtReader = oDados.LerDocumento_Importar(cb_Doc.SelectedItem, myRow.Item("Forn"), oRow(4), vAAA)
                     If dtReader.Rows.Count > 0 Then
                         bTudoOk = False
-                        iTp = 1
+                        sExiste = 1
                         sErro = sErro & "Documento já imprtado!"
                         myRow("VNumero") = oRow(4)
                     Else
@@ -321,13 +321,13 @@ Partial Public Class FrmImportar
                     End If
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "VNumero >32c!"
                     myRow("VNumero") = oRow(4)
                 End If
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "VNumero deve ser preenchido!"
                 myRow("VNumero") = oRow(4)
             End If
@@ -339,13 +339,13 @@ Partial Public Class FrmImportar
                     myRow("RgIva") = dtReader.Rows(0).Item("Codigo")
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Regime Iva não existente!"
                     myRow("RgIva") = oRow(5)
                 End If
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Regime Iva não existente!"
                 myRow("RgIva") = ""
             End If
@@ -357,13 +357,13 @@ Partial Public Class FrmImportar
                     myRow("RubOrc") = dtReader.Rows(0).Item("Cod")
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Rubrica não existente!"
                     myRow("RubOrc") = oRow(6)
                 End If
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Rubrica não existente!"
                 myRow("RubOrc") = oRow(6)
             End If
@@ -375,13 +375,13 @@ Partial Public Class FrmImportar
                     myRow("CCusto") = dtReader.Rows(0).Item("Cod")
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Centro Custo não existente!"
                     myRow("CCusto") = oRow(7)
                 End If
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Centro Custo não existente!"
                 myRow("CCusto") = oRow(7)
             End If
@@ -393,13 +393,13 @@ Partial Public Class FrmImportar
                     myRow("Custeio") = dtReader.Rows(0).Item("Custeio")
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Custeio não existente!"
                     myRow("Custeio") = oRow(8)
                 End If
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Custeio não existente!"
                 myRow("Custeio") = oRow(8)
             End If
@@ -407,7 +407,7 @@ Partial Public Class FrmImportar
             ' Erro and EXISTE are written before IVA because IVA never adds an error; an empty IVA
             ' cell becomes 0.
             myRow("Erro") = sErro
-            myRow("EXISTE") = iTp
+            myRow("EXISTE") = sExiste
 
             ' IVA
             If Not IsDBNull(oRow(9)) Then
@@ -428,7 +428,7 @@ Partial Public Class FrmImportar
         Dim dtReader As DataTable
 
         Dim sErro As String = ""
-        Dim iTp As String
+        Dim sExiste As String
 
         Dim iLinha As Long = -1
         Dim bNaoTrato As Boolean
@@ -451,7 +451,7 @@ Partial Public Class FrmImportar
                 Continue For
             End If
 
-            iTp = 0
+            sExiste = 0
             sErro = ""
 
             bNaoTrato = False
@@ -469,7 +469,7 @@ Partial Public Class FrmImportar
                     myRow("Terceiro") = oRow(2)
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Cliente não existente!"
                     myRow("Terceiro") = oRow(2)
                 End If
@@ -479,13 +479,13 @@ Partial Public Class FrmImportar
                     myRow("Terceiro") = oRow(2)
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Fornecedor não existente!"
                     myRow("Terceiro") = oRow(2)
                 End If
             Else
                 bTudoOk = False
-                iTp = 1
+                sExiste = 1
                 sErro = sErro & "Entidade não declarada!"
             End If
 
@@ -505,9 +505,9 @@ Partial Public Class FrmImportar
                     ' A missing article is only a warning: bTudoOk stays unchanged, and EXISTE
                     ' becomes 2 unless the row already has an error. Any later error in this row
                     ' still sets EXISTE back to 1.
-                    If iTp = 1 Then
+                    If sExiste = 1 Then
                     Else
-                        iTp = 2
+                        sExiste = 2
                     End If
                     sErro = sErro & "Artigo não existente!"
                     myRow("Artigo") = oRow(4)
@@ -526,7 +526,7 @@ Partial Public Class FrmImportar
                     myRow("Quant") = TransformaEmDecimal(Replace(oRow(6).ToString, ".", ","))
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Quantidade errada!"
                 End If
             Else
@@ -538,7 +538,7 @@ Partial Public Class FrmImportar
                     myRow("PrUnit") = TransformaEmDecimal(Replace(oRow(7).ToString, ".", ","))
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Preço errado!"
                 End If
             Else
@@ -553,7 +553,7 @@ Partial Public Class FrmImportar
                     myRow("Unidade") = Mid(Trim(oRow(8)), 1, 3)
                 Else
                     bTudoOk = False
-                    iTp = 1
+                    sExiste = 1
                     sErro = sErro & "Unidade não existente!"
                     myRow("Unidade") = Mid(Trim(oRow(8).ToString), 1, 3)
                 End If
@@ -562,7 +562,7 @@ Partial Public Class FrmImportar
             End If
 
             myRow("Erro") = sErro
-            myRow("EXISTE") = iTp
+            myRow("EXISTE") = sExiste
 
             myExcel.Rows.Add(myRow)
 
