@@ -46,12 +46,12 @@ Module RotinasBase
     End Function
 
     Function TransformaEmString(ByRef anything As Object) As String
-        Dim iRetorno As String = ""
+        Dim sRetorno As String = ""
         Try
-            iRetorno = Convert.ToString(anything)
+            sRetorno = Convert.ToString(anything)
         Catch ex As Exception
 
         End Try
-        Return iRetorno
+        Return sRetorno
     End Function
 End Module
