@@ -144,7 +144,6 @@ Public Class FrmImportar
 
     Private Function ApiInicializar() As evbeVia.Result
 
-        Dim Res As evbeVia.Result = Nothing
         Dim sPercursoDados As String
         Dim sLogBso As String
         Dim sEmp As String
@@ -173,9 +172,7 @@ Public Class FrmImportar
         End If
 
         ' The same user and password are passed for both credential pairs.
-        Res = mApiXGCO.Inicializar(sPercursoDados, sLogBso, sEmp, sUt, sPw, sUt, sPw)
-
-        Return Res
+        Return mApiXGCO.Inicializar(sPercursoDados, sLogBso, sEmp, sUt, sPw, sUt, sPw)
     End Function
     Sub Limpar()
         Tb_Fic_Ar.Text = ""
