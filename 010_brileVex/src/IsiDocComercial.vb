@@ -2,7 +2,7 @@ Imports System.Data.SqlClient
 Imports evbeVia
 
 Public Class IsiDocComercial
-    Private mRes As New evbeVia.Result(CType(0, evbeVia.Result.EnumResultType), "")
+    Private mRes As New evbeVia.Result(evbeVia.Result.EnumResultType.Sucesso, "")
     Private mHdr As IsiDocComHeader
     Private mLns As List(Of IsiDocComLine)
     Private mDocsOriginais As List(Of IsiDocComKey)
