@@ -162,9 +162,7 @@ Partial Public Class DocumentoComercial
     End Sub
 
     Function Delete(ByVal Tipodoc As String, ByVal NumDoc As Int64, ByVal Serie As String, ByVal Ano As Integer) As Result
-        Dim res As New Result(Result.EnumResultType.Ok, String.Empty)
-        res = mXGCOApi.DocComercialDelete(Tipodoc, NumDoc, Serie, Ano)
-        Return res
+        Return mXGCOApi.DocComercialDelete(Tipodoc, NumDoc, Serie, Ano)
     End Function
 
     Function Exists(ByVal Tipodoc As String, ByVal NumDoc As Int64, ByVal Serie As String, ByVal Ano As Integer) As Result
