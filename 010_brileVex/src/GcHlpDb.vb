@@ -2489,15 +2489,11 @@ Public Class GcHlpDb
     End Function
 
     Public Shared Function DbSysBuildConnectionString() As String
-        Dim sTemp As String = String.Empty
-        sTemp = String.Format(mConnstr, mDbServer, mDbDataBase, mDbUserId, mDbPassword)
-        Return sTemp
+        Return String.Format(mConnstr, mDbServer, mDbDataBase, mDbUserId, mDbPassword)
     End Function
 
     Private Shared Function DbSysBuildConnectionStringSource() As String
-        Dim sTemp As String = String.Empty
-        sTemp = String.Format(mConnstr, mDbServerSource, mDbDataBaseSource, mDbUserIdSource, mDbPasswordSource)
-        Return sTemp
+        Return String.Format(mConnstr, mDbServerSource, mDbDataBaseSource, mDbUserIdSource, mDbPasswordSource)
     End Function
 
     ''' <summary>
