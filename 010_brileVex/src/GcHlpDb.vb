@@ -2437,10 +2437,10 @@ Public Class GcHlpDb
         sTPOPER = String.Empty
 
         Dim bcod As String = IIf(IsDBNull(row("CDU_CodCategoriaAcabamento")) Or row("CDU_CodCategoriaAcabamento").ToString = "NULL", "", row("CDU_CodCategoriaAcabamento").ToString)
-        Dim bFlag As Integer = 0
+        Dim iFlag As Integer = 0
         sFLDS = sFLDS + "[TPDOCUM],[NNUMDOC],[NUMLINHA],[SERIE],[ANO],[ACABAMENTO],[CATEGORIA],[ALTERACAO],[OBSPT],[OBSIDIOMA],[DATAENTREGA],[COLIS],[VOLUME],[TRATAMENTO],[CONTRAMARCA],[INTRASTAT],[ACABAMENTONOME],[TRATAMENTONOME]"
         sVALS = sVALS & "'" & SqlStr(sTpDoc) & "'," & lNumDoc & "," & iNumLinha & ",'" & SqlStr(sSerie) & "'," & iAno & "," & row("CDU_IdAcabamento").ToString
-        sVALS = sVALS & ",'" & SqlStr(bcod) & "'," & bFlag & ",'" & SqlStr(row("CDU_Obs").ToString) & "','" & SqlStr(row("CDU_ObsIdioma").ToString)
+        sVALS = sVALS & ",'" & SqlStr(bcod) & "'," & iFlag & ",'" & SqlStr(row("CDU_Obs").ToString) & "','" & SqlStr(row("CDU_ObsIdioma").ToString)
         sVALS = sVALS + "','" + SqlStr(row("DataEntrega").ToString) + "'," + row("CDU_NumColis").ToString.Replace(",", ".") + "," + row("CDU_Volume").ToString.Replace(",", ".") + "," + row("CDU_IdTratamento").ToString + ",'" + SqlStr(row("CONTRAMARCA").ToString)
         sVALS = sVALS + "','" + SqlStr(row("IntrastatPautal").ToString) + "','" + SqlStr(row("CDU_Acabamento").ToString) + "','" + SqlStr(row("CDU_Tratamento").ToString) + "' "
 
