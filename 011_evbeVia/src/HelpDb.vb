@@ -13,9 +13,7 @@ Public Class HelpDb
     Public Shared Property DbPassword() As String = String.Empty
 
     Public Shared Function DbSysBuildConnectionString() As String
-        Dim connString As String = String.Empty
-        connString = String.Format(Connstr, DbServer, DbDataBase, DbUserId, DbPassword)
-        Return connString
+        Return String.Format(Connstr, DbServer, DbDataBase, DbUserId, DbPassword)
     End Function
 
     Public Shared Function NotNull(Of t)(Value As t, DefaultValue As t) As t
