@@ -44,14 +44,11 @@ Public Class HelpDb
         ' Values are inserted verbatim. For example, server "srv", database "db", user "u" and
         ' password "p" give "data source=srv;initial catalog=db;persist security
         ' info=True;user id=u;password=p;". A ';' inside any value ends that key early.
-        Dim strConn As String = String.Empty
 
         ' ----------------------------------------------------------------------------------------------------
         ' @ Constroi uma connection string a partir de parametros.
         ' ----------------------------------------------------------------------------------------------------
-        strConn = String.Format(Connstr, DbServer, DbDataBase, DbUserId, DbPassword)
-
-        Return strConn
+        Return String.Format(Connstr, DbServer, DbDataBase, DbUserId, DbPassword)
 
     End Function
 
