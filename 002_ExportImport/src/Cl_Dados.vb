@@ -358,7 +358,7 @@ Public Class Cl_Dados
     ''' Returns True when velvovo_DocsImportados is not found as a base table. Returns False when it
     ''' exists or when the query throws.
     ''' </summary>
-    Public Function ExisteTabela() As Boolean
+    Public Function FaltaTabela() As Boolean
         Dim sSql As String = String.Empty
         Dim dTabela As DataTable
         Try

@@ -1346,7 +1346,7 @@ Public Class FrmImportar
 	' CRIAR TABELA
 	Public Sub CriaTabela()
 
-		If oDados.ExisteTabela() Then
+		If oDados.FaltaTabela() Then
 			oDados.CriaTabela()
 		End If
 
