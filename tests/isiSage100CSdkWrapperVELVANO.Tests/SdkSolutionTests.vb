@@ -91,6 +91,19 @@ Public Class SdkSolutionTests
             .Rows.Cast(Of DataRow).Select(Function(r) r("DTDOC").ToString & "-" & r("DTNUM").ToString).ToArray
     End Function
 
+    ''' <summary>
+    ''' Corre acao com um texto do ficheiro de configuração trocado, e repõe o ficheiro no fim.
+    ''' </summary>
+    Private Sub ComConfiguracao(ByVal sDe As String, ByVal sPara As String, ByVal acao As Action)
+        Dim sIni As String = File.ReadAllText(mAmb.FichConf)
+        File.WriteAllText(mAmb.FichConf, sIni.Replace(sDe, sPara))
+        Try
+            acao()
+        Finally
+            File.WriteAllText(mAmb.FichConf, sIni)
+        End Try
+    End Sub
+
 #End Region
 
     <Fact>
@@ -179,47 +192,38 @@ Public Class SdkSolutionTests
 
     <Fact>
     Public Sub Guia_PutComEntradaInexistente_AnulaConsumoEDizPorque()
-        Dim sIni As String = File.ReadAllText(mAmb.FichConf)
-        File.WriteAllText(mAmb.FichConf, sIni.Replace("EntProducao=EPR", "EntProducao=EPX"))
-        Try
-            Dim oOut As SdkOutGuiaTransporteFornecedor = mAmb.Solucao().AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Put, 1))
-            Assert.Equal(SdkResult.EnumResultType.error, oOut.Result.ResTipo)
-            Assert.Contains("EPX", oOut.Result.ResMensagem)
-            Assert.Equal(0, mAmb.Consulta("SELECT TpDoc FROM DocGcCab WHERE TpDoc='CPR'").Rows.Count)
-        Finally
-            File.WriteAllText(mAmb.FichConf, sIni)
-        End Try
+        ComConfiguracao("EntProducao=EPR", "EntProducao=EPX",
+            Sub()
+                Dim oOut As SdkOutGuiaTransporteFornecedor = mAmb.Solucao().AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Put, 1))
+                Assert.Equal(SdkResult.EnumResultType.error, oOut.Result.ResTipo)
+                Assert.Contains("EPX", oOut.Result.ResMensagem)
+                Assert.Equal(0, mAmb.Consulta("SELECT TpDoc FROM DocGcCab WHERE TpDoc='CPR'").Rows.Count)
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub Guia_PutSemTextoDeSublimadosCriaDocumentos()
-        Dim sIni As String = File.ReadAllText(mAmb.FichConf)
-        File.WriteAllText(mAmb.FichConf, sIni.Replace("CpLivreSublimados=Sublimado", ""))
-        Try
-            Dim oSolucao As SdkSolution = mAmb.Solucao()
-            Dim oOut As SdkOutGuiaTransporteFornecedor = oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Put, 1))
-            Assert.True(oOut.Result.ResTipo = SdkResult.EnumResultType.success, oOut.Result.ResMensagem)
-            ' Sem texto nenhum artigo é sublimado: os dois compostos entram no armazém do fornecedor.
-            Assert.Equal({"A005 F002 2 1.6", "A006 F002 3 1"}, Linhas(oOut.EntProducao))
-            Assert.Equal(SdkResult.EnumResultType.success, oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Delete, 1)).Result.ResTipo)
-        Finally
-            File.WriteAllText(mAmb.FichConf, sIni)
-        End Try
+        ComConfiguracao("CpLivreSublimados=Sublimado", "",
+            Sub()
+                Dim oSolucao As SdkSolution = mAmb.Solucao()
+                Dim oOut As SdkOutGuiaTransporteFornecedor = oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Put, 1))
+                Assert.True(oOut.Result.ResTipo = SdkResult.EnumResultType.success, oOut.Result.ResMensagem)
+                ' Sem texto nenhum artigo é sublimado: os dois compostos entram no armazém do fornecedor.
+                Assert.Equal({"A005 F002 2 1.6", "A006 F002 3 1"}, Linhas(oOut.EntProducao))
+                Assert.Equal(SdkResult.EnumResultType.success, oSolucao.AppOnGuiaTransporteFornecedor(Guia(EnumOperacao.Delete, 1)).Result.ResTipo)
+            End Sub)
     End Sub
 
     <Fact>
     Public Sub Devolucao_PutComTextoDeSublimadosVazioCriaTransferencia()
-        Dim sIni As String = File.ReadAllText(mAmb.FichConf)
-        File.WriteAllText(mAmb.FichConf, sIni.Replace("CpLivreSublimados=Sublimado", "CpLivreSublimados="))
-        Try
-            Dim oSolucao As SdkSolution = mAmb.Solucao()
-            Dim oOut As SdkOutDevGuiaTransporteFornecedor = oSolucao.AppOnDevolucaoGuiaTransporteFornecedor(Devolucao(EnumOperacao.Put))
-            Assert.True(oOut.Result.ResTipo = SdkResult.EnumResultType.success, oOut.Result.ResMensagem)
-            Assert.Equal({"A005 F002 1 2"}, Linhas(oOut.Transf))
-            Assert.Equal(SdkResult.EnumResultType.success, oSolucao.AppOnDevolucaoGuiaTransporteFornecedor(Devolucao(EnumOperacao.Delete)).Result.ResTipo)
-        Finally
-            File.WriteAllText(mAmb.FichConf, sIni)
-        End Try
+        ComConfiguracao("CpLivreSublimados=Sublimado", "CpLivreSublimados=",
+            Sub()
+                Dim oSolucao As SdkSolution = mAmb.Solucao()
+                Dim oOut As SdkOutDevGuiaTransporteFornecedor = oSolucao.AppOnDevolucaoGuiaTransporteFornecedor(Devolucao(EnumOperacao.Put))
+                Assert.True(oOut.Result.ResTipo = SdkResult.EnumResultType.success, oOut.Result.ResMensagem)
+                Assert.Equal({"A005 F002 1 2"}, Linhas(oOut.Transf))
+                Assert.Equal(SdkResult.EnumResultType.success, oSolucao.AppOnDevolucaoGuiaTransporteFornecedor(Devolucao(EnumOperacao.Delete)).Result.ResTipo)
+            End Sub)
     End Sub
 
     <Fact>
