@@ -8,8 +8,8 @@ Public Class cl_DataBaseUpdate
     ''' <summary>
     ''' Version 0 creates every table and version 1 only widens the user e-mail column; both then
     ''' store iNovaVersao, version 0 only once all its tables exist. Any other stored version
-    ''' changes nothing. The result is always True, so a
-    ''' caller cannot tell from it whether a statement failed.
+    ''' changes nothing. The result is always True, so a caller cannot tell from it whether a
+    ''' statement failed.
     ''' </summary>
     Public Function dbUpdate(ByVal iNovaVersao As Integer) As Boolean
         Dim Sql As String = String.Empty
