@@ -24,6 +24,18 @@ Partial Public Class FrmAjuda
     Inherits System.Windows.Forms.Form
     '
     '
+    ''' <summary>
+    ''' Wires one GridDynamicFilter to the grid on the first call; the grid's layouts all call it on
+    ''' every rebind.
+    ''' </summary>
+    Private Sub LigaFiltroGrelha()
+        If mFiltroGrelha Is Nothing Then
+            mFiltroGrelha = New Syncfusion.GridHelperClasses.GridDynamicFilter
+            mFiltroGrelha.WireGrid(Grid)
+        End If
+    End Sub
+    Private mFiltroGrelha As Syncfusion.GridHelperClasses.GridDynamicFilter
+    '
     Sub ActGrelhaCampos_VF(ByVal myDt As DataTable)
         '
         With Grid
@@ -41,14 +53,8 @@ Partial Public Class FrmAjuda
                 ' the buyer's filters survive a rebind to a new DataTable.
                 .TableDescriptor.RecordFilters.Clear()
             End If
-            Static cFilter As Syncfusion.GridHelperClasses.GridDynamicFilter
-            '
-            If cFilter Is Nothing Then
-                cFilter = New Syncfusion.GridHelperClasses.GridDynamicFilter
-                ' A single GridDynamicFilter is created and wired on the first call. It supplies the
-                ' filter-bar behaviour that is switched on just below.
-                cFilter.WireGrid(Grid)
-            End If
+            ' The dynamic filter supplies the filter-bar behaviour that is switched on just below.
+            LigaFiltroGrelha()
             ' Opção filtrar
             .TopLevelGroupOptions.ShowFilterBar = True
             '

@@ -245,11 +245,7 @@ Partial Public Class FrmAjuda
             If bLimpaFiltros = True Then
                 .TableDescriptor.RecordFilters.Clear()
             End If
-            Static cFilter As Syncfusion.GridHelperClasses.GridDynamicFilter
-            If cFilter Is Nothing Then
-                cFilter = New Syncfusion.GridHelperClasses.GridDynamicFilter
-                cFilter.WireGrid(Grid)
-            End If
+            LigaFiltroGrelha()
             .TopLevelGroupOptions.ShowFilterBar = True
             For Each GridCols As GridColumnDescriptor In .TableDescriptor.Columns
                 GridCols.AllowFilter = True

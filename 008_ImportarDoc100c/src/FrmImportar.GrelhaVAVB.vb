@@ -10,6 +10,19 @@ Imports Syncfusion.GridHelperClasses
 Partial Public Class FrmImportar
     Inherits System.Windows.Forms.Form
 
+    Private mFiltroGrelha As GridDynamicFilter
+
+    ''' <summary>
+    ''' Wires one GridDynamicFilter to the grid on the first call; every layout of the grid calls it
+    ''' each time a file is loaded.
+    ''' </summary>
+    Private Sub LigaFiltroGrelha()
+        If mFiltroGrelha Is Nothing Then
+            mFiltroGrelha = New GridDynamicFilter
+            mFiltroGrelha.WireGrid(Grid)
+        End If
+    End Sub
+
 #Region "Actualizar : Grelha"
 
     ''' <summary>
@@ -30,12 +43,7 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False
 
             'Apresenta lista de selecção
-            Static filter As GridDynamicFilter
-            ' The dynamic filter is wired to the grid on the first call only.
-            If filter Is Nothing Then
-                filter = New GridDynamicFilter
-                filter.WireGrid(Me.Grid)
-            End If
+            LigaFiltroGrelha()
 
             'Apresenta filterbar
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -171,12 +179,7 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False
 
             'Apresenta lista de selecção
-            Static filter As GridDynamicFilter
-            ' The dynamic filter is wired to the grid on the first call only.
-            If filter Is Nothing Then
-                filter = New GridDynamicFilter
-                filter.WireGrid(Me.Grid)
-            End If
+            LigaFiltroGrelha()
 
             'Apresenta filterbar
             .TopLevelGroupOptions.ShowFilterBar = True

@@ -31,12 +31,7 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False 'dont show group captions
 
             ' add dynamic filter support
-            Static listWiringObject As GridDynamicFilter
-
-            If listWiringObject Is Nothing Then
-                listWiringObject = New GridDynamicFilter()
-                listWiringObject.WireGrid(Grid)  'wire the grid to the object
-            End If
+            LigaFiltroGrelha()
 
 
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -161,12 +156,7 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False 'dont show group captions
 
             ' add dynamic filter support
-            Static listWiringObject As GridDynamicFilter
-
-            If listWiringObject Is Nothing Then
-                listWiringObject = New GridDynamicFilter()
-                listWiringObject.WireGrid(Grid)  'wire the grid to the object
-            End If
+            LigaFiltroGrelha()
 
 
             .TopLevelGroupOptions.ShowFilterBar = True
@@ -319,12 +309,7 @@ Partial Public Class FrmImportar
             .TopLevelGroupOptions.ShowCaption = False 'dont show group captions
 
             ' add dynamic filter support
-            Static listWiringObject As GridDynamicFilter
-
-            If listWiringObject Is Nothing Then
-                listWiringObject = New GridDynamicFilter()
-                listWiringObject.WireGrid(Grid)  'wire the grid to the object
-            End If
+            LigaFiltroGrelha()
 
 
             .TopLevelGroupOptions.ShowFilterBar = True

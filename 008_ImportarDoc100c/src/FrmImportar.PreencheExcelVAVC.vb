@@ -30,14 +30,8 @@ Partial Public Class FrmImportar
             .TableModel.Options.AlphaBlendSelectionColor = Color.BlueViolet
             .TopLevelGroupOptions.ShowCaption = False
 
-            ' The dynamic filter is created and wired on the first call only.
-            Static gridDynamicFilter As GridDynamicFilter
-
             ' Wires the grid with the dynamic filter.
-            If gridDynamicFilter Is Nothing Then
-                gridDynamicFilter = New GridDynamicFilter()
-                gridDynamicFilter.WireGrid(Grid)
-            End If
+            LigaFiltroGrelha()
 
             ' Show the filter bar.
             .TopLevelGroupOptions.ShowFilterBar = True
