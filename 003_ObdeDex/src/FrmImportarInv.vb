@@ -39,6 +39,7 @@ Public Class FrmImportarInv
 
     Sub Limpar()
         Tb_Fic_Ar.Text = ""
+        Me.dtExcel = Nothing
         Dtp_Data.Value = Now
     End Sub
 
@@ -112,6 +113,7 @@ Public Class FrmImportarInv
             ' Any error while opening or reading the file clears the chosen path.
             MsgBox(ex.Message, MsgBoxStyle.Critical, "ObdeDex")
             Me.Tb_Fic_Ar.Text = ""
+            Me.dtExcel = Nothing
             Me.Bt_Fic_Ar.Select()
         End Try
 
@@ -161,6 +163,10 @@ Public Class FrmImportarInv
     End Sub
 
     Private Sub Bt_Conf_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Bt_Conf.Click
+        If Me.dtExcel Is Nothing Then
+            Bt_Fic_Ar.Select()
+            Exit Sub
+        End If
         Call BuildDocInv()
         MsgBox("Operação terminada!", MsgBoxStyle.Information, "ObdeDex")
         Call Limpar()
@@ -217,10 +223,10 @@ Public Class FrmImportarInv
                     ReDim Preserve sUnidade(iQtd)
                     sArtigos(iQtd) = CStr(dtLinha(0))
                     sDescr(iQtd) = oDt.Rows(0).Item("Nome")
-                    ' CDec parses with the current culture, so dots become commas first. Under a
-                    ' comma-decimal culture a cell "2.5" is read as 2.5. The converted text is
+                    ' CDec parses with the current culture, so under a comma-decimal culture dots
+                    ' become commas first and a cell "2.5" is read as 2.5. The converted text is
                     ' also written back into the row.
-                    dtLinha(1) = Replace(dtLinha(1).ToString, ".", ",")
+                    If DecimalSeparator = "," Then dtLinha(1) = Replace(dtLinha(1).ToString, ".", ",")
                     dQtd(iQtd) = CDec(dtLinha(1))
 
                     If Not IsDBNull(dtLinha(2)) Then
@@ -234,7 +240,7 @@ Public Class FrmImportarInv
                                 dPrCusto = CDec(oDt.Rows(0).Item("VlrExist") / oDt.Rows(0).Item("StDisp"))
                             End If
                         Else
-                            dtLinha(2) = Replace(dtLinha(2).ToString, ".", ",")
+                            If DecimalSeparator = "," Then dtLinha(2) = Replace(dtLinha(2).ToString, ".", ",")
                             dPrCusto = CDec(dtLinha(2))
                         End If
                     Else
@@ -256,6 +262,7 @@ Public Class FrmImportarInv
                     If iQtd = 100 Then
                         'CriaDoc
                         CriaDOC("S", 3, Me.sSetor, Me.sSetor, "", Me.sTpDocInv, Me.sSeInv, lNumeroFinal, sSerieFinal, sArtigos, sDescr, dQtd, dPrUnit, sArm, iTipoLinha, 2, Nothing, Dtp_Data.Value, sDesconto, dDesconto, sUnidade, bOk, sTextoErroAPI, False, False)
+                        If Not bOk Then MsgBox(sTextoErroAPI, MsgBoxStyle.Critical, "ObdeDex")
                         ReDim sArtigos(0)
                         ReDim dQtd(0)
                         ReDim dPrUnit(0)
@@ -280,6 +287,7 @@ Public Class FrmImportarInv
         If iQtd > 0 Then
             'CriaDoc
             CriaDOC("S", 3, Me.sSetor, Me.sSetor, "", Me.sTpDocInv, Me.sSeInv, lNumeroFinal, sSerieFinal, sArtigos, sDescr, dQtd, dPrUnit, sArm, iTipoLinha, 2, Nothing, Dtp_Data.Value, sDesconto, dDesconto, sUnidade, bOk, sTextoErroAPI, False, False)
+            If Not bOk Then MsgBox(sTextoErroAPI, MsgBoxStyle.Critical, "ObdeDex")
         End If
 
         Me.PB.Visible = False
@@ -338,8 +346,8 @@ ByRef bOk As Boolean, ByRef sTextoErroAPI As String, ByVal bCTB As Boolean, ByVa
         oDocCom.Header.Processo = sProcesso
         oDocCom.Header.VossoNoDocumento = ""
         oDocCom.Header.DataCarga = DateTime.Now.ToString("dd-MM-yyyy")
-        ' The load time is now plus 30 minutes, and "hh" gives a 12-hour clock. For example, 14:50
-        ' becomes "03:20".
+        ' The load time is now plus 30 minutes on a 24-hour clock. For example, 14:50 becomes
+        ' "15:20".
         oDocCom.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
 
         If bRetif Then

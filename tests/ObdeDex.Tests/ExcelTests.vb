@@ -125,4 +125,50 @@ Public Class ExcelTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub Inventario_SemFicheiroDocumentoRecusadoEDecimaisEmEnUS()
+        Using p As New Programa
+            p.EscreverIni()
+            p.Abrir()
+            p.GravarParametros()
+            p.Executar("UPDATE isi_Imp_Parametros SET TpDocInv='INX'")
+            Dim sFicheiro As String = Livro(p, {New Object() {"Artigo", "Qtd", "Custo"}, New Object() {"A001", 2.5, 0.75}})
+
+            ' Confirmar before a file is chosen, with a document type the ERP refuses, and again
+            ' once that import is over.
+            Programa.EscolherFicheiro(sFicheiro)
+            Programa.AoAbrir(Of FrmImportarInv)(Sub(f)
+                                                    Programa.Carregar(f, "Bt_Conf")
+                                                    Programa.Carregar(f, "Bt_Fic_Ar")
+                                                    Programa.Carregar(f, "Bt_Conf")
+                                                    Programa.Carregar(f, "Bt_Conf")
+                                                    f.Close()
+                                                End Sub)
+            p.Menu("ToolStripMenuItem1")
+            Assert.Empty(Programa.Erros)
+            Assert.Equal(2, p.Mensagens.Count)
+            Assert.Contains("INX", p.Mensagens(0))
+            Assert.Equal("Operação terminada!", p.Mensagens(1))
+
+            p.Executar("UPDATE isi_Imp_Parametros SET TpDocInv='INV'")
+            Dim oCultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+            Try
+                Programa.EscolherFicheiro(sFicheiro)
+                Programa.AoAbrir(Of FrmImportarInv)(Sub(f)
+                                                        Programa.Carregar(f, "Bt_Fic_Ar")
+                                                        Programa.Carregar(f, "Bt_Conf")
+                                                        f.Close()
+                                                    End Sub)
+                p.Menu("ToolStripMenuItem1")
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = oCultura
+            End Try
+            Assert.Empty(Programa.Erros)
+            Dim dtLinha As DataTable = p.Ler("SELECT Quant, PrUnit FROM DocGcLin WHERE TpDocum='INV'")
+            Assert.Equal(2.5, CDbl(dtLinha.Rows(0)("Quant")), 3)
+            Assert.Equal(0.75, CDbl(dtLinha.Rows(0)("PrUnit")), 3)
+        End Using
+    End Sub
+
 End Class
