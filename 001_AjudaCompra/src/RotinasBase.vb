@@ -23,11 +23,11 @@ Module RotinasBase
 
         Return dVal
     End Function
-    Public Function TransformaEmLong(ByRef anything As Object) As Integer
+    Public Function TransformaEmLong(ByRef anything As Object) As Long
 
         Dim lVal As Long = 0
         Try
-            lVal = CInt(Convert.ToInt64(anything))
+            lVal = Convert.ToInt64(anything)
         Catch ex As Exception
 
         End Try

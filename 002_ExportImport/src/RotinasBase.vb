@@ -28,15 +28,15 @@ Module RotinasBase
         Return iRetorno
     End Function
 
-    Public Function TransformaEmLong(ByRef anything As Object) As Integer
+    Public Function TransformaEmLong(ByRef anything As Object) As Long
         Dim iRetorno As Long = 0
 
         Try
-            iRetorno = CInt(Convert.ToInt64(anything))
+            iRetorno = Convert.ToInt64(anything)
         Catch ex As Exception
 
         End Try
 
-        Return CInt(iRetorno)
+        Return iRetorno
     End Function
 End Module

@@ -24,6 +24,10 @@ Public Class ExportImportTests
                 Dim aInicio As Byte() = IO.File.ReadAllBytes(sFicheiro).Take(2).ToArray()
                 Assert.Equal(If(sExtensao = ".xlsx", New Byte() {&H50, &H4B}, New Byte() {&HD0, &HCF}), aInicio)
             Next
+
+            ' A document number past the Integer range is looked for as typed.
+            Exportar(p, ".xlsx", "3000000000")
+            Assert.Equal("Não existe informação para as condições solicitadas!", p.Mensagens.Last())
         End Using
     End Sub
 
@@ -117,10 +121,10 @@ Public Class ExportImportTests
 #Region "Rotinas"
 
     ''' <summary>Exports C001's invoices of October to December 2026 through FrmExportar (series left blank).</summary>
-    Private Shared Function Exportar(ByVal p As Programa, ByVal sExtensao As String) As String
+    Private Shared Function Exportar(ByVal p As Programa, ByVal sExtensao As String, Optional ByVal sNoDoc As String = "") As String
         Dim sFicheiro As String = p.FicheiroTemp(sExtensao)
         Dim f As FrmExportar = p.Abrir(Of FrmExportar)()
-        Programa.Preencher(f, "Tb_Cli", "C001", "Tb_TpDoc", "FT", "Tb_Serie", "", "Tb_Folder", sFicheiro)
+        Programa.Preencher(f, "Tb_Cli", "C001", "Tb_TpDoc", "FT", "Tb_Serie", "", "Tb_NoDoc", sNoDoc, "Tb_Folder", sFicheiro)
         CType(Programa.Campo(f, "dtp_PrData"), DateTimePicker).Value = New Date(2026, 10, 1)
         CType(Programa.Campo(f, "dtp_UltData"), DateTimePicker).Value = New Date(2026, 12, 31)
         Programa.Carregar(f, "BtGerar")
