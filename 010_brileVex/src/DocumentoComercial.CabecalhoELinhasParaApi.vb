@@ -215,6 +215,9 @@ Partial Public Class DocumentoComercial
                     If [oR].Tipo = Result.EnumResultType.Sucesso Then
                         [oR] = NumerosSerieLinhaFromIsiToApi(oDoc, isidoc, il, iNumLinDocCom)
                     End If
+
+                    ' A line that failed is not hidden by the lines after it.
+                    If [oR].Tipo <> Result.EnumResultType.Sucesso Then Exit For
                 End If
 
             Next

@@ -343,6 +343,7 @@ Public Class GcHlpDb
             Else
 
                 Dim arrArm() = Armazens.Split(";")
+                Dim dSoma As Double = 0
                 ' Se para TODOS os armazens somados o estdisp < que Quant = retorna False ...
                 '-------------------------------------------------
                 For Each Arm As String In arrArm
@@ -357,11 +358,12 @@ Public Class GcHlpDb
                     End Using
                     If dt.Rows.Count > 0 Then
                         Dr = dt.Rows(0)
-                        If Dr("EXISTENC") >= Quant Then
+                        dSoma = dSoma + Dr("EXISTENC")
+                        If dSoma >= Quant Then
                             bp = True
+                            Exit For
                         Else
                             bp = False
-                            Exit For
 
                         End If
                     End If
@@ -428,6 +430,7 @@ Public Class GcHlpDb
             sSQL = sSQL + "SELECT		TOP(1) [CODLOTE], [VOSSLOTE] " + vbCrLf
             sSQL = sSQL + "FROM		    [ARTLOT] " + vbCrLf
             sSQL = sSQL + "WHERE		(ARTIGO='" + SqlStr(CodArtigo) + "' AND ARMAZEM='" + SqlStr(Armazem) + "' AND ESGOTADO=0) AND (QTDINICI-QTDSID>=" + sQUANTIDA + ") " + vbCrLf
+            sSQL = sSQL + "ORDER BY	[DTAENTRA] " + vbCrLf
 
             Using connection As New SqlConnection(DbSysBuildConnectionString())
                 connection.Open()

@@ -282,10 +282,17 @@ Public Class BrileVexTests
     End Sub
 
     <Fact>
-    Public Sub GcHlpDb_ArtigoTemExistenciaSuficiente_EmCadaArmazem()
+    Public Sub GcHlpDb_ArtigoTemExistenciaSuficiente_NoConjuntoDosArmazens()
         ' A001: 60 em A1, 20 em A2.
-        Assert.False(GcHlpDb.ArtigoTemExistenciaSuficiente("A001", 30, "A1;A2"))
-        Assert.True(GcHlpDb.ArtigoTemExistenciaSuficiente("A001", 20, "A1;A2"))
+        Assert.True(GcHlpDb.ArtigoTemExistenciaSuficiente("A001", 70, "A1;A2"))
+        Assert.False(GcHlpDb.ArtigoTemExistenciaSuficiente("A001", 90, "A1;A2"))
+    End Sub
+
+    <Fact>
+    Public Sub GcHlpDb_ArtigoLoteMaisAntigo_PelaDataDeEntrada()
+        mSessao.Consulta("INSERT INTO ArtLot VALUES ('L900', 'A1', 'L1', 'V1', 5, 0, 0, 'F001', '2026-10-01', NULL, NULL)")
+        mSessao.Consulta("INSERT INTO ArtLot VALUES ('L900', 'A1', 'L2', 'V2', 5, 0, 0, 'F001', '2026-01-01', NULL, NULL)")
+        Assert.Equal("L2", GcHlpDb.ArtigoLoteMaisAntigo("L900", "A1", 5).Rows(0)("CODLOTE"))
     End Sub
 
     <Fact>
