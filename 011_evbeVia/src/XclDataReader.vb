@@ -216,7 +216,7 @@ Public Class XclDataReader
     Public Function ReadCSV(ByVal path As String) As DataTable
 
         Try
-            Dim csv_reader As New System.IO.StreamReader(path, System.Text.Encoding.UTF7)
+            Dim csv_reader As New System.IO.StreamReader(path, System.Text.Encoding.UTF8)
             Dim inputCsv As String = csv_reader.ReadToEnd()
             csv_reader.Close()
             csv_reader.Dispose()

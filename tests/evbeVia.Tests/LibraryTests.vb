@@ -5,13 +5,14 @@ Public Class LibraryTests
     <Fact>
     Public Sub ReadCSV_LeTitulosELinhas()
         Dim sFicheiro As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".csv")
-        IO.File.WriteAllText(sFicheiro, "Artigo;Qtd" & vbCrLf & "A1;2" & vbCrLf & "B2;5" & vbCrLf)
+        IO.File.WriteAllText(sFicheiro, "Artigo;Qtd" & vbCrLf & "A1;2" & vbCrLf & "B2+C;5" & vbCrLf & "Peça;1" & vbCrLf)
         Try
             Dim oLeitor As New evbeVia.XclDataReader With {.FileName = sFicheiro}
             Dim dt As DataTable = oLeitor.ReadDataFile("")
             Assert.Equal({"Artigo", "Qtd"}, dt.Columns.Cast(Of DataColumn).Select(Function(c) c.ColumnName).ToArray())
-            Assert.Equal(2, dt.Rows.Count)
+            Assert.Equal(3, dt.Rows.Count)
             Assert.Equal("5", dt.Rows(1)("Qtd"))
+            Assert.Equal({"A1", "B2+C", "Peça"}, dt.Rows.Cast(Of DataRow).Select(Function(r) CStr(r("Artigo"))).ToArray())
             Assert.Equal({IO.Path.GetFileNameWithoutExtension(sFicheiro)}, oLeitor.ReadDataTables().ToArray())
         Finally
             IO.File.Delete(sFicheiro)
