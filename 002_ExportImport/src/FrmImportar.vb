@@ -972,7 +972,7 @@ Public Class FrmImportar
 		MyDoc.Header.VossoNoDocumento = sVnum
 
 		MyDoc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")
-		' Load time is now plus 30 minutes, in 12-hour form: at 14:50 it becomes "03:20".
+		' Load time is now plus 30 minutes, in 24-hour form: at 14:50 it becomes "15:20".
 		MyDoc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
 
 		' LINHAS DOCUMENTO

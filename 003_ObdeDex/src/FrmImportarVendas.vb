@@ -1254,7 +1254,7 @@ Public Class FrmImportarVendas
         mDc.Header.PaisDescarga = sPaisDescarga
 
         mDc.Header.DataCarga = Date.Now.ToString("dd-MM-yyyy")
-        ' The load hour is 30 minutes from now in 12-hour form: at 14:50 it is "03:20".
+        ' The load hour is 30 minutes from now in 24-hour form: at 14:50 it is "15:20".
         mDc.Header.HoraCarga = Format(DateAdd("n", 30, Now), "HH:mm")
         'indicar o motivo de credito tipo "Devolucao"
         If bRetif Then
