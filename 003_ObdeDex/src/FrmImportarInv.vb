@@ -262,7 +262,6 @@ Public Class FrmImportarInv
                     If iQtd = 100 Then
                         'CriaDoc
                         CriaDOC("S", 3, Me.sSetor, Me.sSetor, "", Me.sTpDocInv, Me.sSeInv, lNumeroFinal, sSerieFinal, sArtigos, sDescr, dQtd, dPrUnit, sArm, iTipoLinha, 2, Nothing, Dtp_Data.Value, sDesconto, dDesconto, sUnidade, bOk, sTextoErroAPI, False, False)
-                        If Not bOk Then MsgBox(sTextoErroAPI, MsgBoxStyle.Critical, "ObdeDex")
                         ReDim sArtigos(0)
                         ReDim dQtd(0)
                         ReDim dPrUnit(0)
@@ -287,7 +286,6 @@ Public Class FrmImportarInv
         If iQtd > 0 Then
             'CriaDoc
             CriaDOC("S", 3, Me.sSetor, Me.sSetor, "", Me.sTpDocInv, Me.sSeInv, lNumeroFinal, sSerieFinal, sArtigos, sDescr, dQtd, dPrUnit, sArm, iTipoLinha, 2, Nothing, Dtp_Data.Value, sDesconto, dDesconto, sUnidade, bOk, sTextoErroAPI, False, False)
-            If Not bOk Then MsgBox(sTextoErroAPI, MsgBoxStyle.Critical, "ObdeDex")
         End If
 
         Me.PB.Visible = False
@@ -390,6 +388,7 @@ ByRef bOk As Boolean, ByRef sTextoErroAPI As String, ByVal bCTB As Boolean, ByVa
             sMsg = oResult.Mensagem.ToString()
             bOk = False
             sTextoErroAPI = sMsg
+            MsgBox(sMsg, MsgBoxStyle.Critical, "ObdeDex")
         End If
 
     End Sub

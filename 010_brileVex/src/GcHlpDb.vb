@@ -362,9 +362,6 @@ Public Class GcHlpDb
                         If dSoma >= Quant Then
                             bp = True
                             Exit For
-                        Else
-                            bp = False
-
                         End If
                     End If
                 Next
