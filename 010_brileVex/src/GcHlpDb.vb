@@ -2479,7 +2479,7 @@ Public Class GcHlpDb
     End Function
 
     Public Shared Function IconsPath() As String
-        Dim thisPath As String = System.IO.Path.GetDirectoryName("")
+        Dim thisPath As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly().Location)
         If (IO.Directory.Exists(thisPath + "\..\Icons")) Then Return thisPath + "\..\Icons\"
         If (IO.Directory.Exists(thisPath + "\..\..\Icons")) Then Return thisPath + "\..\..\Icons\"
         If (IO.Directory.Exists(thisPath + "\..\..\..\Icons")) Then Return thisPath + "\..\..\..\Icons\"

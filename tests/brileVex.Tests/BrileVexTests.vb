@@ -289,6 +289,11 @@ Public Class BrileVexTests
     End Sub
 
     <Fact>
+    Public Sub GcHlpDb_IconsPath_JuntoDaBiblioteca()
+        Assert.Equal(IO.Path.GetDirectoryName(GetType(GcHlpDb).Assembly.Location) + "\Icons\", GcHlpDb.IconsPath())
+    End Sub
+
+    <Fact>
     Public Sub GcHlpDb_ArtigoLoteMaisAntigo_PelaDataDeEntrada()
         mSessao.Consulta("INSERT INTO ArtLot VALUES ('L900', 'A1', 'L1', 'V1', 5, 0, 0, 'F001', '2026-10-01', NULL, NULL)")
         mSessao.Consulta("INSERT INTO ArtLot VALUES ('L900', 'A1', 'L2', 'V2', 5, 0, 0, 'F001', '2026-01-01', NULL, NULL)")
